@@ -1,0 +1,23 @@
+namespace com.gardetix.engine {
+
+    /// <summary>
+    /// Base interface for all stroke objects
+    /// </summary>
+	public interface IIntStroke : IStroke {
+		
+		/// <summary>
+		/// Gets the x coordinate of the ith point of the stroke in send unit scaled by the binary operator &lt;&lt; (( 1L)&lt;&lt;sendUnitScale).
+		/// </summary>
+		/// <param name="i"> The index of the stroke point. </param>
+		/// <exception cref="IndexOutOfBoundsException"> If i is inferior to 0 or superior to n. </exception>
+		int GetX(int i);
+		
+		/// <summary>
+		/// Gets the y coordinate of the ith point of the stroke in send unit scaled by the binary operator &lt;&lt; (( 1L)&lt;&lt;sendUnitScale).
+		/// </summary>
+		/// <param name="i"> The index of the stroke point. </param>
+		/// <exception cref="IndexOutOfBoundsException"> If i is inferior to 0 or superior to n. </exception>
+		int GetY(int i);
+	}
+
+}

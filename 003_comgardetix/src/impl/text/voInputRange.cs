@@ -1,0 +1,15 @@
+using com.gardetix.engine;
+using com.gardetix.engine.prototype;
+
+
+namespace com.gardetix.impl.text
+{
+  /// <summary>
+  /// Unmanaged view over count contiguous elements; the pointer is not owned or freed here.
+  /// </summary>
+  public unsafe struct voInputRange
+  {
+    public voInputRangeElement* elements;
+    public uint count;
+  };
+}

@@ -1,0 +1,4 @@
+Partial Class frmOption
+	Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty window with only the designer's default settings.
+''' </summary>
+Public Class frmStreamWelcome
+
+End Class
