@@ -1,9 +1,9 @@
-namespace AxDrameNia {
+namespace AxCICLib {
     /// <summary>
     /// No generated class interface; COM sees only the event interface.
     /// </summary>
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class AxMMCCtrlEventMulticaster : DrameNia.IMMCCtrlEvent {
+    public class AxMMCCtrlEventMulticaster : CICLib.IMMCCtrlEvent {
         
         private AxMMCCtrl parent;
         
@@ -12,7 +12,7 @@ namespace AxDrameNia {
         }
         
         public virtual void TaskEnable(int lTaskIndex, int bEnable) {
-            AxDrameNia.IMMCCtrlEvent_TaskEnableEvent e = new AxDrameNia.IMMCCtrlEvent_TaskEnableEvent(lTaskIndex, bEnable);
+            AxCICLib.IMMCCtrlEvent_TaskEnableEvent e = new AxCICLib.IMMCCtrlEvent_TaskEnableEvent(lTaskIndex, bEnable);
             // Sender is the hosting control, not this relay.
             this.parent.RaiseOnTaskEnable(this.parent, e);
         }
