@@ -927,6 +927,15 @@ Public Class CUtil
         retPt.Y = retPt.Y + pt.Y
         Return retPt
     End Function
+    ''' <summary>
+    ''' Bounding box of the rectangle's four corners rotated by RotatePoint around center.
+    ''' </summary>
+    Public Shared Function RotateRect(ByVal rt As RectangleF, ByVal center As PointF, ByVal ang As Double) As RectangleF
+        Dim corners() As PointF = {rt.Location, New PointF(rt.Right, rt.Top), New PointF(rt.Right, rt.Bottom), New PointF(rt.Left, rt.Bottom)}
+        Dim rotated() As PointF = Nothing
+        RotatePoints(corners, rotated, center, ang)
+        Return GetRectFromPts(rotated)
+    End Function
     Public Shared Function GetDistLineToPt(ByVal ptStart As PointF, ByVal ptEnd As PointF, ByVal pt As PointF) As Double
         Dim A As Double = ptEnd.Y - ptStart.Y
         Dim B As Double = ptStart.X - ptEnd.X

@@ -504,6 +504,51 @@ namespace com.gardetix.impl.configurationmanager
         [return: MarshalAsAttribute(UnmanagedType.U1)]
         private unsafe delegate bool GetConfigurationScriptD(void* engine, void* target, void* charset, voString* bundleName, voString* configurationName, voString* configurationScript);
 
+        public unsafe String GetConfigurationScript(EngineObject target, String bundleName, String configurationName)
+        {
+            if (target == null)
+            {
+                throw new NullReferenceException("invalid target: null is not allowed");
+            }
+
+            if (bundleName == null)
+            {
+                throw new NullReferenceException("invalid bundle name: null is not allowed");
+            }
+
+            if (configurationName == null)
+            {
+                throw new NullReferenceException("invalid configuration name: null is not allowed");
+            }
+
+            void* engine = target.Engine.NativeReference;
+            void* nativeReference = target.NativeReference;
+            GetConfigurationScriptD getConfigurationScript = Library.GetDelegateForInterfaceFunction<GetConfigurationScriptD>(engine, nativeReference, IFACE, GET_CONFIGURATION_SCRIPT);
+            byte[] bundleNameBytes_ = System.Text.Encoding.UTF8.GetBytes(bundleName);
+            byte[] configurationNameBytes_ = System.Text.Encoding.UTF8.GetBytes(configurationName);
+            fixed (byte* bundleNamePtr_ = bundleNameBytes_, configurationNamePtr_ = configurationNameBytes_)
+            {
+                voString cs_bundleName = new voString { bytes = bundleNamePtr_, byteCount = (UIntPtr)bundleNameBytes_.Length };
+                voString cs_configurationName = new voString { bytes = configurationNamePtr_, byteCount = (UIntPtr)configurationNameBytes_.Length };
+                // Two passes: the first call with no buffer gives the byte count, the second fills it.
+                voString cs_script = new voString();
+                if (!getConfigurationScript(engine, nativeReference, null, &cs_bundleName, &cs_configurationName, &cs_script))
+                {
+                    Library.GetError(engine);
+                }
+                byte[] scriptBytes_ = new byte[(uint)cs_script.byteCount];
+                fixed (byte* scriptPtr_ = scriptBytes_)
+                {
+                    cs_script.bytes = scriptPtr_;
+                    if (scriptBytes_.Length != 0 && !getConfigurationScript(engine, nativeReference, null, &cs_bundleName, &cs_configurationName, &cs_script))
+                    {
+                        Library.GetError(engine);
+                    }
+                }
+                return System.Text.Encoding.UTF8.GetString(scriptBytes_);
+            }
+        }
+
         [UnmanagedFunctionPointer(CallingConvention.Cdecl)]
         [return: MarshalAsAttribute(UnmanagedType.U1)]
         private unsafe delegate bool SetEnvD(void* engine, void* target, void* charset, voString* name, voString* value);
@@ -560,5 +605,43 @@ namespace com.gardetix.impl.configurationmanager
         [UnmanagedFunctionPointer(CallingConvention.Cdecl)]
         [return: MarshalAsAttribute(UnmanagedType.U1)]
         private unsafe delegate bool GetEnvD(void* engine, void* target, void* charset, voString* name, voString* value);
+
+        public unsafe String GetEnv(EngineObject target, String name)
+        {
+            if (target == null)
+            {
+                throw new NullReferenceException("invalid target: null is not allowed");
+            }
+
+            if (name == null)
+            {
+                throw new NullReferenceException("invalid name: null is not allowed");
+            }
+
+            void* engine = target.Engine.NativeReference;
+            void* nativeReference = target.NativeReference;
+            GetEnvD getEnv = Library.GetDelegateForInterfaceFunction<GetEnvD>(engine, nativeReference, IFACE, GET_ENV);
+            byte[] nameBytes_ = System.Text.Encoding.UTF8.GetBytes(name);
+            fixed (byte* namePtr_ = nameBytes_)
+            {
+                voString cs_name = new voString { bytes = namePtr_, byteCount = (UIntPtr)nameBytes_.Length };
+                // Two passes, as in GetConfigurationScript.
+                voString cs_value = new voString();
+                if (!getEnv(engine, nativeReference, null, &cs_name, &cs_value))
+                {
+                    Library.GetError(engine);
+                }
+                byte[] valueBytes_ = new byte[(uint)cs_value.byteCount];
+                fixed (byte* valuePtr_ = valueBytes_)
+                {
+                    cs_value.bytes = valuePtr_;
+                    if (valueBytes_.Length != 0 && !getEnv(engine, nativeReference, null, &cs_name, &cs_value))
+                    {
+                        Library.GetError(engine);
+                    }
+                }
+                return System.Text.Encoding.UTF8.GetString(valueBytes_);
+            }
+        }
     } /* IConfigurationManagerInvoker */
 } /* com.gardetix.impl.configurationmanager */

@@ -3,7 +3,6 @@ using System;
 namespace com.gardetix.engine
 {
   using com.gardetix.impl.engine;
-  using Engine = com.gardetix.engine.Engine;
 
   /** Manages the operations which are executed on a versionable object. Depending on the engine context, undo and redo operations are available as well as transaction manipulation.
    * @ingroup versionable_c

@@ -1,7 +1,6 @@
 using System;
 
 using com.gardetix.engine;
-using com.gardetix.engine.prototype;
 using com.gardetix.impl;
 using com.gardetix.impl.text;
 

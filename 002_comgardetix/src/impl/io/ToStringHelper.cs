@@ -12,7 +12,7 @@ public class ToStringHelper : EngineObject {
     void *parent = engine.NativeReference;
     voStringPrintFormatterInitializer initializer = new voStringPrintFormatterInitializer();
     initializer.charset = null;
-    initializer.eolType = voEOLType.VO_EOLTYPE_SYSTEM;
+    initializer.eolType = (int)( System.Environment.NewLine == "\r\n" ? voEolType.WINDOWS : voEolType.UNIX );
     // A null charset and the system end-of-line type are passed in the initializer along with its
     // size.
     void *reference = Library.CreateObject( parent, 206, &initializer, (uint)sizeof( voStringPrintFormatterInitializer ) );

@@ -1,5 +1,4 @@
 using com.gardetix.engine;
-using com.gardetix.engine.prototype;
 
 
 namespace com.gardetix.impl.text
