@@ -72,7 +72,7 @@ Public Class EquilmessageBox
     Private Function GetTitle(ByVal sMsg As String, ByVal nMsgBoxState As MsgBoxState) As String
         Select Case nMsgBoxState
             Case MsgBoxState.MSG_NEW
-                sMsg = sNewMessage
+                sMsg = sNewTitle
             Case MsgBoxState.MSG_DEL
                 sMsg = sDelTitle
         End Select
@@ -84,7 +84,7 @@ Public Class EquilmessageBox
         Dim sMsg As String = String.Empty
         Select Case nMsgBoxState
             Case MsgBoxState.MSG_NEW
-                sMsg = sNewTitle
+                sMsg = sNewMessage
                 ObvanorMsg.SetOKButton = CBizCom.PSMGetString(1134)
                 ObvanorMsg.SetImportButton = CBizCom.PSMGetString(1199)
                 ' Assigning Checked raises CheckedChanged when the value differs from False, which

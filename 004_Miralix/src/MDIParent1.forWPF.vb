@@ -1,6 +1,5 @@
 Imports System.Threading
 Imports System.Windows.Forms.ComponentModel.Com2Interop
-Imports WPF = System.Windows.Controls
 Imports WPFFolderBrose = Microsoft.Win32
 Imports WPFPenAttributes = System.Windows.Ink.DrawingAttributes
 Imports System.Windows.Forms.Form

@@ -126,16 +126,16 @@ Partial Public Class MDIParent1forWPF
         ' domain uses the Port of the first SQLite row for that IP. With no such row, WebPort
         ' keeps its previous value.
         If joinType = 100 And IsLocalServer() Then
-            WebPort = 8088
-        ElseIf GetLoginDomain(joinType) <> "live.example" Then
+            WebPort = PrivateServerWebPort
+        ElseIf GetLoginDomain(joinType) <> LiveDomain Then
             dt = SqliteHelper.SelectStreamOtherListByIP(GetLoginDomain(joinType))
             If Not dt Is Nothing Then
                 If dt.Rows.Count > 0 Then
                     WebPort = dt.Rows(0).Item("Port")
                 End If
             End If
-        ElseIf GetLoginDomain(joinType) = "live.example" Then
-            WebPort = "443"
+        ElseIf GetLoginDomain(joinType) = LiveDomain Then
+            WebPort = LiveWebPort
         End If
 
         If Not String.IsNullOrEmpty(m_sUserImgPath) AndAlso File.Exists(m_sUserImgPath) Then

@@ -75,6 +75,7 @@ Partial Public Class MDIParent1forWPF
             ConsoleWriteLine("frmDelayDummy.ShowDialog Load")
             dlgReturn = frmDelayDummy.ShowDialog()
         Else
+            If m_NeworkLooking Is Nothing Then m_NeworkLooking = New frmNetworkLooking()
             dlgReturn = m_NeworkLooking.ShowDialog()
         End If
 

@@ -68,7 +68,6 @@ Partial Public Class MDIParent1forWPF
     Public Delegate Sub SetTitle_Delegate(ByVal sOpenFile As String)
 
 
-    Delegate Sub ShowToastDelegate(ByVal tmr As Integer, ByVal msg As String)
 
 
 

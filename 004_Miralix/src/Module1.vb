@@ -34,6 +34,7 @@ Module Module1
         RIGHT
         BOTTOM
         BOTH
+        [DEFAULT] = BOTTOM
     End Enum
 
 
@@ -500,6 +501,7 @@ Module Module1
         ES_AWAYMODE_REQUIRED = &H40
     End Enum
 
+    Public Const WM_USER As Integer = &H400
     Public Const WM_RETURNMESSAGE As Integer = (WM_USER + 1)
     Public Const WM_GESTUREMESSAGE As Integer = (WM_USER + 2)
     Public Const WM_PENCONDITION As Integer = (WM_USER + 3)
@@ -1432,7 +1434,44 @@ Module Module1
         Collection = 0
         DI = 1
         BroadCast = 2
+        ' Canvas modes and sub-modes, the same numbers as mMode.
+        Lines_Semi_Mode = mMode.LINE_MODE
+        Ellipse_Semi_Mode = mMode.CIRCLE_MODE
+        Rectangle_Semi_Mode = mMode.RECT_MODE
+        Triangle_Semi_Mode = mMode.TRI_MODE
+        HandWriteMode = mMode.INKRECOG_MODE
+        Eraser_Figure_Mode = mMode.ERASER_MODE
+        PictureMode = mMode.IMAGE_MODE
+        EraserL = mMode.ERSR_STROKE
+        FreeEraserL = mMode.ERSR_FREE_B
+        FreeEraserM = mMode.ERSR_FREE_M
+        FreeEraserS = mMode.ERSR_FREE_S
+        Eraser_Select_Mode = mMode.ERSR_REGION
+        FromInsideTF = mMode.EDT_RT_IN
+        Shape_Edit_Mode = mMode.EDITFIG_MODE
+        EQFigCreate = mMode.STAMP_MODE
+        PenMode = mMode.NEWPEN_MODE
+        HpenClass = mMode.NEWHPEN_MODE
+        Brush_Mode = mMode.NEWBPEN_MODE
+        EraserXXL = mMode.ERSR_CUT_B
+        EraserXL = mMode.ERSR_CUT_M
+        EraserXS = mMode.ERSR_CUT_S
+        EditMode = mMode.EDITFIG_LASSO
+        MainMenuInsBox = 1001
+        MainMenuInsPicture = 1002
+        MainMenuInsText = 1003
+        MainMenuInsTable = 1004
+    End Enum
 
+    ''' <summary>
+    ''' Marker colour codes of a pen record's PenTiming (87 is the underbar, drawn black).
+    ''' </summary>
+    Public Enum _Timing
+        TIMING_RED = 81
+        TIMING_GREEN = 82
+        TIMING_YELLOW = 83
+        TIMING_BLUE = 84
+        TIMING_PURPLE = 85
     End Enum
 
     Public Enum EnumSyncType As Integer
@@ -1516,6 +1555,35 @@ Module Module1
         BFT_4X6 = 16
         FLIP_7X10 = 17
         MANUAL_FORM = 18
+
+        '// the same sizes under the names of the menus and option lists
+        BoardH = AUTO
+        FREE = MANUAL
+        SIZE_LETTER = LETTER
+        SIZE_A4 = A4
+        SIZE_A5 = A5
+        SIZE_B5 = B5
+        SIZE_B6 = B6
+        SIZE_6X4 = FT_6X4
+        SIZE_6X5 = FT_6X5
+        SIZE_8X4 = FT_8X4
+        SIZE_8X5 = FT_8X5
+        SIZE_7X10 = FLIP_7X10
+        SIZE_MANUAL = MANUAL
+        FT6X4 = FT_6X4
+        FT6X5 = FT_6X5
+        FT8X4 = FT_8X4
+        FT8X5 = FT_8X5
+        FLIP7X10 = FLIP_7X10
+        FT3X5 = TFT_3X5
+        FT3X6 = TFT_3X6
+        FT4X6 = TFT_4X6
+        SMARTBOARD_TAIL_3X5 = TFT_3X5
+        SMARTBOARD_TAIL_3X6 = TFT_3X6
+        SMARTBOARD_TAIL_4X6 = TFT_4X6
+        SMARTBOARD_BODY_3X5 = BFT_3X5
+        SMARTBOARD_BODY_3X6 = BFT_3X6
+        SMARTBOARD_BODY_4X6 = BFT_4X6
     End Enum
     Public Enum CaliVersion
         Version_0
@@ -1993,6 +2061,9 @@ Module Module1
         OBVANOR1 = 2
         OBVANOR2 = 3
         EQUILMARKER = 4
+        CheckPen1 = OBVANOR1
+        CheckPen2 = OBVANOR2
+        CheckMarker = EQUILMARKER
     End Enum
 
     '////////////////////////////////////////////////////////////////////////////////////////

@@ -1366,7 +1366,7 @@ Partial Public Class ObvanorLogInBox
             CheckOtherServer.IsChecked = False
 
             m_bLocalServerMode = True
-            WebPort = 8088
+            WebPort = PrivateServerWebPort
             SetRegistryKey("LocalServerMode", m_bLocalServerMode)
 
             If bServerInfoOn Then
@@ -1475,9 +1475,9 @@ Partial Public Class ObvanorLogInBox
             ' needs a code box there.
             If cboOtherServerList.SelectedIndex = 0 Then
                 'Obvanor Global
-                LoginDomain = "meeting.notestream.example"
-                SockPort = "80"
-                WebPort = "443"
+                LoginDomain = MeetingDomain
+                SockPort = MeetingSockPort
+                WebPort = MeetingWebPort
 
                 txtGroupTitle.Visibility = Windows.Visibility.Visible
                 If m_UserType = Module_Network.UserType.OWNER Then

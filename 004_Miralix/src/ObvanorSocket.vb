@@ -548,15 +548,8 @@ Partial Public Class ObvanorSocket
 
     Private Sub Receive(state As StateObject)
         Try
-            m_ReadThread = New Thread(
-              Sub()
-                  While True
-
-                  End While
-              End Sub)
-            m_ReadThread.SetApartmentState(ApartmentState.STA)
-            m_ReadThread.IsBackground = False
-            m_ReadThread.Start()
+            timeoutflag = 0
+            m_RemoteSocket.BeginReceive(state.Buffer, 0, state.Buffer.Length, SocketFlags.None, m_ReceiveCallBack, state)
 
         Catch ex As ObjectDisposedException
             ConsoleWriteLine("ObjectDisposedException - objName : {0}, m : ", ex.ObjectName, ex.Message)
@@ -1061,7 +1054,7 @@ Partial Public Class ObvanorSocket
         Dim status As Boolean
 
         If (Me.m_RemoteSocket.Connected) Then
-            If m_RemoteSocket.Available = 0 And (Me.m_RemoteSocket.Poll(1000, SelectMode.SelectRead)) Then ' The connection has been closed
+            If m_RemoteSocket.Available = 0 And (Me.m_RemoteSocket.Poll(1000, Sockets.SelectMode.SelectRead)) Then ' The connection has been closed
                 status = False
             Else
                 status = True

@@ -26,6 +26,7 @@ Public Class PNFOBJ_Eraser_Item_Add
     End Sub
 
     Public Sub New(ByVal base As Byte())
+        m_EraserPoints = New Generic.List(Of PNFOBJ_Pen)
         SetByte() = base
     End Sub
 

@@ -4,8 +4,8 @@ Imports System.Text
 
 
 Public NotInheritable Class StreamUDP
-    Private Const UDP_PORT As Int32 = 12509
-    Private Const listenPort As Integer = 12509
+    Private Shared ReadOnly UDP_PORT As Int32 = CInt(GetNetworkSetting("UdpPort", "12509"))
+    Private Shared ReadOnly listenPort As Integer = UDP_PORT
     Public Sub New()
     End Sub
 
@@ -30,16 +30,14 @@ Public NotInheritable Class StreamUDP
             listener.Close()
         End Try
     End Sub
-    Public Shared Sub Broadcast()
-        Dim listener As UdpClient = New UdpClient(listenPort)
+    Public Shared Sub Broadcast(ByVal listener As UdpClient)
         Dim groupEP As IPEndPoint
-        Dim broadcast As IPAddress = IPAddress.Broadcast
+        Dim broadcast As IPAddress = IPAddress.Parse(GetNetworkSetting("UdpBroadcast", IPAddress.Broadcast.ToString))
         Dim bytes As Byte() = Encoding.ASCII.GetBytes("1")
         groupEP = New IPEndPoint(broadcast, listenPort)
         ' Sends the single ASCII byte "1" to the broadcast address on the port the listener binds.
         listener.Send(bytes, 1, groupEP)
         ConsoleWriteLine("Message sent to the broadcast address")
-        listener.Close()
 
     End Sub
     Function Main() As Integer

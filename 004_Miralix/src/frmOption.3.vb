@@ -22,7 +22,6 @@ Partial Public Class frmOption
     Dim m_iDropboxsyncstate As Integer = 0 'no sync = 0, all sync = 1, selected note sync= 2
     Dim m_iOnenotesyncstate As Integer = 0 'no sync = 0, all sync = 1, selected note sync= 2
 
-    Dim bChangeLanguage = False
 
     Dim m_SaveFilePath As String = CBizCom.DEFAULT_PATH
 
@@ -357,12 +356,13 @@ Partial Public Class frmOption
             tbAudioVolume.Minimum = 50
             Dim iVolume As Integer = GetAudioVolume()
             ' Stored volumes below 50 are raised to 50.
-            If iVolume > 255 Then
-                iVolume = 255
+            If iVolume > 210 Then
+                iVolume = 210
             ElseIf iVolume < 50 Then
                 iVolume = 50
             End If
             tbAudioVolume.Value = iVolume
+            bAudioVolume = iVolume
             chkAllowMouse.Text = CBizCom.PSMGetString(1557)
 
             ' Mode 0 means beep only. Any other number means beep and audio.

@@ -90,7 +90,7 @@ Partial Public Class frmOption
 
     Public Sub SetOnenoteSrcCollection()
         PnlOnenote.Visible = bOnenoteLogin
-        lblOnenoteSrcCollectionCount = SqliteHelper.SelectOneNoteSrcCollectionCnt
+        Me(3) = SqliteHelper.SelectOneNoteSrcCollectionCnt
         Dim sCollection As String
 
         sCollection = SqliteHelper.SelectOneNoteCollectionAll
@@ -429,14 +429,14 @@ Partial Public Class frmOption
         objfrmSyncFileList = New frmSyncFileList(1)
         objfrmSyncFileList.ShowDialog()
         ' The count is re-read after the modal list closes, so it reflects edits made there.
-        lblSyncListCount = SyncList.Count
+        Me(1) = SyncList.Count
     End Sub
 
     Private Sub btSelect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btSelect.Click
         Dim objfrmSyncFileList As frmSyncFileList
         objfrmSyncFileList = New frmSyncFileList(2)
         objfrmSyncFileList.ShowDialog()
-        lblEverSyncListCount = EverSyncList.Count
+        Me(2) = EverSyncList.Count
     End Sub
 
     Private Sub lbOnenoteSignState_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbOnenoteSignState.Click
@@ -618,7 +618,8 @@ Partial Public Class frmOption
         ' WinForms reports as Cancel. In those cases the stored gesture mappings are written back.
         If Me.DialogResult = DialogResult.Cancel Then
 
-            Gesture_Regedit(HotKeyCode.DoubleClick, originCircleClockwise)
+            Gesture_Regedit(HotKeyCode.CircleClockwise, originCircleClockwise)
+            Gesture_Regedit(HotKeyCode.DoubleClick, originComboDoubleClick)
             Gesture_Regedit(HotKeyCode.CircleCounterClockwise, originCircleCounterClockwise)
         End If
     End Sub
@@ -674,7 +675,8 @@ Partial Public Class frmOption
         End If
     End Sub
 
-    Private Sub Combo_DropDown(sender As Object, e As EventArgs)
+    Private Sub Combo_DropDown(sender As Object, e As EventArgs) Handles cboLang.DropDown, _
+        ComboDoubleClick.DropDown, ComboCircleCounterClockwise.DropDown, ComboCircleClockwise.DropDown
         Dim nMaxWidth As Integer = 0
         Dim nWidth As Integer
         Dim g As Graphics = Graphics.FromImage(New Bitmap(1, 1))

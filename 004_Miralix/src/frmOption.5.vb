@@ -88,11 +88,8 @@ Partial Public Class frmOption
         SetRegistryKey("DIDetectPage", bDINewPage)
         SetRegistryKey("DIDeleteMemory", bDIDeleteMemory)
         SetRegistryKey("ShowCursor", bShowCursor)
-        SetRegistryKey("AllowMouseDrawWithPen ", bAllowMouseDrawWithPen)
+        SetRegistryKey("AllowMouseDrawWithPen", bAllowMouseDrawWithPen)
         SetRegistryKey("AutoSaveTime", nAutoSaveTime)
-        ' This second write to "DIPaperSize" runs after the one above, so the stored value is the
-        ' selected index of ImportPaperSizeList, not nDIPaperSize.
-        SetRegistryKey("DIPaperSize", ImportPaperSizeList.SelectedIndex)
 
     End Sub
 
@@ -193,7 +190,7 @@ Partial Public Class frmOption
 
         ' The dialog may change the source selection, so the count is reread and the main form's
         ' send list is reloaded after it closes.
-        NoteCnt = SqliteHelper.SelectOneNoteSrcCollectionCnt
+        Me(3) = SqliteHelper.SelectOneNoteSrcCollectionCnt
         frmGr.LoadOnenoteSendArrDB()
 
     End Sub
@@ -241,7 +238,7 @@ Partial Public Class frmOption
         Me.Close()
     End Sub
 
-    Private Sub btnThick1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnThick1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnThick1.Click
         ' Tag 1 marks the chosen thickness button and the others get 0, so exactly one button
         ' holds 1 after any click.
         Me.btnThick1.Tag = 1    ' thick1
@@ -252,7 +249,7 @@ Partial Public Class frmOption
 
     End Sub
 
-    Private Sub btnThick2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnThick2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnThick2.Click
         Me.btnThick1.Tag = 0    ' thick1
         Me.btnThick2.Tag = 1    ' thick2
         Me.btnThick3.Tag = 0    ' thick3
@@ -261,7 +258,7 @@ Partial Public Class frmOption
 
     End Sub
 
-    Private Sub btnThick3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnThick3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnThick3.Click
         Me.btnThick1.Tag = 0    ' thick1
         Me.btnThick2.Tag = 0    ' thick2
         Me.btnThick3.Tag = 1    ' thick3

@@ -94,6 +94,11 @@ Partial Public Class frmOption
     Private Const FT3X6_Other As String = "3' x 6' (0.9m x 1.8m)"
     Private Const FT4X6_Other As String = "4' x 6' (1.2m x 1.8m)"
 
+    ''' <summary>
+    ''' frmSyncFileList mode for the OneNote source books (1 is Dropbox, 2 is Evernote).
+    ''' </summary>
+    Private Const TOG_OPTION_ONENOTE_SRC_COLLCNT As Integer = 3
+
     Public bRestart As Boolean
     Public bFirmUpdate As Boolean
 #End Region

@@ -41,7 +41,7 @@ Public Class frmTutorial
         Dim result As String = ""
         Select Case in_tutType
             Case EnumTutType.WELCOME
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     result = "Welcome_Arab"
                 Else
                     result = "Welcome"
@@ -282,7 +282,7 @@ Public Class frmTutorial
                 txt4 = PSMGetString(1547)
                 txt5 = PSMGetString(1601)
             Case 20
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     ' Only the Arabic locale swaps in a picture from Last_Arab instead of the
                     ' track folder. This applies only at page 20, so the SM folder must hold at
                     ' least 20 files for this page to be reached.
@@ -306,7 +306,7 @@ Public Class frmTutorial
         txtMain += "h1   {color:rgb(68,68,68);font-weight: normal;font-size: 30px;}" & vbCrLf
         ' Under the Arabic locale only h2 and h3 are right-aligned. h1, h4 and h5 keep the default
         ' alignment in every locale.
-        If GetLocale() = "Arabic" Then
+        If CBizCom.GetLocale() = "Arabic" Then
             txtMain += "h2   {color:rgb(68,68,68);font-weight: normal;font-size: 22px;text-align:right;}" & vbCrLf
             txtMain += "h3   {color:rgb(68,68,68);font-weight: normal;font-size: 16px;text-align:right;}" & vbCrLf
         Else
@@ -525,7 +525,7 @@ Public Class frmTutorial
                 ' Arabic locale the text column comes first and the 330 px blank column second,
                 ' the mirror of the other locales.
                 txtMain += "<table width=100% height=90% border=0><tr>" & vbCrLf
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     txtMain += "<td width=* valign=bottom>" & vbCrLf
                     txtMain += "<h2>" & txt1 & "</h2>" & vbCrLf
                     txtMain += "<h2>" & txt2 & "</h2>" & vbCrLf
@@ -545,7 +545,7 @@ Public Class frmTutorial
         txtMain += "</body>" & vbCrLf
         txtMain += "<html>"
         ' Writes the page into the blank document loaded above, then redraws it.
-        WebBrowser1.Document.Write(txtMain)
+        If WebBrowser1.Document IsNot Nothing Then WebBrowser1.Document.Write(txtMain)
         WebBrowser1.Refresh()
 
 
@@ -627,7 +627,7 @@ Public Class frmTutorial
                 txt3 = PSMGetString(1549)
                 txt4 = PSMGetString(1547)
             Case 14
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     ' Arabic final page with its own picture, used only at page 14 of this track.
                     imgPath = Application.StartupPath & "\" & tutBasePath & "\Last_Arab\SP2.jpg"
                 End If
@@ -647,7 +647,7 @@ Public Class frmTutorial
         txtMain += "<style>" & vbCrLf
         txtMain += "h1   {color:rgb(68,68,68);font-weight: normal;font-size: 30px;}" & vbCrLf
         ' Only h2 and h3 follow the Arabic right alignment. h1 and h4 do not.
-        If GetLocale() = "Arabic" Then
+        If CBizCom.GetLocale() = "Arabic" Then
             txtMain += "h2   {color:rgb(68,68,68);font-weight: normal;font-size: 22px;text-align:right;}" & vbCrLf
             txtMain += "h3   {color:rgb(68,68,68);font-weight: normal;font-size: 16px;text-align:right;}" & vbCrLf
         Else
@@ -802,7 +802,7 @@ Public Class frmTutorial
                 ' Same mirrored final-page layout as the SM track. Under the Arabic locale the
                 ' text is on the left.
                 txtMain += "<table width=100% height=90% border=0><tr>" & vbCrLf
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     txtMain += "<td width=* valign=bottom>" & vbCrLf
                     txtMain += "<h2>" & txt1 & "</h2>" & vbCrLf
                     txtMain += "<h2>" & txt2 & "</h2>" & vbCrLf
@@ -821,7 +821,7 @@ Public Class frmTutorial
         txtMain += "</table>" & vbCrLf
         txtMain += "</body>" & vbCrLf
         txtMain += "<html>"
-        WebBrowser1.Document.Write(txtMain)
+        If WebBrowser1.Document IsNot Nothing Then WebBrowser1.Document.Write(txtMain)
         WebBrowser1.Refresh()
 
 
@@ -887,7 +887,7 @@ Public Class frmTutorial
                 txt2 = txt2.Replace("[IMG3]", "")
                 txt2 = txt2.Replace("[IMG4]", "")
             Case 12
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     ' Arabic final page picture, used only at page 12 of this track.
                     imgPath = Application.StartupPath & "\" & tutBasePath & "\Last_Arab\SP1.jpg"
                 End If
@@ -906,7 +906,7 @@ Public Class frmTutorial
         txtMain += "<head>" & vbCrLf
         txtMain += "<style>" & vbCrLf
         txtMain += "h1   {color:rgb(68,68,68);font-weight: normal;font-size: 30px;}" & vbCrLf
-        If GetLocale() = "Arabic" Then
+        If CBizCom.GetLocale() = "Arabic" Then
             txtMain += "h2   {color:rgb(68,68,68);font-weight: normal;font-size: 22px;text-align:right;}" & vbCrLf
             txtMain += "h3   {color:rgb(68,68,68);font-weight: normal;font-size: 16px;text-align:right;}" & vbCrLf
         Else
@@ -1037,7 +1037,7 @@ Public Class frmTutorial
 
             Case 12
                 txtMain += "<table width=100% height=90% border=0><tr>" & vbCrLf
-                If GetLocale() = "Arabic" Then
+                If CBizCom.GetLocale() = "Arabic" Then
                     txtMain += "<td width=* valign=bottom>" & vbCrLf
                     txtMain += "<h2>" & txt1 & "</h2>" & vbCrLf
                     txtMain += "<h2>" & txt2 & "</h2>" & vbCrLf
@@ -1056,7 +1056,7 @@ Public Class frmTutorial
         txtMain += "</table>" & vbCrLf
         txtMain += "</body>" & vbCrLf
         txtMain += "<html>"
-        WebBrowser1.Document.Write(txtMain)
+        If WebBrowser1.Document IsNot Nothing Then WebBrowser1.Document.Write(txtMain)
         WebBrowser1.Refresh()
 
 
@@ -1133,7 +1133,7 @@ Public Class frmTutorial
         txtMain += "<style>" & vbCrLf
         ' The welcome title uses the 218,67,72 colour, where the other tracks use 68,68,68.
         txtMain += "h1   {color:rgb(218,67,72);font-weight: normal;font-size: 30px;}" & vbCrLf
-        If GetLocale() = "Arabic" Then
+        If CBizCom.GetLocale() = "Arabic" Then
             txtMain += "h2   {color:rgb(68,68,68);font-weight: normal;font-size: 22px;text-align:right;}" & vbCrLf
         Else
             txtMain += "h2   {color:rgb(68,68,68);font-weight: normal;font-size: 22px;}" & vbCrLf
@@ -1170,7 +1170,7 @@ Public Class frmTutorial
             txtMain += "<tr><td colspan=3 height=20></td></tr>" & vbCrLf
             ' Under the Arabic locale the 242 px text column sits at the left with the 410 px gap
             ' after it. Otherwise the gap comes first and the text sits to the right.
-            If GetLocale() = "Arabic" Then
+            If CBizCom.GetLocale() = "Arabic" Then
                 txtMain += "<tr><td width=242>" & vbCrLf
                 txtMain += "<h2>" & vbCrLf
                 txtMain += text1 & vbCrLf
@@ -1187,7 +1187,7 @@ Public Class frmTutorial
         txtMain += "</table>" & vbCrLf
         txtMain += "</body>" & vbCrLf
         txtMain += "<html>"
-        WebBrowser1.Document.Write(txtMain)
+        If WebBrowser1.Document IsNot Nothing Then WebBrowser1.Document.Write(txtMain)
         WebBrowser1.Refresh()
 
     End Sub

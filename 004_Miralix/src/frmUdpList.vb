@@ -34,7 +34,7 @@ Public Class frmUdpList
             Me.sType = Me.lwUdp.SelectedItems(0).SubItems(3).Text.Trim()
             ' A server that sent no port falls back to 8088.
             If String.IsNullOrEmpty(sPort) Then
-                Me.sPort = 8088
+                Me.sPort = PrivateServerWebPort
             End If
             Me.DialogResult = Windows.Forms.DialogResult.OK
         End If

@@ -159,6 +159,9 @@ Public NotInheritable Class InputRecognition
 
         CandidateList.Dispose()
         result.Dispose()
+        ' The recognizer runs only once until it is cleared, and the next text starts from new ink.
+        m_Recognizer.Clear(False)
+        m_input.Clear(False)
 
     End Sub
 
@@ -237,12 +240,12 @@ Public NotInheritable Class InputRecognition
             Case CheckResources.Exist
                 Dim regKeyCB As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
                 Dim regSetting As Microsoft.Win32.RegistryKey = Nothing
-                ' This key path must stay the same in SetRegistry and GetRegistryKey, or saved
-                ' settings would not be read back.
+                ' This key path must stay the same in SetRegistry, GetRegistryKey and Miralix's own
+                ' GetRegistryKey, or saved settings would not be read back.
                 If System.Environment.Is64BitOperatingSystem Then
-                    regSetting = regKeyCB.OpenSubKey("Software\Wow6432Node\ZENDERIO\Miralix\Settings")
+                    regSetting = regKeyCB.OpenSubKey("Software\Wow6432Node\PNF\Miralix\Settings")
                 Else
-                    regSetting = regKeyCB.OpenSubKey("Software\ZENDERIO\Miralix\Settings")
+                    regSetting = regKeyCB.OpenSubKey("Software\PNF\Miralix\Settings")
                 End If
 
                 Dim sValue As String = GetOCRLang
@@ -304,18 +307,18 @@ Public NotInheritable Class InputRecognition
         Dim regBase As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
         Dim regSubKey As Microsoft.Win32.RegistryKey = Nothing
         If System.Environment.Is64BitOperatingSystem Then
-            regSubKey = regBase.OpenSubKey("Software\Wow6432Node\ZENDERIO\Miralix\Settings")
+            regSubKey = regBase.OpenSubKey("Software\Wow6432Node\PNF\Miralix\Settings")
         Else
-            regSubKey = regBase.OpenSubKey("Software\ZENDERIO\Miralix\Settings")
+            regSubKey = regBase.OpenSubKey("Software\PNF\Miralix\Settings")
         End If
 
         ' The read-only key is closed, then CreateSubKey opens it writable, creating it when it
         ' does not exist.
         If regSubKey IsNot Nothing Then regSubKey.Close()
         If System.Environment.Is64BitOperatingSystem Then
-            regSubKey = regBase.CreateSubKey("Software\Wow6432Node\ZENDERIO\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
+            regSubKey = regBase.CreateSubKey("Software\Wow6432Node\PNF\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
         Else
-            regSubKey = regBase.CreateSubKey("Software\ZENDERIO\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
+            regSubKey = regBase.CreateSubKey("Software\PNF\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
         End If
         regValue = GetLanguageName(regValue.Substring(0, 2))
         regSubKey.SetValue("OCRLang", regValue)

@@ -22,15 +22,15 @@ Module Module_Network
         Dim regCBase As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
         If bOpen Then
             If System.Environment.Is64BitOperatingSystem Then
-                regWord = regCBase.OpenSubKey("Software\Wow6432Node\ZENDERIO\Miralix\Settings")
+                regWord = regCBase.OpenSubKey("Software\Wow6432Node\PNF\Miralix\Settings")
             Else
-                regWord = regCBase.OpenSubKey("Software\ZENDERIO\Miralix\Settings")
+                regWord = regCBase.OpenSubKey("Software\PNF\Miralix\Settings")
             End If
         Else
             If System.Environment.Is64BitOperatingSystem Then
-                regWord = regCBase.CreateSubKey("Software\Wow6432Node\ZENDERIO\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
+                regWord = regCBase.CreateSubKey("Software\Wow6432Node\PNF\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
             Else
-                regWord = regCBase.CreateSubKey("Software\ZENDERIO\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
+                regWord = regCBase.CreateSubKey("Software\PNF\Miralix\Settings", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
         End If
 

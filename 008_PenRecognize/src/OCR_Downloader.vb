@@ -147,9 +147,14 @@ Public Class OCR_Downloader
         Dim tries As Integer = 0
         Dim bContect As Boolean = False
 
+        ' The download host is the setting OCRDownloadHost beside the proxy settings.
+        Dim sHost As String = "downloads.example"
+        Dim regWord As Microsoft.Win32.RegistryKey = Nothing
+        If GetRegistryKey(regWord, True) Then sHost = CStr(regWord.GetValue("OCRDownloadHost", sHost))
+
         While Not bContect
             Try
-                request = System.Net.WebRequest.Create(String.Format("http://downloads.example/download/ios/hwr/{0}/{1}", IO.Path.GetFileName(IO.Path.GetDirectoryName(sResource)), IO.Path.GetFileName(sResource)))
+                request = System.Net.WebRequest.Create(String.Format("http://{0}/download/ios/hwr/{1}/{2}", sHost, IO.Path.GetFileName(IO.Path.GetDirectoryName(sResource)), IO.Path.GetFileName(sResource)))
                 SetProxy(request)
                 request.Credentials = New Net.NetworkCredential(OCRWEBID, OCRWEBPW)
                 request.Timeout = 3000

@@ -36,6 +36,8 @@ Public Class OCR_Downloader_Main
 
         txtInstalled.Text = CBizCom.PSMGetString(1262)
         txtMore.Text = CBizCom.PSMGetString(1091)
+        DownloadedlangTreeView.LoadLanguages(Me, True)
+        DownloadLangTreeView.LoadLanguages(Me, False)
 
     End Sub
 
