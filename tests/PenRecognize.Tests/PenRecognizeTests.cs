@@ -93,13 +93,13 @@ namespace PenRecognize.Tests
                 {
                     string port = server.StandardOutput.ReadLine();
                     using (RegistryKey settings = Registry.CurrentUser.CreateSubKey(SettingsKey))
-                        settings.SetValue("OCRDownloadHost", "127.0.0.1:1");
+                        settings.SetValue("OCRDownloadHost", "127.0.0.1:" + port);
 
                     // Download_Dialog runs these after the WPF language chooser, which does not run under Mono.
                     InputRecognition recognition = new InputRecognition(null, "German", application);
                     using (OCR_Downloader download = new OCR_Downloader(null, recognition.GetTextResourcePath, recognition.GetCurResourcePath))
-                    // A failed download waits on a message box: the watchdog then closes the dialog, and the test fails.
-                    using (new System.Threading.Timer(_ => download.BeginInvoke((Action)download.Close), null, 30000, -1))
+                    // A failed download waits on its message box: the watchdog closes it, and the dialog gives Cancel.
+                    using (new System.Threading.Timer(_ => { foreach (Form box in Application.OpenForms) if (box != download) box.BeginInvoke((Action)box.Close); }, null, 30000, -1))
                         Assert.Equal(DialogResult.OK, download.ShowDialog());
                     typeof(InputRecognition).GetMethod("SetRegistry", BindingFlags.NonPublic | BindingFlags.Instance)
                         .Invoke(recognition, new object[] { recognition.GetOCRLang.Substring(0, 2) });
