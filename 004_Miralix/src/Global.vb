@@ -19,7 +19,7 @@ Public Class PNFMSG_UsrDoc
         m_reqUsrSeq.trgId = New Byte(39) {}
     End Sub
 End Class
-Public Class PNFMSG_BootUsr
+Partial Public Class PNFMSG_BootUsr
     Private m_reqUsrSeq As MSG_BootUsr
     Public Sub New()
         m_reqUsrSeq.usrId = New Byte(39) {}

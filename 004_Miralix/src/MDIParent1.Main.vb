@@ -215,14 +215,14 @@ Partial Public Class MDIParent1forWPF
 #Region "Property"
     Dim myWinState As FormWindowState
     Dim bLoadApplication As Boolean
-    Dim socketClient As ObvanorSocket
+    Dim socketClient As New ObvanorSocket
     Dim m_ObvanorLoginInfo As ObvanorLoginInfoData
     Dim WithEvents ConnectTimer As System.Timers.Timer
 
     Dim bResetLoadingProgress, bResetLoading, lockManualReset As ManualResetEvent
     Dim recvSync, recvAckSync, ImgDownLock As String
     Dim m_nDrawCount As Integer
-    Dim m_penPt As PNFOBJ_PenMov
+    Dim m_penPt As New PNFOBJ_PenMov
     Dim m_clientInfoWindow As ObvanorClientInfo
     Public m_WritingMemberWaitList As ArrayList
 
@@ -416,15 +416,15 @@ Partial Public Class MDIParent1forWPF
     End Sub
 
 
-    Private Sub MDIParent1forWPF_Disposed(sender As Object, e As System.EventArgs)
+    Private Sub MDIParent1forWPF_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
         ConsoleWriteLine("MDIParent1forWPF_Disposed")
     End Sub
 
-    Private Sub MDIParent1forWPF_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub MDIParent1forWPF_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ConsoleWriteLine("MDIParent1forWPF Key Up {0}", e.KeyCode)
     End Sub
 
-    Private Sub MDIParent1forWPF_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MDIParent1forWPF_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim bFirstLaunching As Boolean = False
         ' An empty save path falls back to Documents\PNF\Miralix\SaveFile. Creating that folder
         ' is what marks a first launch.

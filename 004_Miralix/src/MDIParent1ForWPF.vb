@@ -128,7 +128,7 @@ Partial Public Class MDIParent1forWPF
             Exit Sub
         End If
 
-        ViewPanelControl1.ThumnailsListControl1.ThumbnailsImageChange(boardIdx, bSelect) 'Set Selected page of Thumbnails
+        ViewPanelControl1.ThumnailsListControl1.ThumbnailsImageChange(boardIdx, bSelect, False) 'Set Selected page of Thumbnails
     End Sub
 
     Public Sub RefreshAddPreview(ByVal boardIdx As Integer)
@@ -151,7 +151,7 @@ Partial Public Class MDIParent1forWPF
 
     Public Sub SelectThumbnail(ByVal nIndex As Integer)
         ViewPanelControl1.ThumnailsListControl1.Dispatcher.Invoke(New Action(Sub()
-                                                                                 ViewPanelControl1.ThumnailsListControl1.ViewThumbnail(nIndex)
+                                                                                 ViewPanelControl1.ThumnailsListControl1.SelectOnly(nIndex)
                                                                              End Sub))
     End Sub
 
@@ -405,7 +405,7 @@ Partial Public Class MDIParent1forWPF
 
 
     Public Sub EnabledMerge(ByVal bEnable As Boolean)
-        ViewPanelControl1.Dispatcher.Invoke(Windows.Threading.DispatcherPriority.Render, New Action(Sub() ViewPanelControl1.ThumnailsListControl1.MenuToolbar.btnMerge.IsEnabled = bEnable))
+        ViewPanelControl1.Dispatcher.Invoke(Windows.Threading.DispatcherPriority.Render, New Action(Sub() ViewPanelControl1.EnabledMerge = bEnable))
     End Sub
 
     Public Sub AddNote()
@@ -490,53 +490,53 @@ Partial Public Class MDIParent1forWPF
     End Sub
 
     Public Sub PenMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.PenMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Pen()))
     End Sub
 
     Public Sub HPenMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.HPenMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_HPen()))
     End Sub
 
     Public Sub BPenMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.BPenMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_BPen()))
     End Sub
     Public Sub EraserMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.EraserMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Eraser()))
     End Sub
     Public Sub EraserCutBMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.EraserCutBMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_EraserCutB()))
     End Sub
 
     Public Sub EraserCutSMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.EraserCutSMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_EraserCutS()))
     End Sub
 
     Public Sub AllClear(Optional ByVal netAction As Byte = 0)
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.NotetoolbarControl.AllClear(netAction)))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_AllClear(netAction)))
     End Sub
 
     Public Sub OpenImage()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.OpenImage()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Image()))
     End Sub
     Public Sub TextMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.TextMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Text()))
     End Sub
     Public Sub EditMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.EditMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Edit()))
     End Sub
     Public Sub EditLassoMode()
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.EditLassoMode()))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_EditLasso()))
     End Sub
 
     Public Sub ShowMic(ByVal bVisible As Boolean)
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.ShowMic(bVisible)))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Select_Mic(bVisible)))
     End Sub
     Public Sub SetThick(ByVal nThick As Integer)
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.SetThick(nThick)))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.SetPenThickUnChecked(nThick, True)))
     End Sub
 
     Public Sub Setcolor(ByVal _color As Color)
-        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.Setcolor(_color)))
+        WorkPanelControl1.DrawToolBar.Dispatcher.Invoke(New Action(Sub() WorkPanelControl1.DrawToolBar.SetPenColor(_color)))
     End Sub
 
 
@@ -575,7 +575,7 @@ Partial Public Class MDIParent1forWPF
         If (WorkPanelControl1 IsNot Nothing AndAlso WorkPanelControl1.DrawToolBar IsNot Nothing) Then
             Return WorkPanelControl1.DrawToolBar.GetTextAlign
         End If
-        Return 22
+        Return System.Windows.Forms.HorizontalAlignment.Left
     End Function
 
 
@@ -781,12 +781,12 @@ Partial Public Class MDIParent1forWPF
                 sMsgText = sMsgText.Replace("[CONNECT]", BizCom.CBizCom.PSMGetString(1317))
 
                 ' Invoke blocks the calling thread until the user answers. The returned value
-                ' is then compared with DialogResult members.
+                ' is 0, 1 or -1 (see ShowObvanorMsgBox3Button).
                 nChkPen = Me.Invoke(New SendMessageBox_Delegate(AddressOf ShowObvanorMsgBox3Button), sMsgText)
 
-                ' Choosing Ignore resets the HID device, but only when the USB PID reported by
+                ' Choosing Retry (1) resets the HID device, but only when the USB PID reported by
                 ' Module1 is 5376.
-                If nChkPen = DialogResult.Ignore And Module1.GetUSBPID = 5376 Then
+                If nChkPen = 1 And Module1.GetUSBPID = 5376 Then
                     Module1.PHCResetHID()
                 End If
             End If
@@ -812,7 +812,7 @@ Partial Public Class MDIParent1forWPF
         End If
         Try
             If Me.InvokeRequired Then
-                Me.BeginInvoke(New MethodInvoker(AddressOf ConnectObvanorWithPort))
+                Me.BeginInvoke(New Action(Of Integer)(AddressOf ConnectObvanorWithPort), nPort)
             Else
                 m_PenLooking = Nothing
 
@@ -848,8 +848,8 @@ Partial Public Class MDIParent1forWPF
         ' The marker direction is stored at once. Both menu updates are only queued, so
         ' CURRENT_MARKER_DIRECT is current before either menu changes.
         CURRENT_MARKER_DIRECT = nStationPosition
-        WorkPanelControl1.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.DataBind, New Action(Sub() WorkPanelControl1.MenuToolBar.ChangeObvanorModel(nModelCode, nStationPosition)))
-        MainMenuStripControl1.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.DataBind, New Action(Sub() MainMenuStripControl1.ChangeObvanorModel(nModelCode, nStationPosition)))
+        WorkPanelControl1.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.DataBind, New Action(Sub() WorkPanelControl1.MenuToolBar.CalibrationVisibleChange(nModelCode, nStationPosition)))
+        MainMenuStripControl1.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.DataBind, New Action(Sub() MainMenuStripControl1.CalibrationVisibleChange(nModelCode, nStationPosition)))
     End Sub
 
     Public Sub DisConnectUsb()

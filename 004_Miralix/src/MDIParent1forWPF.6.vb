@@ -345,7 +345,7 @@ Partial Public Class MDIParent1forWPF
             End If
             m_GetViewer.ShowMemberGetView(memberId, Nothing, False)
         Next
-        SendLockOrUnLock(True, 161)
+        SendLockOrUnLock(True, CByte(161))
         SendAction(97, 161, 1, -1)
     End Sub
     Public Sub HideGetViewer()

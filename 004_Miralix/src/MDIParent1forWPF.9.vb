@@ -19,4 +19,40 @@ Partial Public Class MDIParent1forWPF
                 Return UserTypeAttribute.Guest
         End Select
     End Function
+
+    Public Delegate Sub StartNetwork_Delegate(ByVal sUserId As String, ByVal sGroupPwd As String, ByVal sGroupId As String, ByVal nUserType As Integer, ByVal sUserName As String, ByVal sUserImgPath As String, ByVal sUserLocalImgPath As String)
+    Public Delegate Sub OpenBroadCastFileSelect_Delegate(ByVal filePath As String)
+    Public Delegate Sub MDIFUNCTION_Delegate(ByVal nValue As Integer)
+
+    ''' <summary>
+    ''' A stroke in progress is ended (and so sent) before the canvas is locked or covered.
+    ''' </summary>
+    Public Sub StreamForceEnd()
+        If frmGr IsNot Nothing Then frmGr.MouseFlagDisable()
+    End Sub
+
+    ''' <summary>
+    ''' Closes the member window and leaves the stream as it is.
+    ''' </summary>
+    Public Sub CloseClientOnly()
+        If m_clientInfoWindow IsNot Nothing Then
+            m_clientInfoWindow.Close()
+            m_clientInfoWindow = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closes the member window; bEndStream also drops the writing grants of the session.
+    ''' </summary>
+    Public Sub CloseClientInfo(ByVal bEndStream As Boolean)
+        CloseClientOnly()
+        If bEndStream Then m_nPermission = 0
+    End Sub
+
+    ''' <summary>
+    ''' The owner's request to log a member out of the stream.
+    ''' </summary>
+    Public Sub SendBootUser(ByVal usrId As String)
+        socketClient.SendServer(160, New PNFMSG_BootUsr(usrId))
+    End Sub
 End Class

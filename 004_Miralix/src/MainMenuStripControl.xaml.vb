@@ -522,6 +522,27 @@ Partial Public Class MainMenuStripControl
         System.Diagnostics.Process.Start("http://www.notepen.example/guide/home/")
     End Sub
 
+    ''' <summary>
+    ''' Hosts a stream: the login box signs the owner in, then the broadcast book is prepared and
+    ''' the connection started.
+    ''' </summary>
+    Private Sub btnHost_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        If m_bStreamConnect Then
+            Exit Sub
+        End If
+        frmGr.CheckModifySave(True)
+        ObvanorLogin = New ObvanorLogInBox(Module_Network.UserType.OWNER, frmMDI)
+        If ObvanorLogin.ShowDialog() = True Then
+            With ObvanorLogin
+                frmMDI.SavePrepareNetWork(.GetUserID, .GetUserName, .GetGroupPwd, Module_Network.UserType.OWNER, .GetState, .GroupTitleBox.Text, .IsPaper,
+                                          .GetTargetPath, .GetUserLocalImgPath, .GetSelectedIndex, .GroupTitleBox.Text)
+                frmMDI.PrePareStartNetwork()
+                frmMDI.Start_Network(.GetUserID, .GetGroupPwd, Module_Network.m_sCode, Module_Network.UserType.OWNER, .GetUserName, .GetUserImgPath, .GetUserLocalImgPath)
+            End With
+        End If
+        ObvanorLogin = Nothing
+    End Sub
+
     Private Sub btnJoin_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnJoin.Click
         If m_bStreamConnect Then
             Exit Sub
@@ -551,7 +572,7 @@ Partial Public Class MainMenuStripControl
 
     Public Sub CalibrationVisibleChange(ByVal nObvanorModel As Integer, ByVal nStationPosition As Integer)
 
-        If nObvanorModel = Global.Miralix.MainForm.GlobalModelName.Obvanor_Flat Then
+        If nObvanorModel = CBizCom.OBVANOR_MODEL_SMARTMAKER Then
             letter.Visibility = Windows.Visibility.Collapsed
             A4.Visibility = Windows.Visibility.Collapsed
             A5.Visibility = Windows.Visibility.Collapsed
@@ -572,21 +593,21 @@ Partial Public Class MainMenuStripControl
             BFT_4X6.Visibility = Windows.Visibility.Collapsed
 
             Select Case nStationPosition
-                Case PenStation.Obvanor_2D_Vertical_Tail_Table
+                Case StationPosition.LEFT
                     FT_6X4.Visibility = Windows.Visibility.Visible
                     FT_6X5.Visibility = Windows.Visibility.Visible
                     FT_8X4.Visibility = Windows.Visibility.Visible
                     FT_8X5.Visibility = Windows.Visibility.Visible
-                Case PenStation.Obvanor_2D_Vertical_Back_Stand
+                Case StationPosition.RIGHT
                     FT_6X4.Visibility = Windows.Visibility.Visible
                     FT_6X5.Visibility = Windows.Visibility.Visible
                     FT_8X4.Visibility = Windows.Visibility.Visible
                     FT_8X5.Visibility = Windows.Visibility.Visible
-                Case PenStation.Obvanor_2D_Fine_Tek_Tail_Table
+                Case StationPosition.TOP
                     TFT_3X5.Visibility = Windows.Visibility.Visible
                     TFT_3X6.Visibility = Windows.Visibility.Visible
                     TFT_4X6.Visibility = Windows.Visibility.Visible
-                Case PenStation.Obvanor_2D_Fine_Tek_Body_Table
+                Case StationPosition.BOTTOM
                     BFT_3X5.Visibility = Windows.Visibility.Visible
                     BFT_3X6.Visibility = Windows.Visibility.Visible
                     BFT_4X6.Visibility = Windows.Visibility.Visible

@@ -1340,7 +1340,7 @@ Partial Public Class MainMenuStripControl2
             frmMDI.LoadingProcessBarStart()
             frmMDI.frmGr.SetFigUnSelect()
 
-            frmMDI.SendLockOrUnLock(True, 0)
+            frmMDI.SendLockOrUnLock(True, CByte(0))
             bRunning = False
         End If
         frmGr.AddCurScreen()
@@ -1364,7 +1364,7 @@ Partial Public Class MainMenuStripControl2
             frmMDI.LoadingProcessBarStart()
             frmMDI.frmGr.SetFigUnSelect()
 
-            frmMDI.SendLockOrUnLock(True, 0)
+            frmMDI.SendLockOrUnLock(True, CByte(0))
             m_bMarkerFirstDirection = 0
         End If
         frmGr.AddCurScreen(nIndex, True, False)
@@ -1430,7 +1430,7 @@ Partial Public Class MainMenuStripControl2
             frmMDI.frmGr.SetFigUnSelect()
             ' Lock codes differ per action: 0 add, 1 delete, 2 next, 3 previous. The matching
             ' SendAction second argument uses the same code.
-            frmMDI.SendLockOrUnLock(True, 1)
+            frmMDI.SendLockOrUnLock(True, CByte(1))
         End If
         frmGr.DeleteCurScreen()
         SetInputTitleText()
@@ -1461,7 +1461,7 @@ Partial Public Class MainMenuStripControl2
             If frmGr.GetOffSet > 0 Then
                 frmMDI.LoadingProcessBarStart()
                 frmMDI.frmGr.SetFigUnSelect()
-                frmMDI.SendLockOrUnLock(True, 3)
+                frmMDI.SendLockOrUnLock(True, CByte(3))
             End If
         End If
         frmGr.GetSavedBoardPrev()
@@ -1490,7 +1490,7 @@ Partial Public Class MainMenuStripControl2
                     frmMDI.LoadingProcessBarStart()
                     frmMDI.frmGr.SetFigUnSelect()
 
-                    frmMDI.SendLockOrUnLock(True, 2)
+                    frmMDI.SendLockOrUnLock(True, CByte(2))
                 End If
             End If
             frmGr.GetSavedBoardNext()
@@ -1579,6 +1579,74 @@ Partial Public Class MainMenuStripControl2
         Else
             txtInputTitle.Text = bookName
         End If
+    End Sub
+#End Region
+
+
+#Region "Calls of the main window"
+    ''' <summary>
+    ''' Gives the current page the paper size of workArea and fits the canvas to it.
+    ''' </summary>
+    Private Sub SetCalibration(ByVal workArea As WorkAreaType, ByVal bResizeWorkArea As Boolean)
+        If frmGr.BoardSave.Cnt = 0 Then
+            Return
+        End If
+        Dim curWorkSheet As CWorkSheet = frmGr.BoardSave.GetCurrentWorkSheet()
+        SetDefaultWorkAreaType(workArea)
+        curWorkSheet.calibrationRect = GetWorkAreaRect(workArea)
+        frmGr.SetCaliWorkAreaEachPage(curWorkSheet, bResizeWorkArea, True)
+        frmGr.m_bModified = True
+        frmMDI.RefreshPreview(frmGr.BoardSave.OffSet, False)
+    End Sub
+
+    ''' <summary>
+    ''' Pen menu: searches for a pen, or disconnects the one that is connected.
+    ''' </summary>
+    Public Sub ConnectObvanorSmartPen()
+        ConnectObvanorSmartPen(False, "-1")
+    End Sub
+
+    ''' <summary>
+    ''' With bPort the saved port sPort is tried; otherwise any pen is searched for.
+    ''' </summary>
+    Public Sub ConnectObvanorSmartPen(ByVal bPort As Boolean, ByVal sPort As String)
+        Dim nPort As Integer
+        If bPort AndAlso Integer.TryParse(sPort, nPort) Then
+            frmMDI.ConnectObvanorWithPort(nPort)
+        Else
+            frmMDI.ConnectObvanor()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the connect state of the pen on the toolbar after a connect attempt.
+    ''' </summary>
+    Public Sub CheckConnectObvanorPen(ByVal _parent As System.Windows.Forms.Form)
+        PenConnect_Change_Icon(bPenConnect)
+        If bPenConnect Then
+            ChangedObvanorPenChecked(ObvanorModelCode)
+        End If
+    End Sub
+
+    Public Sub DefaultNormalPage()
+        ScaleWorkSpace.SelectedIndex = ZoomRate100Idx
+    End Sub
+
+    Public Sub SetStatus()
+        SetPageInfo(frmGr.GetPageInfo)
+        SetInputTitleText()
+    End Sub
+
+    ''' <summary>
+    ''' Fits the page again after the drawing area changed size.
+    ''' </summary>
+    Public Sub RefreshZoom()
+        Select Case scaleState
+            Case ZoomState.FITPAGE
+                Select_FitPage()
+            Case ZoomState.FITWIDTH
+                Select_FitWidth()
+        End Select
     End Sub
 #End Region
 

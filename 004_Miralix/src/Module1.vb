@@ -1190,7 +1190,7 @@ Module Module1
             Case _mMode.EDITFIG_LASSO
                 Return "EDITFIG_LASSO"
 
-            Case _mMode.ACTION_
+            Case _mMode.ACTION
                 Return "ACTION"
             Case _mMode.BACKGROUND
                 Return "BACKGROUND"
@@ -2179,6 +2179,13 @@ Module Module1
         TEXT_HTML = 200
     End Enum
     '////////////////////////////////////////////////////////////////////////////////////////
+
+    ''' <summary>
+    ''' Figure-making commands of SetFigureList; a pasted image is an image figure (mode 18).
+    ''' </summary>
+    Public Enum eNoteCmd
+        CMD_PASTE_IMAGE = mMode.IMAGE_MODE
+    End Enum
 
     Public Enum MsgBoxState
         MSG_NEW = 1

@@ -533,4 +533,57 @@ Module Module_Network
     End Sub
 #End Region
 
+#Region "Scrapbook text"
+    ''' <summary>
+    ''' Text of a scrapbook figure (HTML) as plain text; the alignment (HorizontalAlignment),
+    ''' colour, font face and size (points; left as given when the HTML has none) come from its
+    ''' first text-align, color, font-family/face and font-size.
+    ''' </summary>
+    Public Function ParseScrapbookHtml(ByVal html As String, ByRef align As Integer, ByRef fontColor As System.Drawing.Color,
+                                       ByRef fontName As String, ByRef fontSize As Single) As String
+        If String.IsNullOrEmpty(html) Then Return ""
+        Dim opt = RegularExpressions.RegexOptions.IgnoreCase
+        Dim m = RegularExpressions.Regex.Match(html, "(?:text-align\s*:\s*|align\s*=\s*[""']?)(left|center|right)", opt)
+        If m.Success Then
+            Select Case m.Groups(1).Value.ToLower
+                Case "left" : align = HorizontalAlignment.Left
+                Case "center" : align = HorizontalAlignment.Center
+                Case "right" : align = HorizontalAlignment.Right
+            End Select
+        End If
+        m = RegularExpressions.Regex.Match(html, "(?:[^-]color\s*:\s*|color\s*=\s*[""']?)(#[0-9a-f]{6}|[a-z]+)", opt)
+        If m.Success Then
+            Try
+                fontColor = System.Drawing.ColorTranslator.FromHtml(m.Groups(1).Value)
+            Catch ex As Exception
+            End Try
+        End If
+        m = RegularExpressions.Regex.Match(html, "(?:font-family\s*:\s*|face\s*=\s*)[""']?([^;""'>,]+)", opt)
+        If m.Success Then fontName = m.Groups(1).Value.Trim
+        m = RegularExpressions.Regex.Match(html, "font-size\s*:\s*([0-9.]+)\s*(pt|px)?", opt)
+        If m.Success Then
+            fontSize = Single.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
+            If m.Groups(2).Value.ToLower = "px" Then fontSize = fontSize * 72 / 96
+        End If
+        Dim text As String = RegularExpressions.Regex.Replace(html, "<br\s*/?>|</p>|</div>", vbCrLf, opt)
+        text = RegularExpressions.Regex.Replace(text, "<[^>]*>", "")
+        Return WebUtility.HtmlDecode(text).Trim(ControlChars.Cr, ControlChars.Lf)
+    End Function
+#End Region
+
+#Region "User photo"
+    ''' <summary>
+    ''' File name (under SAVEIMAGEPATH) of the photo chosen at the last login, "" when none.
+    ''' </summary>
+    Public Function GetUsedImgPath() As String
+        Dim regWord As Microsoft.Win32.RegistryKey = Nothing
+        If Not GetRegistryKey(regWord, True) Then Return ""
+        Try
+            Return CStr(regWord.GetValue("UserImagePath", ""))
+        Finally
+            regWord.Close()
+        End Try
+    End Function
+#End Region
+
 End Module

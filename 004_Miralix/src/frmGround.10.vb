@@ -67,7 +67,7 @@ Partial Public Class frmGround
             SetFigUnSelect()
             EditOriginalFiguresRect = Nothing
             EditOriginalFiguresAngel = 0
-            frmMDI.SendLockOrUnLock(True, 0)
+            frmMDI.SendLockOrUnLock(True, CByte(0))
         End If
 
         Dim coc As New COfficeMan(fileName)
@@ -619,7 +619,7 @@ Partial Public Class frmGround
             SqliteHelper.DeleteDIImportFileTableWithWorkSheet(BoardSave.GetWorkSheetID(BoardSave.OffSet))
         End If
 
-        DeleteCache()
+        BoardSave.DeleteCache()
         BoardSave.Delete()
         ' While importing, the board is not re-rendered and the note is not marked modified.
         If Not bImporting Then

@@ -477,14 +477,13 @@ Partial Public Class frmGround
             Exit Sub
         End If
 
-        ' val is a relative step, and 0 resets to rate 1.0. The index is raised before the limit
-        ' check, so a step past 4 returns without zooming.
+        ' val is a relative step, and 0 resets to rate 1.0. A step past the ends of the
+        ' scaleWidth table (index -3 to 4) returns without zooming.
+        If m_nZoomInx + val > 4 Or m_nZoomInx + val < -3 Then
+            Exit Sub
+        End If
         If Not val = 0 Then
             m_nZoomInx += val
-        End If
-
-        If m_nZoomInx > 4 Then
-            Exit Sub
         End If
 
         If val = 0 Or m_nZoomInx = 0 Then

@@ -349,17 +349,17 @@ Partial Public Class frmGround
             Dim idx As Integer = BoardSave.bookId
             Dim bkname As String = BoardSave.bookName
             Dim pgname As Integer = BoardSave.OffSet
-            InsertBookOpen(idx, bkname, pgname)
+            SqliteHelper.InsertBookOpen(idx, bkname, pgname)
         End If
 
         ' The database save runs whether or not anything was modified.
-        SaveDB()
+        SqliteHelper.SaveDB()
         Return True
     End Function
 
     Public Function SaveNewFile(Optional bMustInout As Boolean = False) As Boolean
         Dim oDialog As New dropboxFileName(1113, frmMDI)
-        Dim szSaveName As String = BizCom.CBizCom.PSMGetString(1273) & " " & (GetBookCount() + 1).ToString
+        Dim szSaveName As String = BizCom.CBizCom.PSMGetString(1273) & " " & (SqliteHelper.GetBookCount() + 1).ToString
         oDialog.m_szDefaultName = szSaveName
         ' If the dialog is cancelled, the default name is still used.
         If oDialog.ShowDialog = Windows.Forms.DialogResult.OK Then

@@ -411,8 +411,8 @@ Partial Public Class frmGround
 
 
     Public Sub ChangeAllowDrop(ByVal bEnabled As Boolean)
-        picMain.AllowDrop = True
-        picEditLayer.AllowDrop = True
+        picMain.AllowDrop = bEnabled
+        picEditLayer.AllowDrop = bEnabled
     End Sub
 
     Private Sub SetSendEditMoveFigures()

@@ -249,7 +249,7 @@ Partial Public Class frmGround
             Try
                 Using writeStream As New FileStream(sPath, FileMode.Create, FileAccess.Write)
                     ' Backslashes are turned into slashes so the URL can be parsed as a Uri.
-                    WriteStream(gWebClient.OpenRead(New Uri(sUrl.Replace("\", "/"))), writeStream)
+                    Me.WriteStream(gWebClient.OpenRead(New Uri(sUrl.Replace("\", "/"))), writeStream)
                 End Using
             Catch ex As Exception
                 Return
@@ -329,7 +329,7 @@ Partial Public Class frmGround
             Else
                 ' UserState carries the destination file path.
                 Using writeStream As New FileStream(CStr(e.UserState), FileMode.Create, FileAccess.Write)
-                    WriteStream(e.Result, writeStream)
+                    Me.WriteStream(e.Result, writeStream)
                 End Using
             End If
             resetDone.Set()

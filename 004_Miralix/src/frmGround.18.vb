@@ -197,7 +197,7 @@ Partial Public Class frmGround
         Return nRet
     End Function
 
-    Private Sub frmGround_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmGround_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Keeps the exit button 5 px from the top and right edges. Width includes the border.
         Me.btnExitFullScreen.Top = 5
         Me.btnExitFullScreen.Left = Me.Width - Me.btnExitFullScreen.Width - 5

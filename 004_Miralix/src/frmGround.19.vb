@@ -84,7 +84,7 @@ Partial Public Class frmGround
                 m_ErsrCutArr = New ArrayList()
                 m_ErsrCutArr.Add(e)
                 If eraseCutArray Is Nothing Then eraseCutArray = New List(Of EraseCutItem)
-                m_FigAllRect = GetFigAllRect()
+                GetFigAllRect(FigureL, m_FigAllRect)
                 If m_nSubMode >= 93 And m_nSubMode <= 95 Then
                     SetEraserThick(m_nSubMode, False)
                 End If
@@ -124,6 +124,10 @@ Partial Public Class frmGround
 
     Public Function IsStroke(ByVal nMode As Integer) As Boolean
         Return nMode = 90 Or nMode = 91 Or nMode = 92
+    End Function
+
+    Public Function GetRegularRectFromPoint(ByVal pt1 As PointF, ByVal pt2 As PointF) As RectangleF
+        Return RectangleF.FromLTRB(Math.Min(pt1.X, pt2.X), Math.Min(pt1.Y, pt2.Y), Math.Max(pt1.X, pt2.X), Math.Max(pt1.Y, pt2.Y))
     End Function
 
     Public Function IsExistGroup() As Boolean
@@ -180,6 +184,13 @@ Partial Public Class frmGround
     ''' frames on the edit layer.
     ''' </summary>
     Public Sub ReDrawBitmap(ByVal bInvalidate As Boolean, ByVal bSelect As Boolean)
+        ReDrawBitmap(bInvalidate, bSelect, True)
+    End Sub
+
+    ''' <summary>
+    ''' bRecv False leaves out the figures received from the live session.
+    ''' </summary>
+    Public Sub ReDrawBitmap(ByVal bInvalidate As Boolean, ByVal bSelect As Boolean, ByVal bRecv As Boolean)
         If m_Bmp Is Nothing Then Exit Sub
         redrawMutex.WaitOne()
         Try
@@ -187,7 +198,7 @@ Partial Public Class frmGround
             For Each fig As CFigure In FigureL
                 fig.DrawFigure(m_GrBmp, False, Me, picMain)
             Next
-            If m_RecvFigList IsNot Nothing Then
+            If bRecv AndAlso m_RecvFigList IsNot Nothing Then
                 For Each lst In m_RecvFigList.Values
                     For Each fig As CFigure In lst
                         fig.DrawFigure(m_GrBmp, False, Me, picMain)
@@ -319,7 +330,7 @@ Partial Public Class frmGround
             m_bModified = True
             ws.Modified = True
         End If
-        frmMDI.MainMenuStripControl1.SetUndoRedoMenu()
+        frmMDI.MainMenuStripControl1.Set_UndoAndRedo()
     End Sub
 
     Public Sub SetUndo()
@@ -341,7 +352,7 @@ Partial Public Class frmGround
         ws.Offset = target
         DoTimeTravel(BoardSave, False, False)
         m_bModified = True
-        frmMDI.MainMenuStripControl1.SetUndoRedoMenu()
+        frmMDI.MainMenuStripControl1.Set_UndoAndRedo()
     End Sub
 
     ''' <summary>
@@ -445,7 +456,7 @@ Partial Public Class frmGround
     ''' </summary>
     Public Sub SetNullCursor(ByVal bNull As Boolean)
         If bNull AndAlso bPenConnect Then
-            picMain.Cursor = New Cursor(New Bitmap(1, 1).GetHicon())
+            picMain.Cursor = New System.Windows.Forms.Cursor(New Bitmap(1, 1).GetHicon())
         ElseIf m_DrawPen IsNot Nothing Then
             SetCursorFromPen(m_DrawPen.Width, m_DrawPen.Color)
         End If
@@ -505,9 +516,9 @@ Partial Public Class frmGround
     Public Sub SetEraserThick(ByVal nSub As Integer, ByVal bCursor As Boolean)
         Dim szTarget As Size = If(BoardSave Is Nothing OrElse BoardSave.m_WorkAreaOrg = Size.Empty, picMain.ClientSize, BoardSave.m_WorkAreaOrg)
         Select Case nSub
-            Case 95, 44 : m_nEraserCursorWidth = CInt(GetRealThick(3, szTarget) * 2)
-            Case 94, 43 : m_nEraserCursorWidth = CInt(GetRealThick(5, szTarget) * 3)
-            Case 93, 42 : m_nEraserCursorWidth = CInt(GetRealThick(7, szTarget) * 4)
+            Case 95, 44 : m_nEraserCursorWidth = CInt(CBizCom.GetRealThick(3, szTarget) * 2)
+            Case 94, 43 : m_nEraserCursorWidth = CInt(CBizCom.GetRealThick(5, szTarget) * 3)
+            Case 93, 42 : m_nEraserCursorWidth = CInt(CBizCom.GetRealThick(7, szTarget) * 4)
             Case Else : m_nEraserCursorWidth = 2
         End Select
         m_nEraserCursorWidth = Math.Max(2, m_nEraserCursorWidth)
@@ -648,7 +659,7 @@ Partial Public Class frmGround
                 Next
             End If
             If bHit Then
-                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendDeleteFigure(fig)
+                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
                 FigureL.RemoveAt(i)
                 m_bFreeEraseOK = True
             End If
@@ -885,7 +896,7 @@ Partial Public Class frmGround
     Public Sub DoDeleteEvent()
         If m_SelFig.Count = 0 Then Exit Sub
         For Each fig As CFigure In m_SelFig
-            If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendDeleteFigure(fig)
+            If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
             FigureL.Remove(fig)
         Next
         SetFigUnSelect()
@@ -1224,7 +1235,7 @@ Partial Public Class frmGround
                     PushBoardSave(nIdx, False, False)
                     FigureL.Clear()
                     myInk.Ink.DeleteStrokes(myInk.Ink.Strokes)
-                    BoardSave.GetCurrentWorkSheet().m_nPageOrient = nOrientation
+                    BoardSave.m_nPageOrient = nOrientation
                     SetBKImage(f, False, 3)
             End Select
         Next
@@ -1243,6 +1254,29 @@ Partial Public Class frmGround
         Dim rc As Rectangle = frmMDI.Bounds
         frm.Location = New Point(rc.Left + (rc.Width - frm.Width) \ 2, rc.Top + (rc.Height - frm.Height) \ 2)
     End Sub
+
+    ''' <summary>
+    ''' Shows where the receiver must sit when the page's work area does not fit the device.
+    ''' Returns True when the popup was shown.
+    ''' </summary>
+    Public Function ShowDevicePositionPopUp() As Boolean
+        If Not IsNotSupportDevicePosition() Then Return False
+        frmMDI.ShowDevicePosition(Rectangle.Round(BoardSave.GetCurrentWorkSheet().calibrationRect), SmartMakerStationPosition)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The most recently saved notebook under the default folder, or an empty string.
+    ''' </summary>
+    Public Function GetLastBookPath() As String
+        If Not Directory.Exists(CBizCom.DEFAULT_PATH) Then Return String.Empty
+        Dim last As FileInfo = Nothing
+        For Each f As String In Directory.GetFiles(CBizCom.DEFAULT_PATH, "*.lol2", SearchOption.AllDirectories)
+            Dim fi As New FileInfo(f)
+            If last Is Nothing OrElse fi.LastWriteTime > last.LastWriteTime Then last = fi
+        Next
+        Return If(last Is Nothing, String.Empty, last.FullName)
+    End Function
 
     Public Sub ShowVKeyboard()
         Try

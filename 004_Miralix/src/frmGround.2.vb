@@ -19,6 +19,7 @@ Partial Public Class frmGround
         ' Only one reader thread is started, and later calls do nothing while it exists.
         If (m_ReadQThread Is Nothing) Then
             m_ReadQThreadStop = False
+            CallDelegateReadQ = AddressOf ReadQMessage
             m_ReadQThread = New Thread(AddressOf ThreadReadQRun)
             m_ReadQThread.Priority = ThreadPriority.Highest
             m_ReadQThread.Start()
@@ -55,7 +56,7 @@ Partial Public Class frmGround
                             m_pRec = m_ReadQRec.rec
                             ' Invoke waits for the UI thread to finish the handler, so the entry
                             ' is removed from the queue only after it has been handled.
-                            Invoke(New DelegateReadQ(AddressOf CallDelegateReadQ), m_ReadQRec.msg)
+                            Invoke(CallDelegateReadQ, m_ReadQRec.msg)
                             RemoveQ()
                         End If
                     Catch ex As Exception
@@ -69,11 +70,11 @@ Partial Public Class frmGround
         End Try
     End Function
     Public Function ThreadReadQStop()
-        If (m_OnenotePushThread Is Nothing = False) Then
-            m_OnenoteThreadStop = True
-            m_OnenotePushThread.Abort()
+        If (m_ReadQThread Is Nothing = False) Then
+            m_ReadQThreadStop = True
+            m_ReadQThread.Join(1000)
             ConsoleWriteLine("ThreadReadQStop ===================================")
-            m_OnenotePushThread = Nothing
+            m_ReadQThread = Nothing
         End If
         Return 0
     End Function

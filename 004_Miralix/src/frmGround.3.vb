@@ -361,7 +361,7 @@ Partial Public Class frmGround
             End If
         End If
     End Sub
-    Private Sub frmGround_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frmGround_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         '강의모드 들어가는 경우.. Stream Connect Ready.. ... 등 강의 시작했을 때..
         '강의     "            Start Set....   
         If m_bStartNetworking Then
@@ -446,7 +446,7 @@ Partial Public Class frmGround
     End Sub
 
 
-    Private Sub frmGround_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frmGround_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = Keys.ShiftKey Then  'ShiftKey는 왼쪽과 오른쪽 쉬프트키가 눌렸을 때 동작 해당 동작을 막기 위해서 shift bool변수로 체크
             m_bShiftPress = False
         End If
@@ -476,13 +476,13 @@ Partial Public Class frmGround
 
     End Sub
 
-    Private Sub frmGround_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub frmGround_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseClick
         If Not RTB Is Nothing Then
             RTB_LostFocus(True)
         End If
     End Sub
 
-    Private Sub frmGround_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmGround_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' picMain stays hidden until SetInitVisible shows it.
         Me.picMain.Visible = False
@@ -556,8 +556,8 @@ Partial Public Class frmGround
         ' 4 = 576.
         nMainHeight = (nMainWidth * WORKAREA_RECT_DEFAULT.Height) / WORKAREA_RECT_DEFAULT.Width
 
-        picMain.Height = nMainWidth
-        picMain.Width = nMainHeight
+        picMain.Width = nMainWidth
+        picMain.Height = nMainHeight
 
         Call CreateBmp(True)
 

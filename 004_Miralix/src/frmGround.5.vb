@@ -150,7 +150,7 @@ Partial Public Class frmGround
                 ' User type 0 wraps the clear action in a lock and unlock and sends it with 7;
                 ' other users send it with 4.
                 If frmMDI.GetUserType = 0 Then
-                    frmMDI.SendLockOrUnLock(True, 7)
+                    frmMDI.SendLockOrUnLock(True, CByte(7))
                     frmMDI.SendAction(97, 7, 1UI, -1)
                     frmMDI.SendLockOrUnLock(False)
                 Else

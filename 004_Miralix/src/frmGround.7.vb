@@ -394,7 +394,7 @@ Partial Public Class frmGround
                 ' finished figure.
                 m_ShapeFig.Dispose()
                 m_ShapeFig = Nothing
-                Dim ret As ArrayList = SetFigureList()
+                Dim ret As CFigure = SetFigureList()
 
                 ' Nothing is sent or snapshotted when SetFigureList returns Nothing. Otherwise the
                 ' newest figure is sent to the session.

@@ -147,6 +147,7 @@ Partial Class frmGround
         '
         'ConvertToNext
         '
+        Me.ConvertToNext.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ConvertToText, Me.ConvertToTitle, Me.ConvertToTag, Me.ConvertToEmail})
         Me.ConvertToNext.Name = "ConvertToNext"
         Me.ConvertToNext.Size = New System.Drawing.Size(185, 26)
         Me.ConvertToNext.Text = "Convert To"

@@ -701,7 +701,7 @@ Partial Public Class frmOption
 #Region "ObvanorBook Property"
     Private Function GetServerListItems() As List(Of ComboBoxItems)
         Dim items As New List(Of ComboBoxItems)
-        items.Add(New ComboBoxItems("Obvanor Global", "203.0.113.10"))
+        items.Add(New ComboBoxItems("Obvanor Global", Module_Network.GlobalServerIP))
         items.Add(New ComboBoxItems(CBizCom.PSMGetString(1561), "Manual"))
         Return items
     End Function

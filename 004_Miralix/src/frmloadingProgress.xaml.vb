@@ -70,6 +70,20 @@ Partial Public Class frmloadingProgress
         Me.procState.Visibility = Windows.Visibility.Collapsed
     End Sub
 
+    ''' <summary>
+    ''' Starts a progress run: the title and the range of the bar.
+    ''' </summary>
+    Public Sub init(ByVal szStr As String, ByVal maxVal As Double, ByVal minVal As Double)
+        UpdateStatusTitle1(szStr)
+        ProcessMaximumValue(maxVal)
+        ProcessMinimumValue(minVal)
+    End Sub
+
+    Public Sub draw(ByVal szStr As String, ByVal val As Double)
+        UpdateStatusTitle1(szStr)
+        AddValue(val)
+    End Sub
+
     Public Sub OnClose()
         Me.Close()
     End Sub
