@@ -199,6 +199,28 @@ Module pnfSvrCommon
         CT_WEBSOCKET_NOTE = IMG_CLIENT_BUSY
     End Enum
 
+    ''' <summary>
+    ''' ClientState values that the canvas tells apart: the owner free to send, and a client
+    ''' receiving its own objects back.
+    ''' </summary>
+    Public Enum State
+        STREAMING_PEN = IMG_CLIENT_AUTH
+        CREATE_FREE = IMG_CLIENT_BUSY_AUTH
+    End Enum
+
+    Public Enum CState
+        SteamNetwork = State.STREAMING_PEN
+    End Enum
+
+    ''' <summary>
+    ''' Socket user type of a joiner (GetUserType) as the menus test it.
+    ''' </summary>
+    Public Class CConfirm
+        Public Enum TypeUser As Byte
+            User = PNFClientType.PNF_TYPE_GUEST
+        End Enum
+    End Class
+
     Public Enum CLIENT_STATUS
         SOCKET_USER = IMG_CLIENT_BUSY
     End Enum
