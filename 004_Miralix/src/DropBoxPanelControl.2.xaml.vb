@@ -242,7 +242,7 @@ Partial Public Class DropBoxPanelControl
                         ' book folder is searched with "." as the query. A page name such as
                         ' "/B1.lol2/W7.lol" gives "\B1.lol2", which becomes the folder "/B1.lol2"
                         ' with "W7.lol" as the query.
-                        If Path.GetDirectoryName(_name).Equals("\") Then
+                        If Path.GetDirectoryName(_name).Replace("/", "\").Equals("\") Then
                             _strDir = _name
                             _strFile = "."
                         Else

@@ -270,17 +270,12 @@ Partial Public Class DropBoxPanelControl
         ' Continuations from the parallel deletes can run at the same time, and they share the
         ' counter and the file table. The lock makes each one run alone.
         SyncLock deleteSync
-            If _task.Status = TaskStatus.Faulted Then
-                _task.Wait()
-                bResetDelete.Set()
-                Return
-            End If
             Try
                 _task.Wait()
                 ' Dropbox paths use "/", which GetDirectoryName turns into "\". "/Book1.lol2"
                 ' gives "\", a top-level book, so rows go by book id "Book1". "/Book1/p2.x" gives
                 ' "\Book1", so rows go by worksheet id "p2".
-                If System.IO.Path.GetDirectoryName(_task.Result.Path).Equals("\") Then
+                If System.IO.Path.GetDirectoryName(_task.Result.Path).Replace("/", "\").Equals("\") Then
                     SqliteHelper.DeleteFileTableByBookID(System.IO.Path.GetFileNameWithoutExtension(_task.Result.Path))
                 Else
                     SqliteHelper.DeleteFileTableByWorksheetID(System.IO.Path.GetFileNameWithoutExtension(_task.Result.Path))

@@ -9,6 +9,7 @@ Imports BizCom
 Imports System.Threading.Tasks
 Imports Spring.Social.Dropbox
 Imports Spring.Social.Dropbox.Api
+Imports Miralix.SqliteHelper
 
 
 Partial Public Class DropBoxPanelControl
@@ -272,13 +273,10 @@ Partial Public Class DropBoxPanelControl
         Next
 
         ' Every locally modified sheet of the book is also queued, unless it is already queued for
-        ' upload or download. bookId comes from the last sheet that matched and is empty if none
-        ' matched.
+        ' upload or download, or is in conflict. bookId comes from the last sheet that matched and
+        ' is empty if none matched.
         For Each obj As String In SelectFileTableToWorkSheetModifyTrue(bookId).ToArray
-            If Not uploadList.Contains(obj) And Not downloadList.Contains(obj) Then
-                For Each item As Entry In conflictList
-                    If item.Path = obj Then Exit For
-                Next
+            If Not uploadList.Contains(obj) And Not downloadList.Contains(obj) And Not conflictList.Exists(Function(item) item.Path = obj) Then
                 Console.WriteLine("ModifyBookSplit  uploadList.Add({0}) ", obj)
                 uploadList.Add(obj)
             End If

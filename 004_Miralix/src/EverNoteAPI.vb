@@ -206,10 +206,10 @@ Public Class EverNoteAPI
 
 			' Iterates a copy, so changes to EverSyncList during the upload do not break the loop.
 			For Each Note As String In EverSyncList.ToArray()
-				Console.WriteLine("SendNote bEvernoteStop={0}", bEvernoteStop)
+				Console.WriteLine("SendNote bEvernoteStop={0}", EvernoteNewApi.bEvernoteStop)
 				' A stop request is checked only between books, so the current book finishes
 				' uploading.
-				If (bEvernoteStop = 2) Then
+				If (EvernoteNewApi.bEvernoteStop = 2) Then
 					Exit For
 				End If
 
@@ -265,11 +265,11 @@ Public Class EverNoteAPI
 				frmGr.UpdateBookCount()
 			Next
 			Thread.Sleep(300)
-			bEvernoteStop = 1
+			EvernoteNewApi.bEvernoteStop = 1
 			frmGr.EvernoteLoadingProcessBarEnd(False)
 		Catch ex As Evernote.EDAM.Error.EDAMSystemException
 			If ex.ErrorCode = Evernote.EDAM.Error.EDAMErrorCode.RATE_LIMIT_REACHED Then
-				bEvernoteStop = 1
+				EvernoteNewApi.bEvernoteStop = 1
 				frmGr.EvernoteLoadingProcessBarEnd(False)
 				Dim szMsg As String = CBizCom.PSMGetString(1217).Replace("xxx", ex.RateLimitDuration.ToString)
 				szMsg = CBizCom.PSMGetString(1217).Replace("XXX", ex.RateLimitDuration.ToString)

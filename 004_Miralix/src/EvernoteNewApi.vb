@@ -1,7 +1,7 @@
 Imports EvernoteSDK
 Imports Twitterizer
 Public Class EvernoteNewApi
-	Public bEvernoteStop As Integer = -1
+	Public Shared bEvernoteStop As Integer = -1
 
 	Public Shared ReadOnly Property g_EverNoteUsrName() As String
 		Get

@@ -603,6 +603,10 @@ Partial Public Class FilePathTreeViewControl
         Next
     End Sub
 
+    Public Sub VisibleCloudList(ByVal bVisible As Boolean)
+        Me.Visibility = If(bVisible, System.Windows.Visibility.Visible, System.Windows.Visibility.Collapsed)
+    End Sub
+
     Public Function getItemCount() As Integer
         Return FilePathTreeView.Items.Count
     End Function
@@ -688,8 +692,8 @@ Partial Public Class FilePathTreeViewControl
                     defaultCoverIdx = "1"
                 End If
 
-                Dim newSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
-                Dim newUnSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
+                Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
+                Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
                 CurrentTreeviewitem.Folder = "1"
                 CurrentTreeviewitem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
                 CurrentTreeviewitem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
@@ -712,8 +716,8 @@ Partial Public Class FilePathTreeViewControl
                         defaultCoverIdx = "1"
                     End If
 
-                    Dim newSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
-                    Dim newUnSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
+                    Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
+                    Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
                     CurrentTreeviewitem.Folder = "1"
                     CurrentTreeviewitem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
                     CurrentTreeviewitem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
@@ -759,8 +763,8 @@ Partial Public Class FilePathTreeViewControl
         ' contains that word is also shown as a conflict item.
         If fullname.Contains("Conflict") Then
             _fileTreeViewItem.Folder = "Conflict"
-            _fileTreeViewItem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,/Resources/Folder/nb_30.png"))
-            _fileTreeViewItem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,/Resources/Folder/nb_30.png"))
+            _fileTreeViewItem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/Resources/Folder/nb_30.png"))
+            _fileTreeViewItem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/Resources/Folder/nb_30.png"))
         Else
             Dim strColorNo As String = String.Empty
             If (dt.Rows.Count > 0) Then
@@ -783,8 +787,8 @@ Partial Public Class FilePathTreeViewControl
             If (Int32.Parse(strColorNo) > 12 Or Int32.Parse(strColorNo) < 1) Then
                 strColorNo = "1"
             End If
-            Dim newUnSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", strColorNo) + ".png"
-            Dim newSelectedCoverImagePath As String = "pack://application:,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", strColorNo) + ".png"
+            Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", strColorNo) + ".png"
+            Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", strColorNo) + ".png"
             _fileTreeViewItem.Folder = "1"
             _fileTreeViewItem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
             _fileTreeViewItem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
@@ -851,8 +855,8 @@ Partial Public Class FilePathTreeViewControl
         Dim newSelectedCoverImagePath As String
         Dim newUnSelectedCoverImagePath As String
 
-        newSelectedCoverImagePath = "pack://application:,,/Resources/CollectionView/imports_01.png"
-        newUnSelectedCoverImagePath = "pack://application:,,/Resources/CollectionView/imports_02.png"
+        newSelectedCoverImagePath = "pack://application:,,,/Resources/CollectionView/imports_01.png"
+        newUnSelectedCoverImagePath = "pack://application:,,,/Resources/CollectionView/imports_02.png"
 
         Dim _fileTreeViewItem As DirectoryTreeViewItem = New DirectoryTreeViewItem(New DirectoryInfo(String.Format("{0}\{1}", CBizCom.DEFAULT_PATH, "Imports")), True)
         _fileTreeViewItem.Folder = "DI"
@@ -962,8 +966,8 @@ Partial Public Class FilePathTreeViewControl
     End Function
 
     Public Sub AddFileViewItem_Broadcast(ByVal sNotePath As String, ByVal bSelect As Boolean)
-        Dim newSelectedCoverImagePath As String = "pack://application:,,/Resources/Streamming/broadcasts_01.png"
-        Dim newUnSelectedCoverImagePath As String = "pack://application:,,/Resources/Streamming/broadcasts_01.png"
+        Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Streamming/broadcasts_01.png"
+        Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Streamming/broadcasts_01.png"
         Dim _fileTreeViewItem As DirectoryTreeViewItem = New DirectoryTreeViewItem(New DirectoryInfo(String.Format("{0}\{1}", CBizCom.DEFAULT_PATH, "BroadCasts")), True)
         _fileTreeViewItem.Folder = "BroadCasts"
         _fileTreeViewItem.IsImportFile = True

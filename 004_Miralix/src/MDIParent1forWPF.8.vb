@@ -223,6 +223,22 @@ Partial Public Class MDIParent1forWPF
     End Sub
 #End Region
 
+#Region "Streaming"
+    ''' <summary>
+    ''' The login box signs the user in as owner or participant; on success the stream book is
+    ''' prepared and the connection started.
+    ''' </summary>
+    Public Sub StartStreamingLogin(ByVal nUserType As Integer)
+        Dim login As New ObvanorLogInBox(nUserType, Me)
+        If login.ShowDialog() = True Then
+            SavePrepareNetWork(login.GetUserID, login.GetUserName, login.GetGroupPwd, nUserType, login.GetState, login.GetNotePath, login.IsPaper,
+                               login.GetTargetPath, login.GetUserLocalImgPath, login.GetSelectedIndex, login.GetNotePath)
+            PrePareStartNetwork()
+            Start_Network(login.GetUserID, login.GetGroupPwd, m_sCode, nUserType, login.GetUserName, login.GetUserImgPath, login.GetUserLocalImgPath)
+        End If
+    End Sub
+#End Region
+
 #Region "Device Pen"
     ''' <summary>
     ''' Search thread: connects to the given port, or to the port that a search finds. The connect

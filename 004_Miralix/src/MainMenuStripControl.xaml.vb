@@ -522,25 +522,12 @@ Partial Public Class MainMenuStripControl
         System.Diagnostics.Process.Start("http://www.notepen.example/guide/home/")
     End Sub
 
-    ''' <summary>
-    ''' Hosts a stream: the login box signs the owner in, then the broadcast book is prepared and
-    ''' the connection started.
-    ''' </summary>
     Private Sub btnHost_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         If m_bStreamConnect Then
             Exit Sub
         End If
         frmGr.CheckModifySave(True)
-        ObvanorLogin = New ObvanorLogInBox(Module_Network.UserType.OWNER, frmMDI)
-        If ObvanorLogin.ShowDialog() = True Then
-            With ObvanorLogin
-                frmMDI.SavePrepareNetWork(.GetUserID, .GetUserName, .GetGroupPwd, Module_Network.UserType.OWNER, .GetState, .GroupTitleBox.Text, .IsPaper,
-                                          .GetTargetPath, .GetUserLocalImgPath, .GetSelectedIndex, .GroupTitleBox.Text)
-                frmMDI.PrePareStartNetwork()
-                frmMDI.Start_Network(.GetUserID, .GetGroupPwd, Module_Network.m_sCode, Module_Network.UserType.OWNER, .GetUserName, .GetUserImgPath, .GetUserLocalImgPath)
-            End With
-        End If
-        ObvanorLogin = Nothing
+        frmMDI.StartStreamingLogin(Module_Network.UserType.OWNER)
     End Sub
 
     Private Sub btnJoin_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnJoin.Click
@@ -548,7 +535,7 @@ Partial Public Class MainMenuStripControl
             Exit Sub
         End If
         frmGr.CheckModifySave(True)
-        JoinInviteStreaming()
+        frmMDI.JoinInviteStreaming()
     End Sub
 
     Private Sub btnSearch_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnSearch.Click
@@ -739,7 +726,7 @@ Partial Public Class MainMenuStripControl
 
         Dim strUrlData As String = String.Empty
         Try
-            Dim url As String = "http://www.pen-vendor.example/notes/win/version.html"
+            Dim url As String = GetNetworkSetting("UpdateVersionUrl", "http://www.pen-vendor.example/notes/win/version.html")
             Dim req As System.Net.HttpWebRequest = System.Net.WebRequest.Create(url)
             req.Timeout = 3000
             SetProxy(req)

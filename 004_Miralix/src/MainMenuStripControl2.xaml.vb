@@ -483,9 +483,9 @@ Partial Public Class MainMenuStripControl2
         ConnectLoadingImage.Visibility = Windows.Visibility.Hidden
         ' On disconnect the draw-mode toggle is hidden. Connecting does not show it again.
         If bConnect = True Then
-            ConnectObvanorImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,/Resources/WorkMenu/pen_connect.png"))
+            ConnectObvanorImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,,/Resources/WorkMenu/pen_connect.png"))
         Else
-            ConnectObvanorImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,/Resources/WorkMenu/obvanor_device.png"))
+            ConnectObvanorImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,,/Resources/WorkMenu/obvanor_device.png"))
             BtnPenDrawMode.Visibility = Windows.Visibility.Collapsed
         End If
     End Sub
@@ -1626,6 +1626,16 @@ Partial Public Class MainMenuStripControl2
         If bPenConnect Then
             ChangedObvanorPenChecked(ObvanorModelCode)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Join button and invitation: signs in to the stream as a participant.
+    ''' </summary>
+    Public Sub SelectLockInvite()
+        If m_bStreamConnect Then
+            Return
+        End If
+        frmMDI.StartStreamingLogin(Module_Network.UserType.JOINER)
     End Sub
 
     Public Sub DefaultNormalPage()

@@ -337,7 +337,7 @@ Public Class ThumnailsListControl
             soundImg.Width = 10
             soundImg.Height = 20
             soundImg.Margin = New Thickness(8)
-            soundImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,/Resources/ToolMenu/mic.png"))
+            soundImg.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,,/Resources/ToolMenu/mic.png"))
             soundImg.HorizontalAlignment = HorizontalAlignment.Left
             soundImg.VerticalAlignment = VerticalAlignment.Bottom
             HeaderGrid.Children.Add(soundImg)
@@ -1332,7 +1332,7 @@ Public Class ThumnailsListControl
         ConsoleWriteLine("LLL00003")
         Dim anImage As New Image()
         anImage.Name = "LoadingImg"
-        anImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,/Resources/ThumbnailView/loading.png"))
+        anImage.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri("pack://application:,,,/Resources/ThumbnailView/loading.png"))
         anImage.Height = 32
         anImage.Width = 32
         anImage.Style = FindResource("LoadingSpinner")
