@@ -250,7 +250,7 @@ Public Class DataModel_MintNote
 
     Private Shared Sub WriteObject(ByVal fileName As String, ByVal obj As Object)
         Using fs As New FileStream(fileName, FileMode.Create, FileAccess.Write)
-            New BinaryFormatter().Serialize(fs, obj)
+            Call New BinaryFormatter().Serialize(fs, obj)
         End Using
     End Sub
 #End Region

@@ -170,7 +170,7 @@ Partial Public Class DropBoxPanelControl
     ''' Signs in to Dropbox with the stored token, or with a new one from the OAuth exchange, and keeps it in the User
     ''' table; signing out forgets the token.
     ''' </summary>
-    Public Sub SyncDropbox(ByVal state As DropboxState)
+    Friend Sub SyncDropbox(ByVal state As DropboxState)
         Select Case state
             Case DropboxState.LogIn
                 Dim provider As New DropboxServiceProvider(DropboxAppKey, DropboxAppSecret, AccessLevel.AppFolder)

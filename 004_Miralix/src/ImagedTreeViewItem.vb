@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media
 
-Public Class ImagedTreeViewItem
+Public Class DirectoryTreeViewItem
     Inherits TreeViewItem
 
 #Region "変数"
@@ -21,6 +21,14 @@ Public Class ImagedTreeViewItem
     Protected WithEvents Change_Text As TextBox
 
     Public Event txtChanged()
+
+    ''' <summary>
+    ''' The book's cover number (1 to 12) as text, the tree that shows the item and the canvas
+    ''' that opens it.
+    ''' </summary>
+    Public coverIdx As String
+    Public parentTree As FilePathTreeViewControl
+    Public OwnerHandler As frmGround
 #End Region
 
 #Region "プロパティ"
@@ -113,6 +121,13 @@ Public Class ImagedTreeViewItem
 #End Region
 
 #Region "ツリーサブフォルダ用コンストラクタ"
+    ''' <summary>
+    ''' An item for a book or an import folder under dirInfo.
+    ''' </summary>
+    Public Sub New(ByVal dirInfo As System.IO.DirectoryInfo, ByVal bImport As Boolean)
+        Me.New(bImport)
+    End Sub
+
     Public Sub New(ByVal bImport As Boolean)
         Me.VerticalAlignment = VerticalAlignment.Stretch
         Me.HorizontalAlignment = HorizontalAlignment.Stretch

@@ -357,7 +357,7 @@ Partial Public Class MDIParent1forWPF
     End Sub
     Public Sub OpenBroadCastFileSelect(ByVal filePath As String)
         BookPanelControl.BroadCastList.OpenFileSelectAll(filePath)
-        UnSelectedNoteBook(CollectionType.BroadCast)
+        UnSelectedNoteBook(Select_Collection.BroadCast)
     End Sub
 
     Private Sub SendLockToServer(ByVal _nextAction As Byte)

@@ -12,6 +12,10 @@ Partial Public Class MDIParent1forWPF
         bResetLoading = New ManualResetEvent(False)
         bResetLoadingProgress = New ManualResetEvent(False)
         lockManualReset = New ManualResetEvent(False)
+        socketClient.SetOwnerHandler(Me)
+        recvSync = "recvSync"
+        recvAckSync = "recvAckSync"
+        ImgDownLock = "ImgDownLock"
         ' The save path chosen in the options is needed before Load checks it.
         Dim regkey As Microsoft.Win32.RegistryKey = Nothing
         If GetRegistryKey(regkey, True) Then
@@ -253,6 +257,8 @@ Partial Public Class MDIParent1forWPF
         If nPort < 0 OrElse Not OnConnect(nPort) Then
             ConnectingTimerEnd()
             DeviceConnectFail()
+        Else
+            frmGr.ThreadReadQStart()
         End If
     End Sub
 

@@ -377,7 +377,7 @@ Friend NotInheritable Class OnenoteAPI
                     ' VB array bounds are inclusive, so this buffer holds 4097 bytes. The loop
                     ' copies until Read returns 0 at the end of the file.
                     Dim buffer(4096) As Byte
-                    Dim bytesRead As [Integer] = fileStream.Read(buffer, 0, buffer.Length)
+                    Dim bytesRead As Integer = fileStream.Read(buffer, 0, buffer.Length)
                     While bytesRead > 0
                         requestStream.Write(buffer, 0, bytesRead)
                         bytesRead = fileStream.Read(buffer, 0, buffer.Length)

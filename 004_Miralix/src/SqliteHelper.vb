@@ -61,7 +61,12 @@ Public Class SqliteHelper
     Public Shared Function CloseDB() As Boolean
         If Not dbConnectionPtr Is Nothing Then
 
-            SQLiteConnection.ClearPool(dbConnectionPtr)
+            ' Mono.Data.Sqlite throws here for a connection that is not pooled; the close below
+            ' must still run.
+            Try
+                SQLiteConnection.ClearPool(dbConnectionPtr)
+            Catch ex As Exception
+            End Try
 
             dbConnectionPtr.Close()
             dbConnectionPtr.Dispose()
@@ -1026,7 +1031,7 @@ Public Class SqliteHelper
 
         WorkSheetName = WorkSheetName.Trim()
         WorkSheetName = WorkSheetName.Replace("""", """""").Replace("'", "''")
-        FilePath = FilePath.Replace("\\", "\")
+        FilePath = FilePath.Replace("/", "\").Replace("\\", "\")
         sql = String.Format("INSERT OR replace INTO File (FilePath, BookCoverIdx, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, " + _
                             "WorkSheetName, BookDelete, WorkSheetDelete) VALUES ('{0}',ifnull('{1}',0),'{2}','{3}','{4}','{5}','{6}','{7}','{8}','{9}','{10}','{11}')", EscapeQuote(FilePath), BookCoverIdx, BookID, _
                             WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName, BookDelete, WorkSheetDelete)
@@ -1037,7 +1042,7 @@ Public Class SqliteHelper
     Public Shared Function InsertFileTable(dtFileTable As DataTable) As Boolean
         Dim n As Integer = 1
         For Each row As DataRow In dtFileTable.Rows
-            InsertFileTable(row("FilePath").ToString.Replace("\\", ""), row("BookCoverIdx").ToString, row("BookID").ToString, row("WorkSheetID").ToString, row("BookRevision").ToString, row("BookModify").ToString, _
+            InsertFileTable(row("FilePath").ToString.Replace("\\", "\"), row("BookCoverIdx").ToString, row("BookID").ToString, row("WorkSheetID").ToString, row("BookRevision").ToString, row("BookModify").ToString, _
                             row("BookName").ToString(), row("WorkSheetRevision").ToString, row("WorkSheetModify").ToString, row("WorkSheetName").ToString, _
                             row("BookDelete").ToString, row("WorkSheetDelete").ToString)
 
@@ -1064,7 +1069,7 @@ Public Class SqliteHelper
         For Each row As DataRow In dtFileTable.Rows
             Dim sql As String = ""
             sql = "INSERT OR replace INTO File (FilePath, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName," + _
-                " BookDelete, WorkSheetDelete) VALUES (""" + row("FilePath").ToString.Replace("\\", "") + """, """ + row("BookID").ToString + """,""" + row("WorkSheetID").ToString + """,""" + row("BookRevision").ToString + """,""" + _
+                " BookDelete, WorkSheetDelete) VALUES (""" + row("FilePath").ToString.Replace("\\", "\") + """, """ + row("BookID").ToString + """,""" + row("WorkSheetID").ToString + """,""" + row("BookRevision").ToString + """,""" + _
                 row("BookModify").ToString + """,""" + row("BookName").Replace(""""c, """""").ToString + """, """ + row("WorkSheetRevision").ToString + _
                 """,""" + row("WorkSheetModify").ToString + """,""" + row("WorkSheetName").Replace(""""c, """""").Replace("'", "''").ToString + """,""" + row("BookDelete").ToString + """,""" + row("WorkSheetDelete").ToString + _
                 """)"
@@ -1162,7 +1167,7 @@ Public Class SqliteHelper
 
         Dim sql As String
 
-        FilePath = FilePath.Replace("\\", "\")
+        FilePath = FilePath.Replace("/", "\").Replace("\\", "\")
         sql = "SELECT FilePath, ifnull(BookCoverIdx,0) BookCoverIdx, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName, BookDelete, WorkSheetDelete From File WHERE FilePath = """ + FilePath + """"
 
         Return GetDataTable(sql)

@@ -1,6 +1,6 @@
 Imports System.Windows.Controls
 
-Partial Public Class c
+Partial Public Class TagListControl
 
     Public Sub New()
 

@@ -176,7 +176,7 @@ Partial Public Class frmGround
                         frmMDI.LoadingProcessBarStart()
                         Me.SetFigUnSelect()
 
-                        frmMDI.SendLockOrUnLock(True, 0)
+                        frmMDI.SendLockOrUnLock(True, CByte(0))
                     End If
                     Me.AddCurScreen()
                     If frmMDI.ClientState = CLIENT_STATE.NOTIFY_CLIENTS_JOINED AndAlso frmMDI.GetUserType = USER_TYPE.BROADCAST Then

@@ -676,6 +676,7 @@ Partial Public Class frmGround
                 Call SetConfigPen()
         End Select
 
+        RaiseEvent ScaleChanged()
     End Sub
 
     Public Sub AutoScrollResetMargin(ByVal pLeft As Integer, ByVal pTop As Integer)

@@ -311,7 +311,7 @@ Partial Public Class frmGround
     ''' Saves the page as a new step of its undo history. Steps after the current one are
     ''' dropped and the oldest go beyond m_nMaxUndoBuf. bModify marks the book as changed.
     ''' </summary>
-    Public Sub SnapShot(ByVal bModify As Boolean)
+    Public Sub SnapShot(Optional ByVal bModify As Boolean = True)
         If BoardSave Is Nothing Then Exit Sub
         Dim ws As CWorkSheet = BoardSave.GetCurrentWorkSheet()
         If ws Is Nothing Then Exit Sub
@@ -331,6 +331,16 @@ Partial Public Class frmGround
             ws.Modified = True
         End If
         frmMDI.MainMenuStripControl1.Set_UndoAndRedo()
+    End Sub
+
+    ''' <summary>
+    ''' The streaming side's snapshot: bRedraw redraws the page from its figures first, and
+    ''' bPushBoard keeps the page in the book afterwards. bRecv marks what came from the session.
+    ''' </summary>
+    Public Sub SnapShot(ByVal bModify As Boolean, ByVal bPushBoard As Boolean, ByVal bRedraw As Boolean, ByVal bRecv As Boolean)
+        If bRedraw Then ReDrawBitmap(True, False, bRecv)
+        SnapShot(bModify)
+        If bPushBoard Then PushBoardSave()
     End Sub
 
     Public Sub SetUndo()
@@ -1320,31 +1330,116 @@ Partial Public Class frmGround
 #End Region
 
 #Region "Pen device"
+    ' Set when the pen has sent the last record of a stored page that em asked for.
+    Private m_DIPageDone As New Threading.AutoResetEvent(False)
+
     ''' <summary>
     ''' Handles one record of the pen reader queue on the UI thread: pen data becomes presses,
-    ''' moves and lifts on the page; gestures go to PenGesture; the firmware version is kept.
+    ''' moves and lifts on the page (or strokes of the imported page while importing); the pen
+    ''' condition connects the pen; gestures go to PenGesture; the firmware version is kept.
     ''' </summary>
     Private Sub ReadQMessage(ByVal msg As Integer)
         Select Case msg
             Case WM_RETURNMESSAGE
                 Dim pt As New PointF(m_pRec.TX, m_pRec.TY)
+                If bImporting Then
+                    Select Case m_pRec.PenStatus
+                        Case PenStatus.PEN_DOWN
+                            SetDIFigureList(pt, m_pRec.P, m_pRec.PenTiming)
+                        Case PenStatus.PEN_MOVE
+                            AddDIStroke(pt, m_pRec.P, True)
+                        Case PenStatus.PEN_UP
+                            AddDILastStroke(m_pRec.P)
+                    End Select
+                    Exit Sub
+                End If
+                PenSleepTimerReset()
+                PenSleepPopup(False)
                 Select Case m_pRec.PenStatus
                     Case PenStatus.PEN_DOWN
                         ObvanorModelCode = m_pRec.ModelCode
                         m_bRealMouseDrag = False
-                        picMainDoMouseDown(pt, MouseButtons.Left, m_pRec.P)
+                        picMainDoMouseDown(pt, MouseButtons.Left, m_pRec.P, False)
                     Case PenStatus.PEN_MOVE
-                        picMainDoMouseMove(pt, MouseButtons.Left, m_pRec.P)
+                        picMainDoMouseMove(pt, MouseButtons.Left, m_pRec.P, False)
                     Case PenStatus.PEN_UP
-                        picMainDoMouseUp(pt, MouseButtons.Left, m_pRec.P)
+                        picMainDoMouseUp(pt, MouseButtons.Left, m_pRec.P, False)
                 End Select
+            Case WM_PENCONDITION
+                ' The condition (PENConditionData) is laid over the record's pen data.
+                Dim p As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Runtime.InteropServices.Marshal.SizeOf(m_pRec))
+                Runtime.InteropServices.Marshal.StructureToPtr(m_pRec, p, False)
+                Dim cond As PENConditionData = Runtime.InteropServices.Marshal.PtrToStructure(p, GetType(PENConditionData))
+                Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                ObvanorModelCode = cond.modelCode
+                SmartMakerStationPosition = cond.StationPosition
+                bUSBPenConnect = cond.usbConnect <> 0
+                If cond.pen_alive <> 0 AndAlso Not bPenConnect Then
+                    bPenConnect = True
+                    frmMDI.DeviceConnectSuccess()
+                    PenSleepTimerStart()
+                End If
+                frmMDI.SetBatteryInfo(cond.battery_pen, cond.battery_station)
             Case WM_GESTUREMESSAGE
                 Dim g As New PenGesture(frmMDI, Me, m_pRec.FUNC)
             Case WM_MCU_VERSION
                 MCU2CURRENTVERSION = m_pRec.FUNC
+            Case WM_TIMERRESET
+                PenSleepTimerReset()
+            Case WM_SHOWLIST
+                SetDIList()
+            Case WM_DI_OK, WM_DI_FAIL
+                m_DIPageDone.Set()
             Case WM_DISCONNECTPEN
                 bPenConnect = False
+                PenSleepTimerStop()
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Device-memory import (DI), on its own thread: reads the list of stored pages ("folder,name"
+    ''' lines; the name is the page's date yyyyMMddHHmmss), then asks the pen for each page in turn
+    ''' and waits until its records have come through the reader. The pages make a new book of
+    ''' today's date in the Imports folder.
+    ''' </summary>
+    Private Sub em(ByVal DIListFile As Object)
+        Dim buf As Byte() = TryCast(DIListFile, Byte())
+        If buf Is Nothing Then Exit Sub
+        _DI_dataList = New Dictionary(Of String, List(Of String))
+        openDIFileList = New List(Of String)
+        For Each line As String In System.Text.Encoding.ASCII.GetString(buf).Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim part() As String = line.Split(","c)
+            If Not _DI_dataList.ContainsKey(part(0)) Then _DI_dataList(part(0)) = New List(Of String)
+            _DI_dataList(part(0)).Add(part(1))
+            openDIFileList.Add(part(1))
+        Next
+        If openDIFileList.Count = 0 Then Exit Sub
+
+        bImporting = True
+        Dim bFirst As Boolean = True
+        For Each folder In _DI_dataList
+            curDIFolderIndex = CInt(folder.Key)
+            For curDIFileIndex = 0 To folder.Value.Count - 1
+                If Not bDIImportContinue Then Exit For
+                Dim sImportFile As String = folder.Value(curDIFileIndex)
+                If bFirst Then
+                    Invoke(New MethodInvoker(Sub() DI_NewFile(GetTodayWithMonthAndDay(), sImportFile)))
+                    bFirst = False
+                Else
+                    Invoke(New MethodInvoker(Sub() DIPushBoardSave(sImportFile)))
+                End If
+                m_DIPageDone.Reset()
+                SetDI(1, curDIFolderIndex, curDIFileIndex)
+                m_DIPageDone.WaitOne(30000)
+                openDIFileList.Remove(sImportFile)
+            Next
+        Next
+        Invoke(New MethodInvoker(Sub()
+                                     bImporting = False
+                                     DIOpenFileFullPath = Path.Combine(CBizCom.DEFAULT_PATH, IMPORT_FOLDER, BoardSave.bookName & ".lol2")
+                                     DI_SaveFile()
+                                     DoTimeTravel(BoardSave, True, True)
+                                 End Sub))
     End Sub
 #End Region
 

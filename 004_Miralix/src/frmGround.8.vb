@@ -401,7 +401,7 @@ Partial Public Class frmGround
             app = New FacebookRestClient(appKey, appSecret)
             app.authCreateToken()
 
-            Dim url As String = app(True, False, False)
+            Dim url As String = app.UserLogonURL(True, False, False)
             Dim fb As New frmFacebook
             Me.SetPopupCenter(fb)
             fb.szUrl = url
@@ -500,9 +500,7 @@ Partial Public Class frmGround
             Else
                 Try
                     'Outlook.Applicationオブジェクトの作成
-                    Dim t As Type = Type.GetTypeFromCLSID(
-                        New Guid("0006F03A-0000-0000-C000-000000000046"))
-                    oApp = DirectCast(Activator.CreateInstance(t),
+                    oApp = DirectCast(CreateObject("Outlook.Application"),
                                       Microsoft.Office.Interop.Outlook.Application)
                 Catch ex As Exception
                     MsgBox(CBizCom.PSMGetString(1076) + vbCrLf + CBizCom.PSMGetString(1584))

@@ -306,7 +306,7 @@ Partial Public Class frmGround
 
 #Region "イベントをComponentModelのイベントに戻して変更"
     Private m_GestureStorke As CPNFStroke
-    Private extractSync As String
+    Private extractSync As String = "extractSync"
     Private OldOpenImagePath As String
     Private MarkerEraseTime As DateTime
     Private MarkerEraseDefaultTime As TimeSpan
@@ -333,7 +333,7 @@ Partial Public Class frmGround
 
     Public bAccUseWk As String
     Public Event ShowDIList As ShowDIListEventHandler
-    Private PushBoardSync As String
+    Private PushBoardSync As String = "PUSH_BOARD_SYNC"
 
     ' スクロールバー関連
     Private Const SB_HORZ As Integer = &H0
@@ -343,7 +343,7 @@ Partial Public Class frmGround
     ''' </summary>
     Private Const SB_VERT As Integer = &H1
 #End Region
-    Private Event ScaleChanged As Action
+    Public Event ScaleChanged As Action
     Dim eventCount As Integer
     Dim Loadingbar As List(Of Bitmap)
     Public bLoadTimer As Boolean
@@ -354,7 +354,7 @@ Partial Public Class frmGround
     Private InputoldText As String
     Private bTranparentRichTextBoxKeyEnter As Boolean
     Private recvEraserThick As Double
-    Private FileDownLock As String
+    Private FileDownLock As String = "FileDownLock"
     ''' <summary>
     ''' A ManualResetEvent stays signalled until Reset is called, and it releases every thread
     ''' waiting on it, not just one.

@@ -23,8 +23,6 @@ Partial Public Class frmOneNote
     Private Const client_id As String = "YOUR_CLIENT_ID"
     Private Const client_secret As String = "YOUR_CLIENT_SECRET"
 
-    Dim requestToken As Codeplex.OAuth.RequestToken
-
     Dim authtoken As String = String.Empty
 
     Public bConnectResult As Boolean = True
@@ -55,9 +53,9 @@ Partial Public Class frmOneNote
         ' Every page load passes through here. Only the redirect carrying code= finishes the
         ' login.
         If e.Uri.AbsoluteUri.Contains("code=") Then
-            ' Element 1 is the text after the first code=, including any parameters that follow
+            ' Element 1 is the text after the first code=, cut before any parameter that follows
             ' it.
-            Dim Authcode As String = System.Text.RegularExpressions.Regex.Split(e.Uri.AbsoluteUri, "code=")(1)
+            Dim Authcode As String = System.Text.RegularExpressions.Regex.Split(e.Uri.AbsoluteUri, "code=")(1).Split("&"c)(0)
             Dim accessToken As String = Nothing
             Dim refreshToken As String = Nothing
 

@@ -271,3 +271,15 @@ Module pnfSvrCommon
         SEL_INSIDE = 60
     End Enum
 End Module
+
+''' <summary>
+''' The roles and the new-page action that the canvas compares and sends: a student is a guest
+''' of the session, the moderator is the client in the auth state, and a new page is the page-add
+''' action on the default paper (as the page toolbar sends it).
+''' </summary>
+Module Consts
+    Public Const USER_TYPE_STUDENT As Byte = PNFClientType.PNF_TYPE_GUEST
+    Public Const ROLE_TYPE_MODERATOR As Integer = IMG_CLIENT_AUTH
+    Public Const START_NEW_PAGE As Integer = PNFDEF_ObjectType.Action
+    Public Const DEFAULT_PAPER_TYPE As UInteger = 1
+End Module

@@ -164,3 +164,28 @@ Namespace Global.Microsoft.Office.Interop.Outlook
     End Enum
 
 End Namespace
+
+Namespace Global.Microsoft.Office.Interop.Outlook
+    ''' <remarks/>
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+     System.Runtime.InteropServices.GuidAttribute("00063001-0000-0000-C000-000000000046"), _
+     System.Runtime.InteropServices.CoClassAttribute(GetType(OutlookApplication))> _
+    Public Interface Application
+        Inherits _Application
+    End Interface
+
+    ''' <remarks/>
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+     System.Runtime.InteropServices.GuidAttribute("00063034-0000-0000-C000-000000000046"), _
+     System.Runtime.InteropServices.TypeIdentifierAttribute()> _
+    Public Interface MailItem
+        Inherits _MailItem
+    End Interface
+
+    ''' <remarks/>
+    <System.Runtime.InteropServices.ComImportAttribute(), _
+     System.Runtime.InteropServices.GuidAttribute("00063007-0000-0000-C000-000000000046"), _
+     System.Runtime.InteropServices.TypeIdentifierAttribute()> _
+    Public Interface Attachment
+    End Interface
+End Namespace
