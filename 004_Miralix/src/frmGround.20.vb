@@ -2,7 +2,8 @@ Partial Public Class frmGround
     ''' <summary>
     ''' Closes the book on the board: the canvas and the page previews are cleared and every page
     ''' is removed. With bKeepBook the board keeps its book (id, name, file and stream settings)
-    ''' and only loses its pages; otherwise a new empty book without a file takes its place.
+    ''' and only loses its pages; otherwise a new book of one empty page, without a file, takes its
+    ''' place.
     ''' </summary>
     Public Sub CloseAllPage(Optional ByVal bKeepBook As Boolean = False)
         AllClearObject()
@@ -10,7 +11,9 @@ Partial Public Class frmGround
         If BoardSave Is Nothing Then BoardSave = New CRedo(Me)
         BoardSave.DeleteAllPage()
         If Not bKeepBook Then
+            ' A new book starts with one empty page.
             BoardSave = New CRedo(Me)
+            PushBoardSave()
             m_szOPenFileName = String.Empty
         End If
         m_bModified = False

@@ -92,7 +92,7 @@ Partial Public Class frmGround
     Const BRUSH_SAMPLING_CNT As Integer = 3
     Public frmMDI As MDIParent1forWPF
     Dim frmMainMenu As MainMenuStripControl
-    Public convertFile As List(Of String)
+    Public convertFile As New List(Of String)
     Public defaultName As String
     ''' <summary>
     ''' As an IStylusAsyncPlugin, this form gets its pen notifications from the RealTimeStylus
@@ -142,12 +142,12 @@ Partial Public Class frmGround
     Dim m_rectMouseMove As Rectangle
     Dim m_szInput As String
     Dim m_bFreeEraseOK As Boolean
-    Dim FigureL As ArrayList
+    Dim FigureL As New ArrayList
     Public m_nEraserThick As Single
     Private m_nEraserCursorWidth As Integer
 
-    Dim m_GroupFig As CGroupFig
-    Dim m_SelFig As ArrayList
+    Dim m_GroupFig As New CGroupFig
+    Dim m_SelFig As New ArrayList
     Dim m_ClipFig As ArrayList
     Dim m_ptSelCenter As Drawing.PointF
 
@@ -173,9 +173,9 @@ Partial Public Class frmGround
     ''' different shape is rejected when the matrix is built.
     ''' </summary>
     Private values As Single()()
-    Dim imgattrMove As System.Drawing.Imaging.ImageAttributes
+    Dim imgattrMove As New System.Drawing.Imaging.ImageAttributes
     Private valuesMove As Single()()
-    Dim colMatrix2 As System.Drawing.Imaging.ColorMatrix
+    Dim colMatrix2 As New System.Drawing.Imaging.ColorMatrix
 
     Dim renderIdx As Integer
     Dim renderIdxSave As Integer
@@ -293,7 +293,7 @@ Partial Public Class frmGround
     Private CallDelegateReadQ As frmGround.DelegateReadQ
 
     ' ブック同期用キュー
-    Private OneNoteSendArr As ArrayList
+    Private OneNoteSendArr As New ArrayList
     Private m_ReadQThread As Thread
     Private m_ReadQThreadStop As Boolean
     Public m_ReadQThreadPause As Boolean

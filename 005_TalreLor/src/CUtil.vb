@@ -101,9 +101,10 @@ Public Class CUtil
     ''' Logical pixels per inch of the display: 96 at 100% scaling, 120 at 125% and 144 at 150%.
     ''' </summary>
     Public Shared Function DPI(ByVal logPixelOrientation As Integer)
-        Dim hDC As IntPtr = CreateDC("DISPLAY", Nothing, Nothing, IntPtr.Zero)
-        Dim Retval = GetDeviceCaps(hDC, logPixelOrientation)
-        Return Retval
+        Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+            Dim Retval = CInt(If(logPixelOrientation = LOGPIXELSX, g.DpiX, g.DpiY))
+            Return Retval
+        End Using
     End Function
 
     ''' <summary>
