@@ -581,6 +581,8 @@ Partial Public Class ObvanorSocket
                 Exit Sub
             End If
             Dim size As Integer = Me.m_RemoteSocket.EndReceive(ar)
+            ' A read of 0 bytes: the server closed the connection.
+            If size = 0 Then Throw New SocketException(CInt(SocketError.ConnectionReset))
 
             Dim recvMsg As [Byte]()
             recvMsg = New [Byte](size - 1) {}

@@ -141,7 +141,7 @@ Public Class ThumnailsListControl
         ' A forced full collection runs for every thumbnail built, whether or not it came from the
         ' cache.
         GC.Collect(GC.MaxGeneration, GCCollectionMode.Forced)
-        GC.WaitForFullGCComplete()
+        GC.WaitForPendingFinalizers()
         Return sImgSource
     End Function
 
@@ -381,7 +381,7 @@ Public Class ThumnailsListControl
             Dim Keep As Integer = GC.MaxGeneration
             ThumbnailsImageChange(i, False, True)
             GC.Collect(Keep, GCCollectionMode.Forced)
-            GC.WaitForFullGCComplete()
+            GC.WaitForPendingFinalizers()
         Next
         Dim nOffset As Integer
         nOffset = frmGr.GetOffSet

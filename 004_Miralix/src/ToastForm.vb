@@ -103,9 +103,16 @@ Public Class ToastForm
     End Sub
 
 #Region "Enhancements - Show Inactive"
-    Private Declare Function GetForegroundWindow Lib "user32" () As System.IntPtr
+    ' Managed stand-ins of the user32 calls: the active window of this program, activated again.
+    Private Function GetForegroundWindow() As System.IntPtr
+        Return If(Form.ActiveForm Is Nothing, System.IntPtr.Zero, Form.ActiveForm.Handle)
+    End Function
 
-    Private Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As System.IntPtr) As Boolean
+    Private Function SetForegroundWindow(ByVal hWnd As System.IntPtr) As Boolean
+        Dim f As Form = TryCast(Control.FromHandle(hWnd), Form)
+        If f IsNot Nothing Then f.Activate()
+        Return f IsNot Nothing
+    End Function
 
 #End Region
 

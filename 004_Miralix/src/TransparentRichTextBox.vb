@@ -239,11 +239,8 @@ Public Class TransparentRichTextBox
 
     Private Function GetText(ByVal WindowHandle As IntPtr) As String
 
-        Dim TextLength As Integer = GetWindowTextLength(WindowHandle)
-        ' The extra slot leaves room for the terminating null that GetWindowText writes.
-        Dim sb As New System.Text.StringBuilder("", TextLength + 1)
-        GetWindowText(WindowHandle, sb, sb.Capacity)
-        Return sb.ToString()
+        ' The text that the window of the handle holds, read through its control.
+        Return Control.FromHandle(WindowHandle).Text
     End Function
 
     ''' <summary>

@@ -471,7 +471,7 @@ Partial Public Class frmGround
 
         ' MaxGeneration forces a collection of every generation.
         GC.Collect(nOld, GCCollectionMode.Forced)
-        GC.WaitForFullGCComplete()
+        GC.WaitForPendingFinalizers()
     End Sub
 
     Public Sub AddCurScreen()

@@ -477,6 +477,7 @@ Partial Public Class frmGround
         tmrSaveFile.Stop()
         If m_bStreamConnect Then
         Else
+            If m_bModified Then AutoSaveProcess()
             If m_bStreamConnect And m_bFirst Then
             End If
         End If

@@ -93,8 +93,12 @@ Partial Public Class frmGround
                 m_EditPath = New GraphicsPath()
                 m_EditLayer.Clear(Color.Transparent)
             Case 71
-                m_nSubMode = CatchEditFigure(Point.Round(e))
-                If m_nSubMode = EditOutside Or m_nSubMode = 0 Or m_nSubMode = EditAngleDown Then
+                m_nSubMode = CatchEditFigure(GetEditPoint(Point.Round(e)))
+                If m_nSubMode = EditAngleDown Then
+                    ' A press on a figure off the selection picks it alone and drags it.
+                    CatchFigure(GetEditPoint(Point.Round(e)))
+                    m_nSubMode = EditFromInsideTF
+                ElseIf m_nSubMode = EditOutside Or m_nSubMode = 0 Then
                     ' A press off the selection starts a new rubber-band selection.
                     If Not bCtrlKey Then SetFigUnSelect()
                     m_nSubMode = 0

@@ -76,9 +76,9 @@ Partial Public Class frmGround
                 DeleteRegionAll()
 
             ElseIf m_nMode = 12 And m_nSubMode >= 42 And m_nSubMode <= 44 Then
-                ' Stroke erasing has already been applied while dragging, so only the snapshot
-                ' remains, and only if something was erased.
-                If m_bFreeEraseOK Then SnapShot(True)
+                ' The eraser figures were added while dragging; the page is redrawn with them
+                ' and a snapshot taken, only if something was erased.
+                If m_bFreeEraseOK Then ReDrawBitmap() : SnapShot(True)
             ElseIf m_nMode = 12 And m_nSubMode >= 93 And m_nSubMode <= 95 Then
                 m_GrLayer.Clear(Color.Transparent)
                 EraserMouseUp()

@@ -81,7 +81,7 @@ Partial Public Class frmOption
         SetRegistryKey("DefaultPaperSize", gDefaultWorkAreaTypeForSP)
         SetRegistryKey("BoardHPaperSize", gDefaultWorkAreaTypeForSM_H)
         SetRegistryKey("BoardVPaperSize", gDefaultWorkAreaTypeForSM_V)
-        SetRegistryKey("DIPaperSize", nDIPaperSize)
+        SetRegistryKey("DIPaperSize", CInt(nDIPaperSize))
         SetRegistryKey("DIBoardHPaperSize", gDefaultWorkAreaTypeForSM_DI_H)
         SetRegistryKey("DIBoardVPaperSize", nDIBoardVPaperSize)
         SetRegistryKey("DIAlert", bDIAlert)

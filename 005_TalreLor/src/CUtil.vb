@@ -120,6 +120,8 @@ Public Class CUtil
 
         hLM = Microsoft.Win32.Registry.LocalMachine
         hHW = hLM.OpenSubKey("HARDWARE")
+        ' Only Windows keeps a hardware description in the registry.
+        If hHW Is Nothing Then Return False
         hDR = hHW.OpenSubKey("DESCRIPTION")
         hSM = hDR.OpenSubKey("SYSTEM")
         hCP = hSM.OpenSubKey("CentralProcessor")

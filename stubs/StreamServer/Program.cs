@@ -96,6 +96,7 @@ namespace StreamServer
                         {
                             g.Members[id] = new Member { Id = id, Name = q["usrname"], Img = q["img"], Type = owner ? "O" : "M" };
                             xml = string.Format("<mint><rtn>ok</rtn><code>{0}</code><cookie>{1}</cookie><img>{2}</img><SharingLimit>{3}</SharingLimit><FIN>N</FIN></mint>" +
+                                "<meetinginfo><code>{0}</code><cookie>{1}</cookie><img>{2}</img><SharingLimit>{3}</SharingLimit></meetinginfo>" +
                                 "<localSvrInfo><ip>127.0.0.1</ip><port>{4}</port></localSvrInfo>", X(code), X(Guid.NewGuid().ToString("N")), X(q["img"]), shareLimit, sockPort);
                         }
                     }

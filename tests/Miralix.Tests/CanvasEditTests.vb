@@ -1,0 +1,177 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+
+' Editing jobs of the canvas (frmGround): selection, clipboard, order, history, text, images,
+' zoom and pages, run on the form as the program creates it.
+<Collection("UI")>
+Public Class CanvasEditTests
+    Private Shared Function Strokes(ByVal gr As frmGround, ByVal ParamArray ys() As Integer) As List(Of CFigure)
+        gr.SetPen()
+        For Each y In ys
+            ' A line ending in a hook, so that its frame has a height.
+            CanvasTests.Drag(gr, Enumerable.Range(0, 11).Select(Function(i) New PointF(40 + i * 10, y)).Concat({New PointF(140, y + 20)}).ToArray())
+        Next
+        Return CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
+    End Function
+
+    <Fact>
+    Public Sub LassoSelectsTheEnclosedStrokeWhichThenMoves()
+        Dim gr = NewPageWithStrokes()
+        Dim figs = CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
+        gr.SetEditFig(False, 96)
+        EditDrag(gr, New PointF(20, 20), New PointF(180, 20), New PointF(180, 70), New PointF(20, 70), New PointF(20, 21))
+        Assert.True(figs(0).m_bSelected)
+        Assert.False(figs(1).m_bSelected)
+        Assert.Equal(71, gr.m_nMode)
+        ' A drag from inside the selection moves it.
+        Dim before = figs(0).m_Rect
+        EditDrag(gr, New PointF(90, 50), New PointF(100, 70), New PointF(110, 90))
+        Assert.Equal(before.X + 20, figs(0).m_Rect.X, 1)
+        Assert.Equal(before.Y + 40, figs(0).m_Rect.Y, 1)
+        Assert.Equal(before.Width, figs(0).m_Rect.Width, 1)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuSelectsAllCopiesPastesDeletesAndCuts()
+        Dim gr = NewPageWithStrokes()
+        gr.SelectAllToolStripMenuItem.PerformClick()
+        Assert.All(CanvasTests.Figures(gr).Cast(Of CFigure)(), Sub(f) Assert.True(f.m_bSelected))
+        gr.copyMenuItem.PerformClick()
+        gr.pasteMenuItem.PerformClick()
+        Dim figs = CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
+        Assert.Equal(4, figs.Count)
+        ' The pasted copies lie 20 px down and right of the originals, and are the selection.
+        Assert.Equal(figs(0).m_Rect.X + 20, figs(2).m_Rect.X, 1)
+        Assert.Equal(figs(1).m_Rect.Y + 20, figs(3).m_Rect.Y, 1)
+        Assert.True(figs(3).m_bSelected And Not figs(0).m_bSelected)
+        Assert.True(gr.m_Bmp.GetPixel(80, 60).A > 0, "pasted copy drawn")
+        gr.DeleteToolStripMenuItem.PerformClick()
+        Assert.Equal({figs(0), figs(1)}, CanvasTests.Figures(gr).Cast(Of CFigure)())
+        Assert.Equal(0, gr.m_Bmp.GetPixel(80, 60).A)
+        gr.SelectAllToolStripMenuItem.PerformClick()
+        gr.cutMenuItem.PerformClick()
+        Assert.Equal(0, CanvasTests.Figures(gr).Count)
+        Assert.Equal(0, gr.m_Bmp.GetPixel(80, 40).A)
+        gr.pasteMenuItem.PerformClick()
+        Assert.Equal(2, CanvasTests.Figures(gr).Count)
+    End Sub
+
+    <Fact>
+    Public Sub BringToBackAndFrontReorderTheSelectedFigure()
+        Dim gr = NewPageWithStrokes()
+        Dim figs = CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
+        gr.SetEditFig()
+        EditDrag(gr, New PointF(90, 160), New PointF(90, 160))
+        Assert.True(figs(1).m_bSelected And Not figs(0).m_bSelected)
+        gr.BringToBehindToolStripMenuItem.PerformClick()
+        Assert.Same(figs(1), CanvasTests.Figures(gr)(0))
+        gr.BringToFrontToolStripMenuItem.PerformClick()
+        Assert.Same(figs(1), CanvasTests.Figures(gr)(1))
+    End Sub
+
+    <Fact>
+    Public Sub UndoAndRedoStepThroughTheStrokes()
+        Dim gr = NewPageWithStrokes()
+        gr.SetUndo()
+        Assert.Equal(1, CanvasTests.Figures(gr).Count)
+        Assert.Equal(0, gr.m_Bmp.GetPixel(90, 160).A)
+        Assert.True(gr.m_Bmp.GetPixel(90, 40).A > 0)
+        gr.SetUndo()
+        Assert.Equal(0, CanvasTests.Figures(gr).Count)
+        gr.SetUndo()
+        Assert.Equal(0, CanvasTests.Figures(gr).Count)
+        gr.SetRedo()
+        gr.SetRedo()
+        Assert.Equal(2, CanvasTests.Figures(gr).Count)
+        Assert.True(gr.m_Bmp.GetPixel(90, 160).A > 0)
+        ' A new stroke after an undo drops the steps that could be redone.
+        gr.SetUndo()
+        Strokes(gr, 100)
+        gr.SetRedo()
+        Assert.Equal(New Single() {40, 100}, CanvasTests.Figures(gr).Cast(Of CFigure)().Select(Function(f) f.m_Rect.Y))
+    End Sub
+
+    <Fact>
+    Public Sub TypedTextBecomesATextFigure()
+        Dim gr = CanvasTests.NewPage()
+        gr.SetModeChange(9, 9)
+        CanvasTests.Drag(gr, New PointF(30, 30), New PointF(30, 30))
+        Assert.NotNull(gr.RTB)
+        gr.RTB.Text = "Hello"
+        gr.SetPen()
+        Assert.Null(gr.RTB)
+        Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
+        Assert.Equal(9, fig.m_nMode)
+        Assert.Equal("Hello", fig.m_text)
+        Assert.Equal(30.0F, fig.m_Rect.X)
+        ' A box left empty makes no figure.
+        gr.SetModeChange(9, 9)
+        CanvasTests.Drag(gr, New PointF(30, 100), New PointF(30, 100))
+        gr.SetPen()
+        Assert.Single(CanvasTests.Figures(gr))
+    End Sub
+
+    <Fact>
+    Public Sub InsertedImageIsCentredAndDrawn()
+        Dim gr = CanvasTests.NewPage()
+        Dim img As New Bitmap(40, 30)
+        Using g = Graphics.FromImage(img)
+            g.Clear(Color.Lime)
+        End Using
+        gr.SetImage(img)
+        Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
+        Dim c As New PointF(gr.picMain.Width \ 2, gr.picMain.Height \ 2)
+        Assert.Equal(New RectangleF(c.X - 20, c.Y - 15, 40, 30), fig.m_Rect)
+        Assert.Equal(Color.Lime.ToArgb(), gr.m_Bmp.GetPixel(CInt(c.X), CInt(c.Y)).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub ZoomScalesThePageAndItsFigures()
+        Dim gr = NewPageWithStrokes()
+        Dim w = gr.picMain.Width
+        Dim fig = CType(CanvasTests.Figures(gr)(1), CFigure)
+        Dim rc = fig.m_Rect
+        gr.Zoom(2)
+        Assert.Equal(CInt(w * 1.5), gr.picMain.Width)
+        Assert.Equal(rc.Width * 1.5, fig.m_Rect.Width, 1)
+        Assert.Equal(rc.Y * 1.5, fig.m_Rect.Y, 1)
+        Assert.True(gr.m_Bmp.GetPixel(CInt(rc.X * 1.5) + 10, CInt(rc.Y * 1.5)).A > 0)
+        ' Past the end of the table nothing changes; step 0 goes back to the full size.
+        gr.Zoom(5)
+        Assert.Equal(CInt(w * 1.5), gr.picMain.Width)
+        gr.Zoom(0)
+        Assert.Equal(w, gr.picMain.Width)
+        Assert.Equal(rc, fig.m_Rect)
+    End Sub
+
+    <Fact>
+    Public Sub PagesKeepTheirOwnStrokes()
+        Dim gr = CanvasTests.NewPage()
+        Strokes(gr, 40)
+        gr.AddCurScreen()
+        Assert.Equal(0, CanvasTests.Figures(gr).Count)
+        Assert.Equal(0, gr.m_Bmp.GetPixel(90, 40).A)
+        Strokes(gr, 160)
+        Assert.Equal("2/2", gr.GetPageInfo())
+        gr.GetSavedBoardPrev()
+        Assert.Equal("1/2", gr.GetPageInfo())
+        Assert.Equal(40.0F, CType(Assert.Single(CanvasTests.Figures(gr)), CFigure).m_Rect.Y)
+        Assert.True(gr.m_Bmp.GetPixel(90, 40).A > 0)
+        gr.GetSavedBoardNext()
+        Assert.Equal(160.0F, CType(Assert.Single(CanvasTests.Figures(gr)), CFigure).m_Rect.Y)
+        Assert.Equal(0, gr.m_Bmp.GetPixel(90, 40).A)
+    End Sub
+
+    ' While editing, the edit layer lies over the page and takes the mouse in its own coordinates.
+    Private Shared Sub EditDrag(ByVal gr As frmGround, ByVal ParamArray pts() As PointF)
+        CanvasTests.Drag(gr, pts.Select(Function(p) CType(gr.picEditLayer.PointToClient(gr.picMain.PointToScreen(Point.Round(p))), PointF)).ToArray())
+    End Sub
+
+    Private Shared Function NewPageWithStrokes() As frmGround
+        Dim gr = CanvasTests.NewPage()
+        gr.SetInitVisible(True)
+        Strokes(gr, 40, 160)
+        Return gr
+    End Function
+End Class

@@ -1,0 +1,164 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+' The dialogs run as the program opens them: Options with the main window and its canvas joined,
+' message boxes driven by clicking their buttons while they are shown.
+<Collection("UI")>
+Public Class DialogTests
+    ' Settings as a former session left them, read back the way start-up reads them.
+    Private Shared Function OpenOptions() As frmOption
+        ' As start-up: the default save folder.
+        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
+        IO.Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
+        Dim gr = CanvasTests.NewPage()
+        For Each kv In {({"LocalLang", "German"}), ({"AutoSaveTime", "20"}), ({"DefaultPaperSize", CStr(WorkAreaType.A5)}),
+                        ({"SPPosition", "0"}), ({"ProxyUseOn", "True"}), ({"ProxyIP", "127.0.0.1"}), ({"ProxyPort", "3128"}),
+                        ({"AttachQuality", "LOW"}), ({"104", "3"})}
+            SetRegistryKey(kv(0), kv(1))
+        Next
+        GetLocale()
+        gr.frmMDI.LoadProperty()
+        Dim dlg As New frmOption(gr.frmMDI)
+        dlg.m_Caller = ""
+        dlg.frmGr = gr
+        dlg.Show()
+        Application.DoEvents()
+        Assert.Equal({5, 1, CInt(WorkAreaType.A5), 3}, {dlg.cboLang.SelectedIndex, dlg.cboAutoSaveTime.SelectedIndex, CInt(dlg.DefaultPaperSizeList.SelectedValue), dlg.ComboCircleClockwise.SelectedIndex})
+        Assert.True(dlg.rdoReceiverBottom.Checked And dlg.chkProxy.Checked)
+        Assert.Equal({"127.0.0.1", "3128", "LOW"}, {dlg.txtProxyIP.Text, dlg.txtProxyPort.Text, CStr(dlg.QualityList.SelectedValue)})
+        Return dlg
+    End Function
+
+    Private Shared Function Settings() As Dictionary(Of String, String)
+        Dim regkey As Microsoft.Win32.RegistryKey = Nothing
+        GetRegistryKey(regkey, True)
+        Dim values = regkey.GetValueNames().ToDictionary(Function(n) n, Function(n) CStr(regkey.GetValue(n)))
+        regkey.Close()
+        Return values
+    End Function
+
+    ' The user's choices, a gesture committed from its list among them.
+    Private Shared Sub ChangeEverything(ByVal dlg As frmOption)
+        dlg.cboLang.SelectedIndex = 4
+        dlg.cboAutoSaveTime.SelectedIndex = 2
+        dlg.DefaultPaperSizeList.SelectedIndex = 3 ' B5
+        dlg.BoardHSizeList.SelectedIndex = 0 ' 6' x 4'
+        dlg.BoardVSizeList.SelectedIndex = 1 ' 3' x 6'
+        dlg.rdoReceiverTop.Checked = True
+        dlg.QualityList.SelectedIndex = 1 ' MEDIUM
+        dlg.txtProxyIP.Text = "127.0.0.2"
+        dlg.txtProxyPort.Text = "8080"
+        dlg.chkAllowMouse.Checked = True
+        dlg.chkShowCursor.Checked = False
+        dlg.ComboCircleClockwise.SelectedIndex = 7
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg.ComboCircleClockwise, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub OptionsShowTheStoredSettingsAndOkStoresTheChangesWhereStartUpReadsThem()
+        Dim dlg = OpenOptions()
+        ChangeEverything(dlg)
+        ' The save folder moves with its books.
+        IO.File.WriteAllText(CBizCom.DEFAULT_PATH & "\book.lol2", "book")
+        Dim sOld As String = CBizCom.DEFAULT_PATH
+        Dim sNew As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        dlg.textSavePath.Text = sNew
+        dlg.btnOk.PerformClick()
+        Assert.Equal(DialogResult.OK, dlg.DialogResult)
+        Assert.True(IO.File.Exists(CBizCom.DEFAULT_PATH & "\book.lol2") And Not IO.Directory.Exists(sOld))
+        Assert.StartsWith(sNew, CBizCom.DEFAULT_PATH)
+        Dim sMoved As String = CBizCom.DEFAULT_PATH
+        CBizCom.DEFAULT_PATH = sOld
+
+        ' A new start reads them again.
+        sAttachQuality = "" : nAutoSaveTime = 0 : gDefaultWorkAreaTypeForSP = 0 : nSPPosition = 0 : ProxyIP = ""
+        Dim mdi As New MDIParent1forWPF()
+        Assert.Equal(sMoved, CBizCom.DEFAULT_PATH)
+        GetLocale()
+        mdi.LoadProperty()
+        Assert.Equal("English", GetLanguage())
+        Assert.Equal({30, CInt(WorkAreaType.B5), CInt(WorkAreaType.FT6X4), CInt(WorkAreaType.FT3X6), CInt(StationPosition.TOP), 7},
+                     {nAutoSaveTime, gDefaultWorkAreaTypeForSP, gDefaultWorkAreaTypeForSM_H, gDefaultWorkAreaTypeForSM_V, nSPPosition, dlg.Gesture_RegLoad(104)})
+        Assert.Equal({"MEDIUM", "127.0.0.2"}, {sAttachQuality, ProxyIP})
+        Assert.True(ProxyUseOn And ProxyPort = 8080 And bAllowMouseDrawWithPen And Not bShowCursor)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsCancelChangesNothing()
+        Dim dlg = OpenOptions()
+        Dim before = Settings()
+        ChangeEverything(dlg)
+        dlg.btnCancel.PerformClick()
+        Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
+        Assert.Equal(before, Settings())
+        Assert.Equal("German", GetLanguage())
+        SetLocale("English")
+    End Sub
+
+    ' Clicks a button of the dialog of type T once it is shown, as its user would.
+    Private Shared Sub ClickWhenShown(Of T As Form)(ByVal click As Action(Of T))
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 Dim dlg = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                 If dlg Is Nothing Then Return
+                                 tmr.Stop()
+                                 click(dlg)
+                             End Sub
+        tmr.Start()
+    End Sub
+
+    <Fact>
+    Public Sub MessageBoxesReturnWhatTheirCallersExpect()
+        Dim mdi = CanvasTests.NewPage().frmMDI
+        Dim sShown As String = Nothing
+        ClickWhenShown(Of ObvanorMsgBox)(Sub(d)
+                                             sShown = d.lblMsg.Text
+                                             d.btnOK.PerformClick()
+                                         End Sub)
+        mdi.ShowObvanorMsgBox("saved")
+        Assert.Equal("saved", sShown)
+
+        Dim bDontAsk As Boolean
+        ClickWhenShown(Of ObvanorMsgBoxOKCancel)(Sub(d)
+                                                     d.chkAsk.Checked = True
+                                                     d.btnCancel.PerformClick()
+                                                 End Sub)
+        Assert.Equal(DialogResult.Cancel, mdi.ShowObvanorMsgBoxOkCancel("delete?", True, bDontAsk))
+        Assert.True(bDontAsk)
+
+        bShowConnectMsg = True
+        ClickWhenShown(Of ObvanorMsgBox3Button)(Sub(d) d.btnRetry.PerformClick())
+        Assert.Equal(1, mdi.ShowObvanorMsgBox3Button("no pen"))
+        ClickWhenShown(Of ObvanorMsgBox3Button)(Sub(d) d.btnCancel.PerformClick())
+        Assert.Equal(-1, mdi.ShowObvanorMsgBox3Button("no pen"))
+
+        ClickWhenShown(Of ObvanorMsgKeepData)(Sub(d) d.btnOK.PerformClick())
+        Assert.Equal(DialogResult.OK, mdi.ShowObvanorStreamkeepDataMsg())
+    End Sub
+
+    <Fact>
+    Public Sub PrintOrientationChoiceIsReturned()
+        Dim dlg As New frmOrientationPrint()
+        ClickWhenShown(Of frmOrientationPrint)(Sub(d) d.btnLandscape.PerformClick())
+        Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+        Assert.Equal(2, dlg.m_nOrientation)
+        ClickWhenShown(Of frmOrientationPrint)(Sub(d) d.Close())
+        Dim dlgClosed As New frmOrientationPrint()
+        Assert.Equal(DialogResult.Cancel, dlgClosed.ShowDialog())
+        Assert.Equal(0, dlgClosed.m_nOrientation)
+    End Sub
+
+    <Fact>
+    Public Sub ToastShowsItsMessageAndClosesAfterItsTime()
+        Dim mdi = CanvasTests.NewPage().frmMDI
+        mdi.ShowToast(300, "connected")
+        Dim toast = Application.OpenForms.OfType(Of ToastForm)().Single()
+        Assert.Equal("connected", toast.Controls.Find("messageLabel", True)(0).Text)
+        Dim until = DateTime.Now.AddSeconds(3)
+        While Application.OpenForms.OfType(Of ToastForm)().Any() And DateTime.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Empty(Application.OpenForms.OfType(Of ToastForm)())
+    End Sub
+End Class

@@ -1,0 +1,35 @@
+Imports System.Drawing
+Imports Xunit
+
+' Start-up and close of the main window, run through its own Load and OnClosing.
+<Collection("UI")>
+Public Class MainWindowTests
+    <Fact>
+    Public Sub StartUpReadsBackTheSettingsThatCloseSaved()
+        Dim mdi = Headless.MainWindow()
+        Assert.Empty(Headless.Faults)
+        ObvanorModelCodeLast = 3
+        WORKAREA_RECT_MANUAL_LAST_H = New Rectangle(11, 22, 333, 444)
+        gDefaultWorkAreaTypeForSP = WorkAreaType.A4
+        gDefaultWorkAreaTypeForSM_V = WorkAreaType.BFT_3X5
+        SmartMakerStationPosition = StationPosition.RIGHT
+        LoginDomain = "notes.localhost"
+        mdi.Close()
+
+        ObvanorModelCodeLast = 999
+        WORKAREA_RECT_MANUAL_LAST_H = Rectangle.Empty
+        gDefaultWorkAreaTypeForSP = 0
+        gDefaultWorkAreaTypeForSM_V = 0
+        SmartMakerStationPosition = StationPosition.LEFT
+        LoginDomain = ""
+        mdi = Headless.MainWindow()
+        Assert.Empty(Headless.Faults)
+        Assert.Equal(3, ObvanorModelCodeLast)
+        Assert.Equal(New Rectangle(11, 22, 333, 444), WORKAREA_RECT_MANUAL_LAST_H)
+        Assert.Equal(CInt(WorkAreaType.A4), gDefaultWorkAreaTypeForSP)
+        Assert.Equal(CInt(WorkAreaType.BFT_3X5), gDefaultWorkAreaTypeForSM_V)
+        Assert.Equal(CInt(StationPosition.RIGHT), SmartMakerStationPosition)
+        Assert.Equal("notes.localhost", LoginDomain)
+        mdi.Close()
+    End Sub
+End Class

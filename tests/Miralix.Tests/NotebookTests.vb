@@ -1,0 +1,163 @@
+Imports System.Data
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+
+' Jobs of the notebook data: books are saved, opened, copied and exported by the canvas
+' (frmGround) that the main window owns, with the database under DEFAULT_PATH.
+<Collection("UI")>
+Public Class NotebookTests
+    ' The save folder and the database as the main window's Load sets them up, and a new book
+    ' on the canvas it joins.
+    Friend Shared Function NewBook() As frmGround
+        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
+        IO.Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
+        SqliteHelper.CreateDB()
+        ' New pages take the work area of the paper chosen at start-up.
+        bFirstImport = False
+        WORKAREA_RECT_CURRENT = New Rectangle(0, 0, 800, 600)
+        Return CanvasTests.NewPage()
+    End Function
+
+    Private Shared Sub Draw(ByVal gr As frmGround, ByVal y As Integer)
+        gr.m_nMode = 90
+        CanvasTests.Drag(gr, New PointF(100, y), New PointF(150, y + 20), New PointF(200, y + 30))
+    End Sub
+
+    Private Shared Function Page(ByVal gr As frmGround, ByVal i As Integer) As CDrawings
+        Return gr.BoardSave.GetWorkSheet(i).GetCurrentDrawings()
+    End Function
+
+    Private Shared Function Points(ByVal fig As CFigure) As List(Of PointF)
+        Return fig.m_Stroke.m_ItemList.Select(Function(item) item.Pt).ToList()
+    End Function
+
+    Private Shared Function SavedBook(ByVal name As String) As frmGround
+        Dim gr = NewBook()
+        Draw(gr, 100)
+        gr.AddCurScreen()
+        Draw(gr, 200)
+        Draw(gr, 300)
+        ' SaveNewFile asks for the name in a dialog and then saves under it, as here.
+        gr.m_szOPenFileName = String.Format("{0}\{1}.lol2", CBizCom.DEFAULT_PATH, name)
+        gr.BoardSave.bookName = name
+        gr.CheckModifySave()
+        Return gr
+    End Function
+
+    <Fact>
+    Public Sub SavedBookOpensAgainWithItsPagesAndStrokes()
+        Dim gr = SavedBook("Round trip")
+        Dim file As String = gr.m_szOPenFileName
+        Dim before = Points(Page(gr, 1).FigBuf(1))
+        Assert.True(IO.File.Exists(file))
+        gr.CloseAllPage()
+        gr.SetPNF(file)
+        Assert.Equal(2, gr.BoardSave.Cnt)
+        Assert.Equal(1, Page(gr, 0).FigBuf.Count)
+        Assert.Equal(2, Page(gr, 1).FigBuf.Count)
+        Assert.Equal(before, Points(Page(gr, 1).FigBuf(1)))
+    End Sub
+    Private Shared Function Row(ByVal file As String) As DataRow
+        Return SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows(0)
+    End Function
+
+    ' The book list's rename, after its name dialog: the new name goes to the database, and the
+    ' book file is rewritten with it.
+    <Fact>
+    Public Sub RenamedBookIsRewrittenWithItsNewName()
+        Dim gr = SavedBook("Before rename")
+        Dim file As String = gr.m_szOPenFileName
+        Dim bookId As Long = gr.BoardSave.bookId
+        SqliteHelper.UpdateBookInfoTableByBookID(bookId.ToString(), "After rename")
+        gr.CopyPNF(file, True)
+        gr.CloseAllPage()
+        gr.SetPNF(file)
+        Assert.Equal("After rename", gr.BoardSave.bookName)
+        Assert.Equal(bookId, gr.BoardSave.bookId)
+        Assert.Equal(2, Page(gr, 1).FigBuf.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DeletedBookLeavesTheFolderAndTheDatabase()
+        Dim gr = SavedBook("To delete")
+        Dim file As String = gr.m_szOPenFileName
+        Dim item As New DirectoryTreeViewItem(False) With {.Tag = file, .Text = "To delete"}
+        Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
+        gr.frmMDI.BookPanelControl.NoteBookListView.Contents_Delete(item, True, False)
+        Assert.False(IO.File.Exists(file))
+        Assert.Equal(0, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PageTitleIsKeptInTheDatabaseAndTheBook()
+        Dim gr = SavedBook("Titles")
+        gr.frmMDI.WorkPanelControl1.MenuToolBar.InputTitle("Second page")
+        Assert.Equal("Second page", Row(gr.m_szOPenFileName)("WorkSheetName").ToString() & "")
+        gr.CheckModifySave()
+        Dim file As String = gr.m_szOPenFileName
+        gr.CloseAllPage()
+        gr.SetPNF(file)
+        Assert.Equal("Second page", gr.BoardSave.GetWorkSheet(1).title)
+    End Sub
+
+    ' A tag typed in the tag window is attached to the page, and the search window finds the page
+    ' by it.
+    <Fact>
+    Public Sub TaggedPageIsFoundBySearch()
+        Dim gr = SavedBook("Tagged")
+        Dim tags As New frmTagName With {.strBookID = gr.BoardSave.bookId.ToString(), .strWorkSheetID = gr.GetCurrentWorkSheet().workSheetId.ToString()}
+        tags.Show()
+        tags.TextBox1.Text = "chemistry"
+        GetType(frmTagName).GetMethod("KeyInput", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tags, Nothing)
+        tags.Close()
+        Dim search As New frmSearch()
+        search.SearchForTag("chem")
+        Dim found As IList = CType(GetType(frmSearch).GetField("lvTag", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(search), System.Windows.Controls.ListView).Items
+        Assert.Equal(2, found.Count)
+        search.SearchForTag("physics")
+        Assert.Equal(0, found.Count)
+    End Sub
+
+    ' The timed save writes the book into the auto-save folder after a pause in edits.
+    <Fact>
+    Public Sub AutoSaveTimerWritesTheBookAfterAnEdit()
+        Dim gr = SavedBook("Auto saved")
+        Draw(gr, 400)
+        GetType(frmGround).GetMethod("tmrSaveFile_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr, {Nothing, EventArgs.Empty})
+        Dim dir As String = CBizCom.GetAutoSaveDir() & "\" & gr.BoardSave.bookId.ToString()
+        Assert.True(IO.File.Exists(dir & "\info"))
+        Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol", dir, gr.BoardSave.GetWorkSheet(1).workSheetId)))
+    End Sub
+
+    <Fact>
+    Public Sub BookIsExportedAsPdfTiffAndImages()
+        Dim gr = SavedBook("Exported")
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        gr.SaveFileToPdf(dir & "/book.pdf", False)
+        gr.SaveImgFileToTiff(dir & "/book.tif")
+        gr.SaveImgFileAll(dir & "/book.png")
+        Dim pdf As String = IO.File.ReadAllText(dir & "/book.pdf")
+        Assert.StartsWith("%PDF", pdf)
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(pdf, "/Type\s*/Page\b").Count)
+        Using tif As Image = Image.FromFile(dir & "/book.tif")
+            Assert.Equal(2, tif.GetFrameCount(Imaging.FrameDimension.Page))
+        End Using
+        Assert.True(IO.File.Exists(dir & "/book_1.png"))
+        Using png As New Bitmap(dir & "/book.png")
+            Assert.NotEqual(png.GetPixel(0, 0), png.GetPixel(png.Width \ 2, png.Height \ 2))
+        End Using
+    End Sub
+
+    ' Printing every page draws each page of the book on a preview page.
+    <Fact>
+    Public Sub PrintPreviewHasOnePagePerPage()
+        Dim gr = SavedBook("Printed")
+        Dim doc As Printing.PrintDocument = gr.PrintDoc
+        doc.PrintController = New Printing.PreviewPrintController()
+        gr.m_bPrintStart = True
+        doc.Print()
+        Assert.Equal(2, CType(doc.PrintController, Printing.PreviewPrintController).GetPreviewPageInfo().Length)
+    End Sub
+End Class

@@ -1,0 +1,102 @@
+Imports System.Diagnostics
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
+' Live streaming: two main windows sign in to the streaming server stand-in (stubs/StreamServer,
+' started on loopback ports the test picks) and talk through their ObvanorSocket, as the login box
+' and MDIParent1forWPF.Start_Network join them.
+<Collection("UI")>
+Public Class StreamingTests
+    Implements IDisposable
+
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        Dim webPort = FreePort(), sockPort = FreePort()
+        Dim exe = Path.GetFullPath(Path.Combine(ThisFile(), "../../../stubs/StreamServer/bin/Debug/StreamServer.exe"))
+        server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} ""{3}""", exe, webPort, sockPort, Path.Combine(Path.GetTempPath(), "streamup"))) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        server.StandardOutput.ReadLine() ' it has started listening
+        SetRegistryKey("MeetingServer", "127.0.0.1")
+        SetRegistryKey("MeetingWebPort", webPort.ToString())
+        SetRegistryKey("MeetingSockPort", sockPort.ToString())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not server.HasExited Then server.Kill()
+        server.WaitForExit(5000)
+        m_bStreamConnect = False
+    End Sub
+
+    ' The stand-in is built in the same checkout as the tests.
+    Private Shared Function ThisFile(<Runtime.CompilerServices.CallerFilePath> Optional ByVal f As String = "") As String
+        Return f
+    End Function
+
+    Private Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return port
+    End Function
+
+    Friend Shared Function WaitFor(ByVal done As Func(Of Boolean)) As Boolean
+        Dim until = DateTime.Now.AddSeconds(10)
+        Do Until done() OrElse DateTime.Now > until
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Return done()
+    End Function
+
+    ' A main window with its canvas joined as its Load joins them. Both windows are made before
+    ' either connects: the stream state is global, as in the program (one window a process).
+    Private Function Window() As MDIParent1forWPF
+        Dim mdi As New MDIParent1forWPF()
+        Dim host As New Form With {.Width = 1000, .Height = 800}
+        Dim gr As New frmGround() With {.TopLevel = False}
+        host.Controls.Add(gr)
+        mdi.frmGr = gr
+        For Each sName As String In {"ResizeLoadMainForm", "SetHandle"}
+            GetType(MDIParent1forWPF).GetMethod(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mdi, Nothing)
+        Next
+        host.Show()
+        gr.Show()
+        gr.CloseAllPage()
+        Assert.NotEqual(IntPtr.Zero, mdi.Handle)
+        Return mdi
+    End Function
+
+    ' What the login box does for the first server of its list: the web login, then the socket.
+    Private Sub SignIn(ByVal mdi As MDIParent1forWPF, ByVal name As String, ByVal nUserType As Integer, ByVal sCode As String)
+        LoginDomain = MeetingDomain
+        SockPort = MeetingSockPort
+        WebPort = MeetingWebPort
+        Dim userId = MakeMD5Hash(String.Format("FNP{0}1MNTI", name))
+        Dim tables = XmlParse(ReadyToWeb(userId, name, "", "Lesson", sCode, "", "", 0, 0, 0, nUserType)).Tables
+        Assert.NotNull(tables("meetinginfo"))
+        m_sCode = tables("meetinginfo").Rows(0)("code").ToString()
+        SetLocalServerInfo(tables("localSvrInfo"))
+        mdi.Start_Network(userId, "", m_sCode, nUserType, name, "", "")
+    End Sub
+
+    <Fact>
+    Public Sub HostAndJoinerSignInAndAStrokeOfTheHostArrivesOnTheJoinersPage()
+        Dim host = Window(), joiner = Window()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Thread.Sleep(1000)
+        Application.DoEvents()
+
+        host.frmGr.m_nMode = 90
+        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(150, 120), New PointF(200, 150))
+        Assert.Equal(1, CanvasTests.Figures(host.frmGr).Count)
+        ' A received stroke joins the sender's list of the page until the stream ends.
+        Dim hostId = MakeMD5Hash("FNPHost1MNTI")
+        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
+        ' Press, two moves and the lift went on the wire.
+        Assert.Equal(4, CType(m_RecvFigList(hostId)(0), CFigure).m_Stroke.Count)
+    End Sub
+End Class
