@@ -335,7 +335,7 @@ Public Class EverNoteAPI
 		' Only a directory whose parent is DEFAULT_PATH is ever deleted, with everything below it.
 		' Deeper paths climb to that ancestor and delete it. True is returned only for
 		' DEFAULT_PATH itself.
-		If filePath.Equals(CBizCom.DEFAULT_PATH) Then
+		If Path.GetFullPath(filePath).Equals(Path.GetFullPath(CBizCom.DEFAULT_PATH)) Then
 			Return True
 		End If
 		If System.IO.Directory.Exists(filePath) Then

@@ -76,6 +76,9 @@ Partial Public Class MDIParent1forWPF
         frmGr.Dock = DockStyle.Fill
         GroundPanel.Controls.Add(frmGr)
         frmGr.Show()
+        ' The canvas starts with a new book of one page, sized to the default work area.
+        frmGr.CloseAllPage()
+        frmGr.SetInitWorkSheet()
     End Sub
 
     ''' <summary>

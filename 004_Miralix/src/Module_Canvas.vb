@@ -13,24 +13,26 @@ Module Module_Canvas
     Public WORKAREA_RECT_MANUAL_LAST_H As Rectangle
     Public WORKAREA_RECT_MANUAL_LAST_PEN As Rectangle
 
-    Public Cali_LETTER As Rectangle
-    Public Cali_A4 As Rectangle
-    Public Cali_A5 As Rectangle
-    Public Cali_B5 As Rectangle
-    Public Cali_B6 As Rectangle
-    Public Cali_FT_6X4 As Rectangle
-    Public Cali_FT_6X5 As Rectangle
-    Public Cali_FT_8X4 As Rectangle
-    Public Cali_FT_8X5 As Rectangle
-    Public Cali_Flip_7X10 As Rectangle
+    ' The writing area of each paper and board, in the receiver's units of 0.1 mm from its top-left
+    ' corner: the sizes that Options lists for them (the flip chart is 70 x 100 cm).
+    Public Cali_LETTER As New Rectangle(0, 0, 2160, 2790)
+    Public Cali_A4 As New Rectangle(0, 0, 2100, 2970)
+    Public Cali_A5 As New Rectangle(0, 0, 1480, 2100)
+    Public Cali_B5 As New Rectangle(0, 0, 1760, 2500)
+    Public Cali_B6 As New Rectangle(0, 0, 1250, 1760)
+    Public Cali_FT_6X4 As New Rectangle(0, 0, 18290, 12190)
+    Public Cali_FT_6X5 As New Rectangle(0, 0, 18290, 15240)
+    Public Cali_FT_8X4 As New Rectangle(0, 0, 24380, 12190)
+    Public Cali_FT_8X5 As New Rectangle(0, 0, 24380, 15240)
+    Public Cali_Flip_7X10 As New Rectangle(0, 0, 7000, 10000)
 
-    Public Cali_TFT_3X5 As Rectangle
-    Public Cali_TFT_3X6 As Rectangle
-    Public Cali_TFT_4X6 As Rectangle
+    Public Cali_TFT_3X5 As New Rectangle(0, 0, 9140, 15240)
+    Public Cali_TFT_3X6 As New Rectangle(0, 0, 9140, 18290)
+    Public Cali_TFT_4X6 As New Rectangle(0, 0, 12190, 18290)
 
-    Public Cali_BFT_3X5 As Rectangle
-    Public Cali_BFT_3X6 As Rectangle
-    Public Cali_BFT_4X6 As Rectangle
+    Public Cali_BFT_3X5 As New Rectangle(0, 0, 9140, 15240)
+    Public Cali_BFT_3X6 As New Rectangle(0, 0, 9140, 18290)
+    Public Cali_BFT_4X6 As New Rectangle(0, 0, 12190, 18290)
 
     ''' <summary>
     ''' Returns False on any exception, including a Nothing wk in the MANUAL case. For model 4 the

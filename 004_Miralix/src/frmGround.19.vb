@@ -1379,7 +1379,9 @@ Partial Public Class frmGround
                 SmartMakerStationPosition = cond.StationPosition
                 bUSBPenConnect = cond.usbConnect <> 0
                 If cond.pen_alive <> 0 AndAlso Not bPenConnect Then
+                    ' The connect attempt is over: the next ConnectObvanor disconnects.
                     bPenConnect = True
+                    bConnectObvanor = False
                     frmMDI.DeviceConnectSuccess()
                     PenSleepTimerStart()
                 End If

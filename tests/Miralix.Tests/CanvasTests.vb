@@ -19,7 +19,9 @@ Public Class CanvasTests
         Next
         host.Show()
         gr.Show()
+        ' As SetFormGround does: a new book of one page, sized to the default work area.
         gr.CloseAllPage()
+        gr.SetInitWorkSheet()
         Return gr
     End Function
 

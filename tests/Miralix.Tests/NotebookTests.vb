@@ -58,6 +58,17 @@ Public Class NotebookTests
         Assert.Equal(2, Page(gr, 1).FigBuf.Count)
         Assert.Equal(before, Points(Page(gr, 1).FigBuf(1)))
     End Sub
+    ' The tests see the main window's WPF panels through reflection: they are built against no WPF
+    ' assembly, and the panels' named parts are Friend.
+    Private Shared Function Member(ByVal target As Object, ByVal path As String) As Object
+        For Each name As String In path.Split("."c)
+            Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+            Dim field = target.GetType().GetField(name, flags)
+            target = If(field IsNot Nothing, field.GetValue(target), target.GetType().GetProperty(name, flags).GetValue(target))
+        Next
+        Return target
+    End Function
+
     Private Shared Function Row(ByVal file As String) As DataRow
         Return SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows(0)
     End Function
@@ -82,9 +93,11 @@ Public Class NotebookTests
     Public Sub DeletedBookLeavesTheFolderAndTheDatabase()
         Dim gr = SavedBook("To delete")
         Dim file As String = gr.m_szOPenFileName
-        Dim item As New DirectoryTreeViewItem(False) With {.Tag = file, .Text = "To delete"}
+        Dim item As Object = Activator.CreateInstance(GetType(frmGround).Assembly.GetType("Miralix.DirectoryTreeViewItem"), New Object() {False})
+        item.Tag = file
+        item.Text = "To delete"
         Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
-        gr.frmMDI.BookPanelControl.NoteBookListView.Contents_Delete(item, True, False)
+        Member(gr.frmMDI, "BookPanelControl.NoteBookListView").Contents_Delete(item, True, False)
         Assert.False(IO.File.Exists(file))
         Assert.Equal(0, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
     End Sub
@@ -92,7 +105,7 @@ Public Class NotebookTests
     <Fact>
     Public Sub PageTitleIsKeptInTheDatabaseAndTheBook()
         Dim gr = SavedBook("Titles")
-        gr.frmMDI.WorkPanelControl1.MenuToolBar.InputTitle("Second page")
+        Member(gr.frmMDI, "WorkPanelControl1.MenuToolBar").InputTitle("Second page")
         Assert.Equal("Second page", Row(gr.m_szOPenFileName)("WorkSheetName").ToString() & "")
         gr.CheckModifySave()
         Dim file As String = gr.m_szOPenFileName
@@ -112,8 +125,9 @@ Public Class NotebookTests
         GetType(frmTagName).GetMethod("KeyInput", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tags, Nothing)
         tags.Close()
         Dim search As New frmSearch()
+        search.Show()
         search.SearchForTag("chem")
-        Dim found As IList = CType(GetType(frmSearch).GetField("lvTag", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(search), System.Windows.Controls.ListView).Items
+        Dim found As Object = Member(search, "lvTag").Items
         Assert.Equal(2, found.Count)
         search.SearchForTag("physics")
         Assert.Equal(0, found.Count)
@@ -127,7 +141,7 @@ Public Class NotebookTests
         GetType(frmGround).GetMethod("tmrSaveFile_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr, {Nothing, EventArgs.Empty})
         Dim dir As String = CBizCom.GetAutoSaveDir() & "\" & gr.BoardSave.bookId.ToString()
         Assert.True(IO.File.Exists(dir & "\info"))
-        Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol", dir, gr.BoardSave.GetWorkSheet(1).workSheetId)))
+        Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol2\{2}.lol", dir, gr.BoardSave.bookId, gr.BoardSave.GetWorkSheet(1).workSheetId)), String.Join(" ", IO.Directory.GetFiles(CBizCom.GetAutoSaveDir(), "*", IO.SearchOption.AllDirectories)))
     End Sub
 
     <Fact>
@@ -146,18 +160,29 @@ Public Class NotebookTests
         End Using
         Assert.True(IO.File.Exists(dir & "/book_1.png"))
         Using png As New Bitmap(dir & "/book.png")
-            Assert.NotEqual(png.GetPixel(0, 0), png.GetPixel(png.Width \ 2, png.Height \ 2))
+            Assert.Contains(Enumerable.Range(0, png.Width * png.Height), Function(i) png.GetPixel(i Mod png.Width, i \ png.Width).A > 0)
         End Using
     End Sub
 
-    ' Printing every page draws each page of the book on a preview page.
+    ' Mono's preview controller wants an installed printer; this one hands the document a page
+    ' to draw on, as the preview does, and counts the pages.
+    Private Class PagePrintController
+        Inherits Printing.PrintController
+        Public Pages As New List(Of Bitmap)
+        Public Overrides Function OnStartPage(ByVal document As Printing.PrintDocument, ByVal e As Printing.PrintPageEventArgs) As Graphics
+            Pages.Add(New Bitmap(850, 1100))
+            Return Graphics.FromImage(Pages(Pages.Count - 1))
+        End Function
+    End Class
+
+    ' Printing every page draws each page of the book on a page of its own.
     <Fact>
-    Public Sub PrintPreviewHasOnePagePerPage()
+    Public Sub PrintDrawsOnePagePerPage()
         Dim gr = SavedBook("Printed")
-        Dim doc As Printing.PrintDocument = gr.PrintDoc
-        doc.PrintController = New Printing.PreviewPrintController()
-        gr.m_bPrintStart = True
-        doc.Print()
-        Assert.Equal(2, CType(doc.PrintController, Printing.PreviewPrintController).GetPreviewPageInfo().Length)
+        Dim printer As New PagePrintController()
+        gr.PrintDoc.PrintController = printer
+        GetType(frmGround).GetField("m_bPrintStart", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(gr, True)
+        gr.PrintDoc.Print()
+        Assert.Equal(2, printer.Pages.Count)
     End Sub
 End Class

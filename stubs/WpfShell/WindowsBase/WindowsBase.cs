@@ -3,8 +3,25 @@
 // and their WPF-typed fields load and run in tests. Property values are kept; the dispatcher runs what it
 // is given at once; nothing draws. Tests copy it beside their assembly; it never ships with the program.
 
+namespace System.Runtime.CompilerServices
+{
+    [System.AttributeUsage(System.AttributeTargets.Method)]
+    internal sealed class ModuleInitializerAttribute : System.Attribute { }
+}
+
 namespace System.Windows
 {
+    internal static class PackScheme
+    {
+        /// <summary>As WPF does when it loads: pack:// URIs (the program's resource paths) become valid.</summary>
+        [System.Runtime.CompilerServices.ModuleInitializer]
+        internal static void Register()
+        {
+            if (!System.UriParser.IsKnownScheme("pack"))
+                System.UriParser.Register(new System.GenericUriParser(System.GenericUriParserOptions.GenericAuthority), "pack", -1);
+        }
+    }
+
     /// <summary>A property's value when nothing set it: a new shell object where the type has one, else the default.</summary>
     public static class ShellValue
     {
