@@ -605,6 +605,10 @@ Partial Public Class DropBoxPanelControl
     Sub SetOwnerHandle(ByVal hWnd As MDIParent1forWPF, ByVal _frmGr As System.Windows.Forms.Form)
         frmMDI = hWnd
         frmGr = _frmGr
+        ' The three book lists work through the same owners.
+        For Each list As FilePathTreeViewControl In {NoteBookListView, ImportFileList, BroadCastList}
+            list.SetOwnerHandle(hWnd, CType(_frmGr, frmGround))
+        Next
     End Sub
 
     Function GetCurrentCollectionPath() As String

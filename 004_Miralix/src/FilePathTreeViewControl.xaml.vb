@@ -96,6 +96,11 @@ Partial Public Class FilePathTreeViewControl
 
     End Sub
 
+    Public Sub SetOwnerHandle(ByVal hWnd As MDIParent1forWPF, ByVal _frmGr As frmGround)
+        frmMDI = hWnd
+        frmGr = _frmGr
+    End Sub
+
     Public Sub New()
         ' This call is required by the designer.
         InitializeComponent()

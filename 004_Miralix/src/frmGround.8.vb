@@ -143,7 +143,7 @@ Partial Public Class frmGround
             If bSelectFigure Then
                 ' A selected figure is always written as JPEG, whatever the extension. SendToEmail
                 ' picks a .jpg name for this case.
-                Image(0).Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                Image(0).Save(Path.GetFullPath(fileName), System.Drawing.Imaging.ImageFormat.Jpeg)
             Else
                 Dim S2T As New CSaveToTiff
                 S2T.ConvertImgToPdf(Image, Image.Length, fileName)
@@ -317,6 +317,8 @@ Partial Public Class frmGround
                 fig.m_WorkAreaCur = picMain.ClientSize
             Next
         End If
+        ' GDI+ takes the name as given: the full path has this system's separators.
+        fileName = Path.GetFullPath(fileName)
         Try
             ' The extension is compared case-insensitively. Any extension not listed writes no
             ' file.

@@ -33,10 +33,6 @@ Public Class SharingTests
         SqliteHelper.CreateDB()
         Dim gr = CanvasTests.NewPage()
         gr.PushBoardSave()
-        ' Pages as the pen's calibration leaves them (the work-area rectangles are not set up here yet).
-        For Each ws As CWorkSheet In gr.BoardSave.WorkSheets
-            ws.calibrationRect = New Rectangle(0, 0, 600, 800)
-        Next
         gr.m_szOPenFileName = String.Format("{0}\{1}.lol2", CBizCom.DEFAULT_PATH, name)
         gr.BoardSave.bookName = name
         gr.CheckModifySave()
@@ -80,6 +76,9 @@ Public Class SharingTests
                             ElseIf TypeOf frm Is frmTwitter Then
                                 CType(frm, frmTwitter).txtMessage.Text = "Minutes of today"
                                 CType(frm, frmTwitter).btnUpLoad.PerformClick()
+                            Else
+                                Console.WriteLine("Closing " & frm.Text)
+                                frm.Close()
                             End If
                         End Sub)
             gr.SendToTwitter()
@@ -101,7 +100,6 @@ Public Class SharingTests
         gr.SendToEmail(False)
         gr.TranslateToEmail("Call the printer on Monday")
         Dim sent = Directory.GetDirectories(mails).OrderBy(Function(d) d).ToArray()
-        For Each d In sent : Console.WriteLine(d & ": " & String.Join(",", Directory.GetFiles(d)) & File.ReadAllText(Path.Combine(d, "mail.txt"))) : Next
         Assert.Equal(3, sent.Length)
         Dim heads = {New Byte() {&HFF, &HD8}, Text.Encoding.ASCII.GetBytes("%P")}
         For i As Integer = 0 To 1

@@ -410,6 +410,7 @@ namespace System.Windows.Controls
     public class UIElementCollection : System.Collections.ArrayList
     {
         public new int Add(global::System.Windows.UIElement a0) { return base.Add(a0); }
+        public new global::System.Windows.UIElement this[int a0] { get { return (global::System.Windows.UIElement)base[a0]; } set { base[a0] = value; } }
     }
     public class UserControl : System.Windows.Controls.ContentControl
     {
