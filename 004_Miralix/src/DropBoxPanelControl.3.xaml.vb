@@ -572,8 +572,8 @@ Partial Public Class DropBoxPanelControl
                         Return False
                     End If
 
-                    'reset the counting
-                    Me.updataCount = targetList.Count + 1
+                    'reset the counting: one PDF a book, counted by this loop and by its upload's callback
+                    Me.updataCount = 1 + 1
                     frmMDI.DropChangeBookLoadingMaxValue(Me.updataCount - 1)
                     Me.nFileCount = 0
 

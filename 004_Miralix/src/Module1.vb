@@ -1401,7 +1401,6 @@ Module Module1
     Public g_OneNoteNotebookId As String = ""
     Public g_OneNoteUsrID As String = ""
     Public g_OneNoteUsrName As String = ""
-    Public g_EverNoteUsrName As String = ""
     Public g_DropboxUsrName As String = ""
 
     Public bOnenoteLogin As Boolean = False
@@ -1415,8 +1414,6 @@ Module Module1
 
     Public bDropBoxStop As Integer = DropBoxProcess.NONE
     Public bDropBoxQuit As Boolean = False
-
-    Public bEvernoteStop As Integer = DropBoxProcess.NONE
 
     Public bPenConnect As Boolean = False
     Public bUSBPenConnect As Boolean = False

@@ -1259,8 +1259,16 @@ Partial Public Class frmGround
         frmMDI.RefreshPreview(bAll, bCurrent)
     End Sub
 
+    ''' <summary>
+    ''' Makes page nIdx the current page and shows it, as the page list and the live session ask;
+    ''' False when the book has no such page.
+    ''' </summary>
     Public Function SetPage(ByVal nIdx As Integer) As Boolean
-        Return frmMDI.SetPage(nIdx)
+        If BoardSave Is Nothing OrElse nIdx < 0 OrElse nIdx >= BoardSave.Cnt() Then Return False
+        If RTB IsNot Nothing Then RTB_LostFocus(True)
+        BoardSave.SetOffSet(nIdx)
+        DoTimeTravel(BoardSave, False, True)
+        Return True
     End Function
 
     Public Sub SetPopupCenter(ByVal frm As Form)
@@ -1443,6 +1451,8 @@ Partial Public Class frmGround
         Invoke(New MethodInvoker(Sub()
                                      bImporting = False
                                      DIOpenFileFullPath = Path.Combine(CBizCom.DEFAULT_PATH, IMPORT_FOLDER, BoardSave.bookName & ".lol2")
+                                     ' The new book is the open one: DI_SaveFile zips into m_szOPenFileName.
+                                     m_szOPenFileName = DIOpenFileFullPath
                                      DI_SaveFile()
                                      DoTimeTravel(BoardSave, True, True)
                                  End Sub))

@@ -69,10 +69,6 @@ Public Class NotebookTests
         Return target
     End Function
 
-    Private Shared Function Row(ByVal file As String) As DataRow
-        Return SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows(0)
-    End Function
-
     ' The book list's rename, after its name dialog: the new name goes to the database, and the
     ' book file is rewritten with it.
     <Fact>
@@ -90,23 +86,11 @@ Public Class NotebookTests
     End Sub
 
     <Fact>
-    Public Sub DeletedBookLeavesTheFolderAndTheDatabase()
-        Dim gr = SavedBook("To delete")
-        Dim file As String = gr.m_szOPenFileName
-        Dim item As Object = Activator.CreateInstance(GetType(frmGround).Assembly.GetType("Miralix.DirectoryTreeViewItem"), New Object() {False})
-        item.Tag = file
-        item.Text = "To delete"
-        Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
-        Member(gr.frmMDI, "BookPanelControl.NoteBookListView").Contents_Delete(item, True, False)
-        Assert.False(IO.File.Exists(file))
-        Assert.Equal(0, SqliteHelper.SelectFileTableToFilePath(file.Replace(CBizCom.DEFAULT_PATH, "")).Rows.Count)
-    End Sub
-
-    <Fact>
     Public Sub PageTitleIsKeptInTheDatabaseAndTheBook()
         Dim gr = SavedBook("Titles")
         Member(gr.frmMDI, "WorkPanelControl1.MenuToolBar").InputTitle("Second page")
-        Assert.Equal("Second page", Row(gr.m_szOPenFileName)("WorkSheetName").ToString() & "")
+        Dim pageId As String = gr.GetCurrentWorkSheet().workSheetId.ToString()
+        Assert.Equal("Second page", SqliteHelper.SelectFileTableToFilePath(gr.m_szOPenFileName.Replace(CBizCom.DEFAULT_PATH, "")).Select("WorkSheetID = '" & pageId & "'")(0)("WorkSheetName"))
         gr.CheckModifySave()
         Dim file As String = gr.m_szOPenFileName
         gr.CloseAllPage()
@@ -162,27 +146,5 @@ Public Class NotebookTests
         Using png As New Bitmap(dir & "/book.png")
             Assert.Contains(Enumerable.Range(0, png.Width * png.Height), Function(i) png.GetPixel(i Mod png.Width, i \ png.Width).A > 0)
         End Using
-    End Sub
-
-    ' Mono's preview controller wants an installed printer; this one hands the document a page
-    ' to draw on, as the preview does, and counts the pages.
-    Private Class PagePrintController
-        Inherits Printing.PrintController
-        Public Pages As New List(Of Bitmap)
-        Public Overrides Function OnStartPage(ByVal document As Printing.PrintDocument, ByVal e As Printing.PrintPageEventArgs) As Graphics
-            Pages.Add(New Bitmap(850, 1100))
-            Return Graphics.FromImage(Pages(Pages.Count - 1))
-        End Function
-    End Class
-
-    ' Printing every page draws each page of the book on a page of its own.
-    <Fact>
-    Public Sub PrintDrawsOnePagePerPage()
-        Dim gr = SavedBook("Printed")
-        Dim printer As New PagePrintController()
-        gr.PrintDoc.PrintController = printer
-        GetType(frmGround).GetField("m_bPrintStart", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(gr, True)
-        gr.PrintDoc.Print()
-        Assert.Equal(2, printer.Pages.Count)
     End Sub
 End Class

@@ -11,11 +11,12 @@ Public Class StreamingTests
     Implements IDisposable
 
     Private ReadOnly server As Process
+    Private ReadOnly uploads As String = Path.Combine(Path.GetTempPath(), "streamup" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Dim webPort = FreePort(), sockPort = FreePort()
         Dim exe = Path.GetFullPath(Path.Combine(ThisFile(), "../../../stubs/StreamServer/bin/Debug/StreamServer.exe"))
-        server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} ""{3}""", exe, webPort, sockPort, Path.Combine(Path.GetTempPath(), "streamup"))) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} ""{3}""", exe, webPort, sockPort, uploads)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         server.StandardOutput.ReadLine() ' it has started listening
         SetRegistryKey("MeetingServer", "127.0.0.1")
         SetRegistryKey("MeetingWebPort", webPort.ToString())
@@ -95,8 +96,35 @@ Public Class StreamingTests
         Assert.Equal(1, CanvasTests.Figures(host.frmGr).Count)
         ' A received stroke joins the sender's list of the page until the stream ends.
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
-        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
-        ' Press, two moves and the lift went on the wire.
-        Assert.Equal(4, CType(m_RecvFigList(hostId)(0), CFigure).m_Stroke.Count)
+        ' Press, two moves and the lift went on the wire, each in a message of its own.
+        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1 AndAlso CType(m_RecvFigList(hostId)(0), CFigure).m_Stroke.Count = 4))
+    End Sub
+
+    ' The owner ends the session: the book is saved and, answered Yes, uploaded to the server.
+    <Fact>
+    Public Sub TheOwnerEndsTheSessionAndTheBookIsUploaded()
+        Dim host = Window(), joiner = Window()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Thread.Sleep(1000)
+        Application.DoEvents()
+        host.frmGr.m_nMode = 90
+        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
+        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
+        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
+        SqliteHelper.CreateDB()
+        host.frmGr.m_szOPenFileName = CBizCom.DEFAULT_PATH & "\Lesson.lol2"
+        Dim yes As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler yes.Tick, Sub()
+                                 For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToArray()
+                                     frm.DialogResult = DialogResult.Yes
+                                 Next
+                             End Sub
+        yes.Start()
+        host.DisconnectStream(50)
+        Assert.True(WaitFor(Function() Directory.GetFiles(uploads).Length = 1))
+        yes.Stop()
+        Assert.False(m_bStreamConnect)
     End Sub
 End Class
