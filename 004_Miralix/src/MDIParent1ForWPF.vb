@@ -653,8 +653,8 @@ Partial Public Class MDIParent1forWPF
 #Region "Device Pen"
 
     ''' <summary>
-    ''' bConnectObvanor blocks overlapping connect attempts. Shown code clears it only in
-    ''' DeviceConnectFail.
+    ''' bConnectObvanor blocks overlapping connect attempts. DeviceConnectFail, the reader's
+    ''' connected pen (frmGround.ReadQMessage) and DisConnectPen clear it.
     ''' </summary>
     Public Sub ConnectObvanor()
         If bConnectObvanor Then

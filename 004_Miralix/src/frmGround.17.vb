@@ -716,10 +716,10 @@ Partial Public Class frmGround
     End Sub
 
     Public Function ThreadOnenoteStop() As Object
-        If (Me.m_ReadQThread IsNot Nothing) Then
-            Me.m_ReadQThreadStop = True
-            Me.m_ReadQThread.Abort()
-            Me.m_ReadQThread = Nothing
+        If (Me.m_OnenotePushThread IsNot Nothing) Then
+            Me.m_OnenoteThreadStop = True
+            Me.m_OnenotePushThread.Abort()
+            Me.m_OnenotePushThread = Nothing
         End If
         Return 0
     End Function

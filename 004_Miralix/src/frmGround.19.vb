@@ -1450,7 +1450,8 @@ Partial Public Class frmGround
         Next
         Invoke(New MethodInvoker(Sub()
                                      bImporting = False
-                                     DIOpenFileFullPath = Path.Combine(CBizCom.DEFAULT_PATH, IMPORT_FOLDER, BoardSave.bookName & ".lol2")
+                                     ' Import books are named by their date, as their DIImportFile rows (DIPushBoardSave).
+                                     DIOpenFileFullPath = Path.Combine(CBizCom.DEFAULT_PATH, IMPORT_FOLDER, Date.Now.ToString("yyyyMMdd") & ".lol2")
                                      ' The new book is the open one: DI_SaveFile zips into m_szOPenFileName.
                                      m_szOPenFileName = DIOpenFileFullPath
                                      DI_SaveFile()
