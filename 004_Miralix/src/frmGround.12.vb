@@ -28,7 +28,8 @@ Partial Public Class frmGround
             ' The gallery image is preferred as the page background; otherwise the current
             ' background is cloned along with its Tag.
             If System.IO.File.Exists(filenew) = True Then
-                imgold = New Bitmap(filenew)
+                ' Read through the file API, which takes the \ path on every platform.
+                imgold = New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(filenew)))
                 imgold.Tag = "no_01.png"
             Else
                 imgold = CType(picMain.BackgroundImage.Clone, Image)
