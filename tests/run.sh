@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds the solution and runs every test assembly under Mono (call it inside Xvfb: see README.md).
-# The program's tests (Miralix.Tests) run one class per process, each with a HOME of its own, since the
+# The program's tests (Miralix.Tests) run one test per process, each with a HOME of its own, since the
 # program keeps its registry, books and database under HOME and its state in shared modules.
 set -eu
 cd "$(dirname "$0")/.."
@@ -12,9 +12,9 @@ rc=0
 libs=$(ls tests/*/bin/Debug/*.Tests.dll | grep -v Miralix.Tests)
 HOME=$(mktemp -d) MONO_IOMAP=all mono --debug "$runner" $libs -noshadow -parallel none | tee -a /tmp/xunit.out
 [ "${PIPESTATUS[0]}" = 0 ] || rc=1
-for class in $(sed -n 's/^Public Class \([A-Za-z]*Tests\).*/\1/p' tests/Miralix.Tests/*.vb); do
+for method in $(awk '/^Public Class [A-Za-z]*Tests/ {c=$3} /<Fact>/ {f=1; next} f && /Public Sub/ {sub(/\(.*/, "", $3); print c "." $3; f=0}' tests/Miralix.Tests/*.vb); do
   HOME=$(mktemp -d) MONO_IOMAP=all timeout 600 mono --debug "$runner" tests/Miralix.Tests/bin/Debug/Miralix.Tests.dll \
-    -noshadow -parallel none -class "Miralix.Tests.$class" | tee -a /tmp/xunit.out
+    -noshadow -parallel none -method "Miralix.Tests.$method" | tee -a /tmp/xunit.out
   [ "${PIPESTATUS[0]}" = 0 ] || rc=1
 done
 awk '/Total: +[0-9]+, Errors: +[0-9]+, Failed: +[0-9]+/ {
