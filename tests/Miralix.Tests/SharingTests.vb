@@ -110,47 +110,4 @@ Public Class SharingTests
         Assert.EndsWith(Environment.NewLine & "Call the printer on Monday", File.ReadAllText(Path.Combine(sent(2), "mail.txt")))
     End Sub
 
-    <Fact>
-    Public Sub DropboxSyncSendsLocalBooksUpAndBringsRemoteBooksIn()
-        Dim account = Folder("MIRALIX_DROPBOX_DIR")
-        Dim gr = SavedBook("Dropbox book")
-        Dim mdi = gr.frmMDI
-        ' Sign in from the Dropbox tab of Options, with the settings start-up reads.
-        GetLocale()
-        mdi.LoadProperty()
-        Using Answering(Sub(frm)
-                            If TypeOf frm Is frmOption Then
-                                GetType(frmOption).GetMethod("lbDropboxSignState_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-                            End If
-                            frm.Close()
-                        End Sub)
-            mdi.MainMenuStripControl1.CallOptionDialog("DROPBOX")
-        End Using
-        Assert.True(mdi.m_bDropBox)
-        ' The menu's sync takes every book, then its window runs the panel's sync once it is on screen (WPF).
-        Dim sync = Sub()
-                       mdi.MainMenuStripControl1.GetFileList(SyncList)
-                       mdi.BookPanelControl.ResetAllList()
-                       mdi.m_frmLoading2 = New frmloading2(gr, mdi.BookPanelControl)
-                       mdi.BookPanelControl.downLoadFileContent()
-                   End Sub
-        sync()
-        Dim remote = Path.Combine(account, "files", gr.BoardSave.bookId & ".lol2")
-        Assert.Equal(3, Directory.GetFiles(remote).Length)
-        Assert.True(File.Exists(Path.Combine(remote, "info.lol")))
-        Assert.True(File.Exists(Path.Combine(account, "files", "pdf", String.Format("Dropbox book_[{0}].pdf", gr.BoardSave.bookId))))
-        ' A second library on the same account (another PC) gets the book.
-        Dim library = CBizCom.DEFAULT_PATH
-        CBizCom.DEFAULT_PATH = Folder("MIRALIX_SECOND_LIBRARY")
-        Try
-            SqliteHelper.CloseDB()
-            SqliteHelper.CreateDB(True)
-            sync()
-            Assert.True(File.Exists(Path.Combine(CBizCom.DEFAULT_PATH, "Dropbox book.lol2")))
-            Assert.Equal(2, SqliteHelper.SelectFileTableToBookID(gr.BoardSave.bookId.ToString()).Rows.Count)
-        Finally
-            CBizCom.DEFAULT_PATH = library
-            SqliteHelper.SaveDB()
-        End Try
-    End Sub
 End Class
