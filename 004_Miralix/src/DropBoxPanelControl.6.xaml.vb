@@ -285,6 +285,35 @@ Partial Public Class DropBoxPanelControl
         m_DropboxOldfile.Clear()
     End Sub
 
+    ''' <summary>
+    ''' The cloud clipboard: copied figures are written as a page's figures are (.lol) and go to /Cloud/Figure.lol, where
+    ''' a paste on any PC of the account finds them.
+    ''' </summary>
+    Public Sub CopyCloudFigure(ByVal figures As ArrayList)
+        Directory.CreateDirectory(CBizCom.DEFAULT_PATH & "\Cloud")
+        Using fs As New FileStream(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol", FileMode.Create)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, figures)
+        End Using
+        UploadCloudFigure()
+    End Sub
+
+    ''' <summary>
+    ''' The figures last copied to the cloud clipboard, sized to the canvas as a loaded page's are; Nothing when there
+    ''' are none.
+    ''' </summary>
+    Public Function PasteCloudFigure(ByVal curSize As System.Drawing.Size) As ArrayList
+        DownLoadCloudFigure()
+        If Not File.Exists(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol") Then Return Nothing
+        Dim figures As ArrayList
+        Using fs As New FileStream(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol", FileMode.Open, FileAccess.Read)
+            figures = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(fs), ArrayList)
+        End Using
+        For Each fig As CFigure In figures
+            fig.ZoomFigure(curSize)
+        Next
+        Return figures
+    End Function
+
     ''' <summary>Collects every item under a tree item into m_localfile.</summary>
     Private Sub CollectionFile(ByVal item As DirectoryTreeViewItem)
         For Each child As DirectoryTreeViewItem In item.Items

@@ -166,7 +166,20 @@ Partial Public Class DropBoxPanelControl
 
             If bookFileName.Contains(".lol2") = False Then bookFileName &= ".lol2"
 
-            bookFileName = CheckFileNameToChange(String.Format("{0}\{1}", DEFAULT_PATH, bookFileName), True, String.Empty)
+            ' A local book of the same name is another book: the user overwrites it (3), or the new book takes the next
+            ' free name (1 another name, 2 new).
+            Dim bOverwrite As Boolean = False
+            If System.IO.File.Exists(DEFAULT_PATH & "\" & bookFileName) Then
+                Using warning As New DropBoxwarning
+                    warning.ShowDialog()
+                    bOverwrite = (warning.m_ReturnIndex = 3)
+                End Using
+            End If
+            If Not bOverwrite Then
+                bookFileName = CheckFileNameToChange(String.Format("{0}\{1}", DEFAULT_PATH, bookFileName), True, String.Empty)
+            Else
+                DeleteFileTableToFilePath("\" & bookFileName)
+            End If
 
             Dim nLenght As Integer = DEFAULT_PATH.Length
             ' This keeps the full path within 250 characters. For example, with a 40-character

@@ -227,6 +227,9 @@ Partial Public Class MDIParent1forWPF
 
     End Sub
     Public Sub ShowfullScreenGuide(ByVal tmr As Integer)
+        ' The guide is a toast that leaves full screen when clicked; one already shown stays.
+        If Application.OpenForms.OfType(Of ToastForm)().Any() Then Exit Sub
+        ShowToast(tmr, CBizCom.PSMGetString(1427))
     End Sub
 
     Public Sub ShowAttentionScreen(ByVal onOff As Boolean)
@@ -339,6 +342,7 @@ Partial Public Class MDIParent1forWPF
             Me.Size = screenBounds.Size
 
             Me.ResumeLayout()
+            frmGr.btnExitFullScreen.Visible = True
 
 
             ' Lets pending layout and paint messages run before the guide is shown.

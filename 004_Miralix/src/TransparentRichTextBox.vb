@@ -378,65 +378,19 @@ Public Class TransparentRichTextBox
     End Sub
 
     ''' <summary>
-    ''' Renders charFrom to charTo of the rich edit behind rHandle onto g. Returns the rich
-    ''' edit's reply to EM_FORMATRANGE.
+    ''' Renders charFrom to charTo of the rich edit behind rHandle onto g, on its back colour, in
+    ''' its font, colour and alignment, wrapped to MarginBounds. Returns the index after the last
+    ''' character drawn.
     ''' </summary>
     Public Function Print(ByVal rHandle As IntPtr, ByVal charFrom As Integer, ByVal charTo As Integer, ByVal MarginBounds As RectangleF, ByVal PageBounds As RectangleF, ByVal spacing As Integer, g As System.Drawing.Graphics) As Int32
-
-        ' Converts pixel bounds to the rich edit's layout units. For example, GLOBAL_DPIX = 96
-        ' gives a factor of 18, so 100 px becomes 1800.
-        Dim scaleFactor As Double = 1728 / GLOBAL_DPIX
-        Dim cRange As CHARRANGE
-
-        cRange.cpMin = charFrom
-        cRange.cpMax = charTo
-
-        Dim fRange As FORMATRANGE
-
-        Dim hdc As IntPtr
-        Dim wParam As IntPtr = IntPtr.Zero
-        Dim lParam As IntPtr = IntPtr.Zero
-        Dim res As IntPtr = IntPtr.Zero
-        Dim rect As RECT
-        Dim rect2 As RECT
-
-        rect2.Top = CInt(MarginBounds.Top * scaleFactor)
-        rect2.Bottom = CInt(MarginBounds.Bottom * scaleFactor)
-        rect2.Left = CInt(MarginBounds.Left * scaleFactor)
-        rect2.Right = CInt(MarginBounds.Right * scaleFactor)
-
-        rect.Top = CInt(PageBounds.Top * scaleFactor)
-        rect.Bottom = CInt(PageBounds.Bottom * scaleFactor)
-        rect.Left = CInt(PageBounds.Left * scaleFactor)
-        rect.Right = CInt(PageBounds.Right * scaleFactor)
-
+        Dim box As RichTextBox = CType(Control.FromHandle(rHandle), RichTextBox)
+        Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.NoPadding
+        If box.SelectionAlignment = HorizontalAlignment.Center Then flags = flags Or TextFormatFlags.HorizontalCenter
+        If box.SelectionAlignment = HorizontalAlignment.Right Then flags = flags Or TextFormatFlags.Right
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-        g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        ' While the HDC is held, g must not be used for GDI+ drawing. It is released only
-        ' after the message returns.
-        hdc = g.GetHdc()
-
-        fRange.chrg = cRange
-        fRange.hdc = hdc
-        fRange.hdcTarget = hdc
-        fRange.rc = rect2
-        fRange.rcPage = rect
-        Dim lpfr As IntPtr
-        ' A non-zero wParam makes the control draw, not just measure.
-        wParam = New IntPtr(1)
-
-        lpfr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(fRange))
-
-        System.Runtime.InteropServices.Marshal.StructureToPtr(fRange, lpfr, False)
-
-        res = SendMessageA(rHandle, EM_FORMATRANGE, wParam, lpfr)
-        ' The native copy is only needed for the duration of the synchronous SendMessage, so
-        ' it is freed right after.
-        System.Runtime.InteropServices.Marshal.FreeCoTaskMem(lpfr)
-        g.ReleaseHdc(hdc)
-
-        Return res.ToInt32
-
+        g.FillRectangle(New SolidBrush(box.BackColor), PageBounds)
+        TextRenderer.DrawText(g, box.Text.Substring(charFrom, charTo - charFrom), box.Font, Rectangle.Round(MarginBounds), box.ForeColor, flags)
+        Return charTo
     End Function
 
 #Region "Disable Mouse Wheel Scroll For RichTextBoxes"

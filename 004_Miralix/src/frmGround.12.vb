@@ -373,7 +373,8 @@ Partial Public Class frmGround
 
     Public Property HScrollPos() As Integer
         Get
-            Return GetScrollPos(Me.Handle, SB_HORZ)
+            ' The thumb position of the form's own scrolling, in pixels.
+            Return -AutoScrollPosition.X
         End Get
         Set(ByVal value As Integer)
             ' SetScrollPos only moves the scroll box; it does not scroll the window contents.
@@ -382,7 +383,8 @@ Partial Public Class frmGround
     End Property
     Public Property VScrollPos() As Integer
         Get
-            Return GetScrollPos(Me.Handle, SB_VERT)
+            ' The thumb position of the form's own scrolling, in pixels.
+            Return -AutoScrollPosition.Y
         End Get
         Set(ByVal value As Integer)
             SetScrollPos(Me.Handle, SB_VERT, value, True)

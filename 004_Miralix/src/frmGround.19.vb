@@ -104,14 +104,19 @@ Partial Public Class frmGround
                     m_nSubMode = 0
                 End If
                 If m_SelFig.Count > 0 Then m_ptSelCenter = GetSelCenter()
+                ' Each drag may resize the group until the lift finds it too small.
+                m_GroupFig.m_bDrawOK = True
             Case 9
                 If RTB IsNot Nothing Then RTB_LostFocus(True)
         End Select
     End Sub
 
+    ''' <summary>
+    ''' The selection's centre in the edit layer's coordinates, where the drag points lie.
+    ''' </summary>
     Private Function GetSelCenter() As PointF
-        If m_GroupFig.IsExistGroup() Then Return m_GroupFig.m_Fig.GetCenterPoint()
-        Return CType(m_SelFig(0), CFigure).GetCenterPoint()
+        Dim fig As CFigure = If(m_GroupFig.IsExistGroup(), m_GroupFig.m_Fig, CType(m_SelFig(0), CFigure))
+        Return picEditLayer.PointToClient(picMain.PointToScreen(Point.Round(fig.GetCenterPointWithRate())))
     End Function
 
     ''' <summary>
@@ -849,6 +854,7 @@ Partial Public Class frmGround
                     cp.m_GroupParent = Nothing
                     m_ClipFig.Add(cp)
                 Next
+                If frmMDI.m_bDropBox Then frmMDI.BookPanelControl.CopyCloudFigure(m_ClipFig)
                 BoardSave.ResetPasteCnt()
                 Dim bmp As New Bitmap(m_Bmp.Width, m_Bmp.Height)
                 Using g As Graphics = Graphics.FromImage(bmp)
@@ -876,6 +882,7 @@ Partial Public Class frmGround
     ''' </summary>
     Public Sub DoPasteEvent()
         If RTB IsNot Nothing Then Exit Sub
+        If frmMDI.m_bDropBox Then m_ClipFig = If(frmMDI.BookPanelControl.PasteCloudFigure(picMain.Size), m_ClipFig)
         If m_ClipFig IsNot Nothing AndAlso m_ClipFig.Count > 0 Then
             BoardSave.AddPasteCnt()
             Dim d As Integer = INCRE_POINT * BoardSave.GetPasteCnt()
@@ -1144,7 +1151,7 @@ Partial Public Class frmGround
         Try
             recog = New PenRecognize.InputRecognition(Me, GetOCRSelectLanguage(), G_APP_NAME)
             If Not recog.InitRecognition() Then
-                ViewInkRcogInstallInfo(0)
+                CBizCom.PNFMsgBox(CBizCom.PSMGetString(1237))
                 Return Nothing
             End If
             For Each fig As CFigure In figs
@@ -1186,8 +1193,14 @@ Partial Public Class frmGround
         If Not String.IsNullOrEmpty(sText) Then TransTextToMake(sText, rect)
     End Sub
 
+    ''' <summary>
+    ''' Points the user to the download of the handwriting recognizer (nType 0 or 1) or of a language pack.
+    ''' </summary>
     Public Sub ViewInkRcogInstallInfo(ByVal nType As Integer)
-        CBizCom.PNFMsgBox(CBizCom.PSMGetString(1237))
+        Dim dlg As New frmInkRecogInstall()
+        dlg.m_nChanel = nType
+        dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 #End Region
 

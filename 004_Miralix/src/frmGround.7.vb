@@ -123,6 +123,7 @@ Partial Public Class frmGround
                             ClearGabageEraser()
                         ElseIf m_nSubMode = 59 Then
                             If m_GroupFig.IsExistGroup() Then
+                                m_GroupFig.MoveGroupLast(m_nSubMode, GetEditPoint(Point.Round(m_ptMouseUp)), GetEditPoint(Point.Round(m_ptMouseDown)), m_GroupFig.m_Fig.GetCenterPointWithRate(), Nothing)
                                 m_GroupFig.ReMakeFigure()
                             Else
                                 Dim fg As CFigure

@@ -53,6 +53,7 @@ Partial Public Class frmGround
         ' The name combines book name and id. For example, book "Notes" with id "12" is saved as
         ' DEFAULT_PATH\Cache\Notes_[12].pdf, and a later export of the same book replaces it.
         Dim savePdfPath As String = BizCom.CBizCom.DEFAULT_PATH & "\Cache\" & bookName & "_[" & bookId & "].pdf"
+        IO.Directory.CreateDirectory(BizCom.CBizCom.DEFAULT_PATH & "\Cache\")
 
         SaveFileToPdf(CType(bd, CRedo), savePdfPath, False)
 

@@ -99,12 +99,16 @@ Public Class CanvasEditTests
         CanvasTests.Drag(gr, New PointF(30, 30), New PointF(30, 30))
         Assert.NotNull(gr.RTB)
         gr.RTB.Text = "Hello"
+        gr.RTB.ForeColor = Color.Red
         gr.SetPen()
         Assert.Null(gr.RTB)
         Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
         Assert.Equal(9, fig.m_nMode)
         Assert.Equal("Hello", fig.m_text)
         Assert.Equal(30.0F, fig.m_Rect.X)
+        ' The text is drawn on the page in the box's colour.
+        Dim rc = Rectangle.Round(fig.m_Rect)
+        Assert.Contains(Enumerable.Range(rc.Left, rc.Width).SelectMany(Function(x) Enumerable.Range(rc.Top, rc.Height).Select(Function(y) gr.m_Bmp.GetPixel(x, y))), Function(px) px.ToArgb() = fig.m_Color.ToArgb())
         ' A box left empty makes no figure.
         gr.SetModeChange(9, 9)
         CanvasTests.Drag(gr, New PointF(30, 100), New PointF(30, 100))
@@ -127,6 +131,28 @@ Public Class CanvasEditTests
     End Sub
 
     <Fact>
+    Public Sub ImageFileDroppedOnThePageBecomesAnImageAtTheDropPoint()
+        Dim gr = CanvasTests.NewPage()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "drop" & Guid.NewGuid().ToString("N") & ".png")
+        Using img As New Bitmap(40, 30)
+            Using g = Graphics.FromImage(img)
+                g.Clear(Color.Lime)
+            End Using
+            img.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        ' The drag events as WinForms raises them, with the drop point in screen coordinates.
+        Dim pt = gr.picMain.PointToScreen(New Point(100, 80))
+        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, pt.X, pt.Y, DragDropEffects.Copy, DragDropEffects.None)
+        For Each sEvent In {"OnDragEnter", "OnDragDrop"}
+            GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr.picMain, {args})
+        Next
+        Assert.Equal(DragDropEffects.Copy, args.Effect)
+        Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
+        Assert.Equal(New RectangleF(80, 65, 40, 30), fig.m_Rect)
+        Assert.Equal(Color.Lime.ToArgb(), gr.m_Bmp.GetPixel(100, 80).ToArgb())
+    End Sub
+
+    <Fact>
     Public Sub ZoomScalesThePageAndItsFigures()
         Dim gr = NewPageWithStrokes()
         Dim w = gr.picMain.Width
@@ -137,6 +163,8 @@ Public Class CanvasEditTests
         Assert.Equal(rc.Width * 1.5, fig.m_Rect.Width, 1)
         Assert.Equal(rc.Y * 1.5, fig.m_Rect.Y, 1)
         Assert.True(gr.m_Bmp.GetPixel(CInt(rc.X * 1.5) + 10, CInt(rc.Y * 1.5)).A > 0)
+        ' The enlarged page scrolls within the canvas.
+        Assert.True(gr.AutoScroll And gr.DisplayRectangle.Width > gr.picMain.Width)
         ' Past the end of the table nothing changes; step 0 goes back to the full size.
         gr.Zoom(5)
         Assert.Equal(CInt(w * 1.5), gr.picMain.Width)
@@ -161,6 +189,50 @@ Public Class CanvasEditTests
         gr.GetSavedBoardNext()
         Assert.Equal(160.0F, CType(Assert.Single(CanvasTests.Figures(gr)), CFigure).m_Rect.Y)
         Assert.Equal(0, gr.m_Bmp.GetPixel(90, 40).A)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionHandlesRotateAndResizeIt()
+        Dim gr = NewPageWithStrokes()
+        Dim fig = CanvasTests.Figures(gr).Cast(Of CFigure)().First()
+        gr.SetEditFig()
+        EditDrag(gr, New PointF(90, 40), New PointF(90, 40))
+        ' The handle above the frame turns the stroke about its centre (90, 50): a quarter turn
+        ' clockwise stands its line upright.
+        Dim sel = fig.GetSelectRect()
+        EditDrag(gr, New PointF(90, sel.Y - 30), New PointF(120, sel.Y - 20), New PointF(150, 50))
+        Assert.Equal(New RectangleF(80, 0, 20, 100), Rectangle.Round(fig.m_Rect))
+        Assert.True(gr.m_Bmp.GetPixel(100, 20).A > 0, "upright line drawn")
+        Assert.Equal(0, gr.m_Bmp.GetPixel(60, 40).A)
+        ' The bottom handle stretches it about the same centre, keeping its proportions.
+        sel = fig.GetSelectRect()
+        EditDrag(gr, New PointF(90, sel.Bottom), New PointF(90, sel.Bottom + 10), New PointF(90, sel.Bottom + 20))
+        Assert.InRange(fig.m_Rect.Height, 130, 140)
+        Assert.Equal(5, fig.m_Rect.Height / fig.m_Rect.Width, 1)
+        Assert.Equal(New PointF(90, 50), Point.Round(fig.GetCenterPoint()))
+    End Sub
+
+    <Fact>
+    Public Sub FullScreenIsLeftByEscapeByItsExitButtonAndByItsGuide()
+        Dim gr = CanvasTests.NewPage()
+        Dim mdi = gr.frmMDI
+        Dim nonPublic = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim exits As New List(Of Action) From {
+            Sub() GetType(Control).GetMethod("OnKeyUp", nonPublic).Invoke(gr, {New KeyEventArgs(Keys.Escape)}),
+            Sub() GetType(Control).GetMethod("OnClick", nonPublic).Invoke(gr.btnExitFullScreen, {EventArgs.Empty}),
+            Sub() GetType(Control).GetMethod("OnClick", nonPublic).Invoke(Application.OpenForms.OfType(Of ToastForm)().Single().Controls.Find("messageLabel", True)(0), {EventArgs.Empty})}
+        For Each leave In exits
+            ' As the view menu's full-screen item does.
+            mdi.MainMenuStripControl1.bExpandFullScreen = True
+            mdi.ViewFullScreen(True)
+            Assert.Equal(FormBorderStyle.None, mdi.FormBorderStyle)
+            Assert.Equal(Screen.FromHandle(mdi.Handle).Bounds.Size, mdi.Size)
+            Assert.True(gr.btnExitFullScreen.Visible)
+            leave()
+            Assert.False(mdi.MainMenuStripControl1.bExpandFullScreen)
+            Assert.Equal(FormBorderStyle.Sizable, mdi.FormBorderStyle)
+            Assert.False(gr.btnExitFullScreen.Visible)
+        Next
     End Sub
 
     ' While editing, the edit layer lies over the page and takes the mouse in its own coordinates.

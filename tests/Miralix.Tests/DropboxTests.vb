@@ -1,0 +1,144 @@
+Imports System.IO
+
+' The Dropbox sync of the book panel, against the stand-in that keeps the account in a local folder.
+<Collection("UI")>
+Public Class DropboxTests
+    Private Shared Function Folder(ByVal variable As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "miralix-dropbox-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Environment.SetEnvironmentVariable(variable, dir)
+        Return dir
+    End Function
+
+    ' Answers each modal dialog that the call shows, as its user would.
+    Private Shared Function Answering(ByVal answer As Action(Of Form)) As Timer
+        Dim answered As New HashSet(Of Form)
+        Dim dialogs As New Timer With {.Interval = 100}
+        AddHandler dialogs.Tick, Sub()
+                                     For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                         If frm.Modal AndAlso answered.Add(frm) Then answer(frm)
+                                     Next
+                                 End Sub
+        dialogs.Start()
+        Return dialogs
+    End Function
+
+    ' A book of two pages saved in the library, as SaveNewFile does once it has the name.
+    Private Shared Function SavedBook(ByVal name As String) As frmGround
+        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
+        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
+        SqliteHelper.CreateDB()
+        Dim gr = CanvasTests.NewPage()
+        gr.PushBoardSave()
+        gr.m_szOPenFileName = String.Format("{0}\{1}.lol2", CBizCom.DEFAULT_PATH, name)
+        gr.BoardSave.bookName = name
+        gr.CheckModifySave()
+        ' The settings that start-up reads.
+        GetLocale()
+        gr.frmMDI.LoadProperty()
+        Return gr
+    End Function
+
+    ' Signs in, or out when signed in, from the Dropbox tab of Options.
+    Private Shared Sub ClickSignState(ByVal mdi As MDIParent1forWPF)
+        Using Answering(Sub(frm)
+                            If TypeOf frm Is frmOption Then
+                                GetType(frmOption).GetMethod("lbDropboxSignState_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+                            End If
+                            frm.Close()
+                        End Sub)
+            mdi.MainMenuStripControl1.CallOptionDialog("DROPBOX")
+        End Using
+    End Sub
+
+    ' The menu's sync takes every book, then its window runs the panel's sync once it is on screen (WPF);
+    ' answer closes the dialogs that the sync asks (by default they are closed, an error box too).
+    Private Shared Sub Sync(ByVal gr As frmGround, Optional ByVal answer As Action(Of Form) = Nothing)
+        Dim mdi = gr.frmMDI
+        mdi.MainMenuStripControl1.GetFileList(SyncList)
+        mdi.BookPanelControl.ResetAllList()
+        mdi.m_frmLoading2 = New frmloading2(gr, mdi.BookPanelControl)
+        Using Answering(If(answer, Sub(frm) frm.Close()))
+            mdi.BookPanelControl.downLoadFileContent()
+        End Using
+    End Sub
+
+    ' A new library (another PC on the same account) with its own database.
+    Private Shared Function OtherLibrary() As String
+        CBizCom.DEFAULT_PATH = Folder("MIRALIX_OTHER_LIBRARY")
+        SqliteHelper.CloseDB()
+        SqliteHelper.CreateDB(True)
+        Return CBizCom.DEFAULT_PATH
+    End Function
+
+    <Fact>
+    Public Sub DropboxSyncSendsLocalBooksUpAndBringsRemoteBooksIn()
+        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim gr = SavedBook("Dropbox book")
+        Dim mdi = gr.frmMDI
+        ClickSignState(mdi)
+        Assert.True(mdi.m_bDropBox)
+        Sync(gr)
+        Dim remote = Path.Combine(account, "files", gr.BoardSave.bookId & ".lol2")
+        Assert.Equal(3, Directory.GetFiles(remote).Length)
+        Assert.True(File.Exists(Path.Combine(remote, "info.lol")))
+        Assert.True(File.Exists(Path.Combine(account, "files", "pdf", String.Format("Dropbox book_[{0}].pdf", gr.BoardSave.bookId))))
+        OtherLibrary()
+        Sync(gr)
+        Assert.True(File.Exists(Path.Combine(CBizCom.DEFAULT_PATH, "Dropbox book.lol2")))
+        Assert.Equal(2, SqliteHelper.SelectFileTableToBookID(gr.BoardSave.bookId.ToString()).Rows.Count)
+        ' A book deleted here (as the book list deletes it) is deleted in the account too.
+        DeleteSyncList("Dropbox book.lol2")
+        File.Delete(Path.Combine(CBizCom.DEFAULT_PATH, "Dropbox book.lol2"))
+        Sync(gr)
+        Assert.False(Directory.Exists(remote))
+        ' Signing out forgets the account.
+        ClickSignState(mdi)
+        Assert.False(mdi.m_bDropBox)
+        Assert.False(bDropboxLogin)
+        Assert.Null(GetType(DropBoxPanelControl).GetField("dropbox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mdi.BookPanelControl))
+    End Sub
+
+    <Fact>
+    Public Sub DropboxSyncAsksOnANameClashAndBeforeDeletingWhatTheOtherSideDeleted()
+        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim gr = SavedBook("Clash book")
+        ClickSignState(gr.frmMDI)
+        Sync(gr)
+        ' Another PC has a book of that name: the new one takes the next free name (1), or overwrites it (3).
+        For Each choice In {1, 3}
+            Dim library = OtherLibrary()
+            File.WriteAllText(Path.Combine(library, "Clash book.lol2"), "another book")
+            Sync(gr, Sub(frm) CType(frm.Controls.Find("Button" & choice, True)(0), Button).PerformClick())
+            Dim arrived = Path.Combine(library, If(choice = 1, "Clash book(1).lol2", "Clash book.lol2"))
+            Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(arrived).Take(2).ToArray())
+            Assert.Equal(If(choice = 1, 2, 1), Directory.GetFiles(library, "*.lol2").Length)
+        Next
+        ' The book is deleted on the other side: asked, OK deletes it here too.
+        Directory.Delete(Path.Combine(account, "files", gr.BoardSave.bookId & ".lol2"), True)
+        Sync(gr, Sub(frm) CType(frm, DropBoxDelete).btnOk.PerformClick())
+        Assert.Empty(Directory.GetFiles(CBizCom.DEFAULT_PATH, "*.lol2"))
+        Assert.Equal(0, SqliteHelper.SelectFileTableToBookID(gr.BoardSave.bookId.ToString()).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CloudClipboardCarriesCopiedFiguresToAnotherPage()
+        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim gr = SavedBook("Cloud book")
+        ClickSignState(gr.frmMDI)
+        gr.SetPen()
+        CanvasTests.Drag(gr, New PointF(20, 60), New PointF(120, 80), New PointF(220, 60))
+        Dim copied = CanvasTests.Figures(gr).Cast(Of CFigure)().Single().m_Rect
+        gr.SelectAllFigure()
+        gr.DoCopyEvent()
+        Assert.True(File.Exists(Path.Combine(account, "files", "Cloud", "Figure.lol")))
+        ' Another PC of the account has no copy of its own; it pastes on a new page.
+        Directory.Delete(Path.Combine(CBizCom.DEFAULT_PATH, "Cloud"), True)
+        GetType(frmGround).GetField("m_ClipFig", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(gr, Nothing)
+        If gr.BoardSave.IsNext() Then gr.GetSavedBoardNext() Else gr.GetSavedBoardPrev()
+        Assert.Empty(CanvasTests.Figures(gr))
+        gr.DoPasteEvent()
+        Dim pasted = CanvasTests.Figures(gr).Cast(Of CFigure)().Single().m_Rect
+        Assert.Equal(copied.Size, pasted.Size)
+    End Sub
+End Class
