@@ -257,7 +257,7 @@ Partial Public Class MDIParent1forWPF
 
             ' Wait for all finalizers to run, 
             ' including all cascading objects that are finalized in response to the initial collection
-            GC.WaitForFullGCComplete()
+            GC.WaitForPendingFinalizers()
         End If
 
 
@@ -363,7 +363,7 @@ Partial Public Class MDIParent1forWPF
 
             ' Wait for all finalizers to run, 
             ' including all cascading objects that are finalized in response to the initial collection
-            GC.WaitForFullGCComplete()
+            GC.WaitForPendingFinalizers()
         End If
 
         CheckClientInfoOpen()
@@ -466,7 +466,7 @@ Partial Public Class MDIParent1forWPF
 
             ' Wait for all finalizers to run, 
             ' including all cascading objects that are finalized in response to the initial collection
-            GC.WaitForFullGCComplete()
+            GC.WaitForPendingFinalizers()
         End If
 
         CheckClientInfoOpen()

@@ -161,4 +161,139 @@ Public Class DialogTests
         End While
         Assert.Empty(Application.OpenForms.OfType(Of ToastForm)())
     End Sub
+
+    ' A handler of the dialog, run as the control's event runs it.
+    Private Shared Sub Raise(ByVal target As Object, ByVal handler As String, ByVal ParamArray args() As Object)
+        target.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, args)
+    End Sub
+
+    ' Typed into the search box: the book is found by its name, and a double-click on it opens it.
+    <Fact>
+    Public Sub SearchFindsABookByNameAndOpensIt()
+        Dim gr = NotebookTests.NewBook()
+        Dim file As String = CBizCom.DEFAULT_PATH & "\Chemistry notes.lol2"
+        gr.m_szOPenFileName = file
+        gr.BoardSave.bookName = "Chemistry notes"
+        gr.m_nMode = 90
+        CanvasTests.Drag(gr, New PointF(100, 100), New PointF(200, 130))
+        gr.CheckModifySave()
+        gr.CloseAllPage()
+        Dim search As New frmSearch With {.frmMDI = gr.frmMDI}
+        search.Show()
+        Dim books = search.SearchResultNoteBook.SearchResultListView
+        search.tbSearch.Text = "physics"
+        Assert.Equal(0, books.Items.Count)
+        search.tbSearch.Text = "notes"
+        Assert.Equal(2, books.Items.Count)
+        books.SelectedItem = books.Items(0)
+        Raise(search.SearchResultNoteBook, "SearchResultListView_MouseDoubleClick", Nothing, Nothing)
+        Assert.EndsWith("Chemistry notes.lol2", gr.m_szOPenFileName)
+        Assert.Equal({"Chemistry notes", "1"}, {gr.BoardSave.bookName, CStr(CanvasTests.Figures(gr).Count)})
+        Assert.True(search.IsDisposed)
+    End Sub
+
+    ' The tag window of a page, as the tag menu opens it: it reads the page's tags from the database.
+    Private Shared Function OpenTags(ByVal gr As frmGround) As frmTagName
+        Dim tags As New frmTagName With {.strBookID = gr.BoardSave.bookId.ToString(), .strWorkSheetID = gr.GetCurrentWorkSheet().workSheetId.ToString()}
+        tags.Show()
+        Return tags
+    End Function
+
+    <Fact>
+    Public Sub TagsAreAddedToAndRemovedFromAPage()
+        Dim gr = NotebookTests.NewBook()
+        Dim tags = OpenTags(gr)
+        tags.TextBox1.Text = "physics"
+        Raise(tags, "KeyInput")
+        tags = OpenTags(gr)
+        Assert.Equal({1, 1}, {tags.CurrentTagListView.Count, tags.MasterTagListView.Count})
+        ' A double-click on the page's tag detaches it; on the saved tag attaches it again.
+        Raise(tags, "MoveListViewItem_RightButtonDown", tags.CurrentTagListView.TagListView.Items(0), Nothing)
+        Raise(tags, "CurrentTagListView_MouseDoubleClick", Nothing, Nothing)
+        tags = OpenTags(gr)
+        Assert.Equal({0, 1}, {tags.CurrentTagListView.Count, tags.MasterTagListView.Count})
+        Raise(tags, "MoveListViewItem_RightButtonDown", tags.MasterTagListView.TagListView.Items(0), Nothing)
+        Raise(tags, "MasterTagListView_MouseDoubleClick", Nothing, Nothing)
+        tags = OpenTags(gr)
+        Assert.Equal(1, tags.CurrentTagListView.Count)
+        ' The saved tag's menu: Delete removes it from every page.
+        Raise(tags, "MoveListViewItem_RightButtonDown", tags.MasterTagListView.TagListView.Items(0), Nothing)
+        Raise(tags, "MasterTagListViewPop_Click", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem() With {.Tag = "Delete"}))
+        tags = OpenTags(gr)
+        Assert.Equal({0, 0}, {tags.CurrentTagListView.Count, tags.MasterTagListView.Count})
+    End Sub
+
+    ' The tutorial of the pen model met for the first time, paged forward and back to its end; only once.
+    <Fact>
+    Public Sub TutorialShowsItsPagesOnceForANewPenModel()
+        ' As from the program's icon: the tutorial pages lie beside it.
+        Headless.mono_runtime_set_main_args(1, {GetType(MDIParent1forWPF).Assembly.Location})
+        Dim mdi = CanvasTests.NewPage().frmMDI
+        ObvanorModelCodeLast = 4
+        Dim pages As New List(Of String)
+        ClickWhenShown(Of frmTutorial)(Sub(d)
+                                           pages.Add(d.TutFullPathPage())
+                                           Raise(d, "btnNext_Click", d.btnNext, EventArgs.Empty)
+                                           pages.Add(d.TutFullPathPage())
+                                           Raise(d, "btnPrev_Click", d.btnPrev, EventArgs.Empty)
+                                           While d.Visible
+                                               pages.Add(d.TutFullPathPage())
+                                               Raise(d, "btnNext_Click", d.btnNext, EventArgs.Empty)
+                                           End While
+                                       End Sub)
+        Raise(mdi, "CheckTutorial")
+        Dim expected = {1, 2}.Concat(Enumerable.Range(1, 20)).Select(Function(n) String.Format("{0}\Tutorial\SM\{1}.jpg", Application.StartupPath, n))
+        Assert.Equal(expected, pages)
+        Assert.All(pages, Sub(page) Assert.True(IO.File.Exists(page)))
+        pages.Clear()
+        ClickWhenShown(Of frmTutorial)(Sub(d)
+                                           pages.Add(d.TutFullPathPage())
+                                           d.Close()
+                                       End Sub)
+        Raise(mdi, "CheckTutorial")
+        Assert.Empty(pages)
+    End Sub
+
+    ' The notices as the main window and the canvas open them: the pen search and its connected
+    ' notice, the attention screen, the recognizer download, the device-memory question and the pause.
+    <Fact>
+    Public Sub NoticesShowAndCloseAsTheirCallersExpect()
+        Dim records As String = IO.Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("MIRALIX_PEN_RECORDS", records)
+        Dim gr = NotebookTests.NewBook()
+        Dim mdi = gr.frmMDI
+        mdi.ConnectObvanor()
+        Assert.True(bShowConnectMsg And Application.OpenForms.OfType(Of frmPenLooking)().Any())
+        Assert.True(PenTests.Pump(Function() bPenConnect And Application.OpenForms.OfType(Of frmPenStatus)().Any()))
+        Assert.Empty(Application.OpenForms.OfType(Of frmPenLooking)())
+        Assert.True(PenTests.Pump(Function() Not Application.OpenForms.OfType(Of frmPenStatus)().Any()))
+        Assert.True(bLoadedDIList)
+        mdi.ConnectObvanor()
+        gr.ThreadReadQStop()
+        gr.PenSleepTimerStop()
+        Environment.SetEnvironmentVariable("MIRALIX_PEN_RECORDS", Nothing)
+        IO.File.Delete(records)
+
+        mdi.ShowAttentionScreen(True)
+        Assert.True(Not mdi.Enabled And Application.OpenForms.OfType(Of frmAttention)().Single().Visible)
+        mdi.ShowAttentionScreen(False)
+        Assert.True(mdi.Enabled And Not Application.OpenForms.OfType(Of frmAttention)().Any())
+
+        Dim sLink As String = Nothing
+        ClickWhenShown(Of frmInkRecogInstall)(Sub(d)
+                                                  sLink = d.lblLink.Text
+                                                  d.btnClose.PerformClick()
+                                              End Sub)
+        gr.ViewInkRcogInstallInfo(0)
+        Assert.Contains("FamilyID=", sLink)
+
+        ClickWhenShown(Of EquilmessageBox)(Sub(d)
+                                               d.chkNewAlret.Checked = True
+                                               Raise(d.ObvanorMsg, "btnImport_Click", Nothing, Nothing)
+                                           End Sub)
+        Assert.Equal(DialogResult.OK, New EquilmessageBox("", MsgBoxState.MSG_DEL, mdi).ShowDialog())
+        Assert.Equal("True", Settings()("DIDeleteMemory"))
+        ' The invisible pause that lets the streaming socket's messages through.
+        Assert.Equal(DialogResult.OK, New frmDelayDummy().ShowDialog())
+    End Sub
 End Class

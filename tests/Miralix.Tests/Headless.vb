@@ -4,7 +4,7 @@ Friend Module Headless
     ' The runner's own arguments would be taken for a book to open: the program is started as it is
     ' from its icon, with no arguments (Mono's embedding call sets what GetCommandLineArgs returns).
     <Runtime.InteropServices.DllImport("__Internal")>
-    Private Function mono_runtime_set_main_args(ByVal argc As Integer, ByVal argv As String()) As Integer
+    Friend Function mono_runtime_set_main_args(ByVal argc As Integer, ByVal argv As String()) As Integer
     End Function
 
     ' Exceptions that the program's event handlers reported to Application.ThreadException.

@@ -27,7 +27,7 @@ namespace System.Windows
         private global::System.Windows.Thickness _Margin;
         public global::System.Windows.Thickness Margin { get { return _Margin; } set { _Margin = value; } }
         private string _Name;
-        public string Name { get { return _Name ?? (_Name = ShellValue.Of<string>()); } set { _Name = value; } }
+        public string Name { get { return _Name ?? (_Name = ""); } set { _Name = value; } }
         private object _Tag;
         public object Tag { get { return _Tag ?? (_Tag = ShellValue.Of<object>()); } set { _Tag = value; } }
         private global::System.Windows.DependencyObject _TemplatedParent;
