@@ -245,6 +245,8 @@ Public Class CRedo
             Dim worksheet As New CWorkSheet
 
             CType(WorkSheets(changeIndex), CWorkSheet).CopyTo(worksheet)
+            ' A moved page stays the same page: its rows, tags and sound keep its id.
+            worksheet.workSheetId = CType(WorkSheets(changeIndex), CWorkSheet).workSheetId
             changeSheets.Add(worksheet)
         Next
 

@@ -656,13 +656,14 @@ Partial Public Class frmGround
         PrintPreviewDlg.WindowState = FormWindowState.Maximized
         PrintPreviewDlg.StartPosition = FormStartPosition.Manual
 
-        ' These lookups assume the toolstrip is Controls(1) and the print button is its first
-        ' item.
-        Dim tsFocused As ToolStrip = CType(PrintPreviewDlg.Controls(1), ToolStrip)
-
-        Dim btnPrint As ToolStripButton = CType(tsFocused.Items(0), ToolStripButton)
-        AddHandler btnPrint.MouseDown, AddressOf tb_ButtonClick
-        tsFocused.AutoSize = True
+        ' The print button is the first item of the dialog's toolstrip. Mono's dialog has a
+        ' ToolBar instead, whose print button prints at once.
+        Dim tsFocused As ToolStrip = PrintPreviewDlg.Controls.OfType(Of ToolStrip)().FirstOrDefault()
+        If tsFocused IsNot Nothing Then
+            Dim btnPrint As ToolStripButton = CType(tsFocused.Items(0), ToolStripButton)
+            AddHandler btnPrint.MouseDown, AddressOf tb_ButtonClick
+            tsFocused.AutoSize = True
+        End If
         Dim rcWorkMonitor As Rectangle = CBizCom.GetWorkingMonitorRect(Me.Handle)
         PrintPreviewDlg.Left = rcWorkMonitor.Left
         ' The default orientation follows the canvas shape; a square canvas prints portrait.

@@ -675,6 +675,8 @@ Partial Public Class frmGround
 
 
         CloseAllPage(False)
+        ' The imported pages make the whole book: the new book's empty page goes.
+        BoardSave.DeleteAllPage()
         RefreshPreview(True, True)
         BoardSave.bookName = GetTodayWithMonthAndDay()
 

@@ -251,9 +251,8 @@ Partial Public Class frmGround
             Return
         End If
 
-        System.IO.File.Delete(fileName)
-        convertFile.Add(defaultName & ".lol2")
-
+        ' ConvertToNew writes nothing (the old drawings' layout is not known), so the old book is
+        ' kept and no converted book is queued for upload.
         Dim changeFile As String = Path.GetDirectoryName(fileName) & "\" & _path & "\book.lol"
 
         If Not System.IO.File.Exists(changeFile) Then

@@ -147,4 +147,21 @@ Public Class NotebookTests
             Assert.Contains(Enumerable.Range(0, png.Width * png.Height), Function(i) png.GetPixel(i Mod png.Width, i \ png.Width).A > 0)
         End Using
     End Sub
+
+    ' Dropping a page's thumbnail on another moves the page there (ThumnailsListControl_Drop):
+    ' the saved book keeps the new order and the page its id.
+    <Fact>
+    Public Sub MovedPageKeepsItsIdInItsNewPlace()
+        Dim gr = SavedBook("Moved")
+        gr.AddCurScreen()
+        Dim ids = gr.BoardSave.WorkSheets.Cast(Of CWorkSheet)().Select(Function(ws) ws.workSheetId).ToList()
+        gr.ChangeWorksheetIndex(2, New List(Of Integer) From {0})
+        gr.m_bModified = True
+        gr.CheckModifySave()
+        Dim file As String = gr.m_szOPenFileName
+        gr.CloseAllPage()
+        gr.SetPNF(file)
+        Assert.Equal({ids(1), ids(2), ids(0)}, gr.BoardSave.WorkSheets.Cast(Of CWorkSheet)().Select(Function(ws) ws.workSheetId).ToArray())
+        Assert.Equal(1, Page(gr, 2).FigBuf.Count)
+    End Sub
 End Class

@@ -66,7 +66,7 @@ namespace System.ComponentModel
     {
         public SortDescription(string a0, global::System.ComponentModel.ListSortDirection a1) { }
     }
-    public class SortDescriptionCollection : System.Collections.ArrayList
+    public class SortDescriptionCollection : System.Collections.ObjectModel.Collection<SortDescription>
     {
     }
 }
