@@ -710,6 +710,10 @@ Partial Public Class MainMenuStripControl
             Dim szFile As String = String.Format("{0}\{1}", CBizCom.DEFAULT_PATH, System.IO.Path.GetFileName(szFileName))
             frmGr.m_szOPenFileName = szFile
             Dim szBookName As String = newFile.GetBookname
+            ' The copy is a book of its own: its name and a new book ID keep its rows apart from
+            ' the original's, as BroadCast_CopyPage does.
+            frmGr.BoardSave.bookName = szBookName
+            frmGr.BoardSave.bookId = RandomID()
             frmGr.SaveFile(szFile, szBookName, True)
             frmMDI.AddFileViewItem(szFile, szBookName)
         End If

@@ -1119,6 +1119,7 @@ Public Class SqliteHelper
 
         Dim sql As String
 
+        FilePath = FilePath.Replace("/", "\").Replace("\\", "\")
         sql = "DELETE From File WHERE FilePath = """ + FilePath + """"
 
         ExecuteNonQuery(sql)

@@ -1301,16 +1301,16 @@ Partial Public Class frmGround
     End Function
 
     ''' <summary>
-    ''' The most recently saved notebook under the default folder, or an empty string.
+    ''' The most recently saved notebook under the default folder, or an empty string. The path
+    ''' starts with DEFAULT_PATH as written, which SetPNF takes for a book of the library.
     ''' </summary>
     Public Function GetLastBookPath() As String
         If Not Directory.Exists(CBizCom.DEFAULT_PATH) Then Return String.Empty
-        Dim last As FileInfo = Nothing
+        Dim last As String = String.Empty
         For Each f As String In Directory.GetFiles(CBizCom.DEFAULT_PATH, "*.lol2", SearchOption.AllDirectories)
-            Dim fi As New FileInfo(f)
-            If last Is Nothing OrElse fi.LastWriteTime > last.LastWriteTime Then last = fi
+            If last = String.Empty OrElse File.GetLastWriteTime(f) > File.GetLastWriteTime(last) Then last = f
         Next
-        Return If(last Is Nothing, String.Empty, last.FullName)
+        Return last
     End Function
 
     Public Sub ShowVKeyboard()
