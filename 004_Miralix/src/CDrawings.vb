@@ -12,7 +12,7 @@ Partial Public Class CDrawings : Implements IDisposable
     Public FigRecv As Generic.Dictionary(Of String, ArrayList) = New Generic.Dictionary(Of String, ArrayList)
     Public m_ImgPath As String
     Public m_ImgFail As Boolean = False
-    Public m_ImgTag As String
+    Public m_ImgTag As String = String.Empty
     Public m_Layout As Single
     Public Parent As CWorkSheet
 

@@ -550,6 +550,15 @@ Partial Public Class MDIParent1forWPF
         ' These reload the sync lists that OnClosing stores.
         SqliteHelper.SelectSyncListDataTable()
         SqliteHelper.SelectEverSyncListDataTable()
+        ' The OneNote sign-in that frmOneNote stored, and its send queue that OnClosing stored.
+        g_OneNoteUsrID = SqliteHelper.SelectOneNoteTableByUsrId()
+        g_OneNoteUsrName = SqliteHelper.SelectOneNoteTableByUsrName()
+        g_OneNoteNotebookId = SqliteHelper.SelectOneNoteTargetNoteBookId()
+        bOnenoteLogin = g_OneNoteUsrID <> ""
+        If bOnenoteLogin Then
+            frmGr.LoadOnenoteSendArrDB()
+            frmGr.SetOneNoteRunBook()
+        End If
         BookPanelControl.SetGridMax()
 
         bLoadApplication = False

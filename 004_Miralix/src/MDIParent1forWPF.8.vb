@@ -233,9 +233,14 @@ Partial Public Class MDIParent1forWPF
     End Sub
 
     Public Sub Start_Auto_Onenote()
-        ' The push thread calls this just before it ends, so the new one starts a second later.
+        ' The push thread calls this just before it ends (on an expired access token, among others), so the
+        ' stored refresh token gets a new access token and the new thread starts a second later.
         Dim restart As New Thread(Sub()
                                       Thread.Sleep(1000)
+                                      Dim sAccess As String = "", sRefresh As String = SqliteHelper.SelectOneNoteTableByrefreshtoken()
+                                      If OnenoteAPI.GetRefreshToken(sRefresh, sAccess, sRefresh) Then
+                                          SqliteHelper.InsertOneNoteTable(g_OneNoteUsrName, OnenoteAPI.GetClientId(), OnenoteAPI.GetClientSecret(), sAccess, sRefresh, g_OneNoteUsrID)
+                                      End If
                                       frmGr.ThreadOnenoteStart()
                                   End Sub)
         restart.IsBackground = True

@@ -17,6 +17,25 @@ Friend NotInheritable Class OnenoteAPI
 
     Const client_id As String = "YOUR_CLIENT_ID"
     Const client_secret As String = "YOUR_CLIENT_SECRET"
+    ''' <summary>
+    ''' The sign-in, user and notebook service hosts: registry settings read as the program's network settings
+    ''' are, so a run can point them at another machine.
+    ''' </summary>
+    Public Shared ReadOnly Property LiveLoginUrl As String
+        Get
+            Return GetNetworkSetting("OneNoteLoginUrl", "https://login.live.com")
+        End Get
+    End Property
+    Public Shared ReadOnly Property LiveApiUrl As String
+        Get
+            Return GetNetworkSetting("OneNoteUserUrl", "https://apis.live.net")
+        End Get
+    End Property
+    Public Shared ReadOnly Property OneNoteApiUrl As String
+        Get
+            Return GetNetworkSetting("OneNoteApiUrl", "https://www.onenote.com")
+        End Get
+    End Property
     Public Shared Function GetClientId() As String
         Return client_id
     End Function
@@ -25,7 +44,7 @@ Friend NotInheritable Class OnenoteAPI
     End Function
     Public Shared Function GetUserInfo(access_token As String, ByRef usrName As String, ByRef usrId As String) As Boolean
         Dim target As String
-        target = "https://apis.live.net/v5.0/"
+        target = LiveApiUrl & "/v5.0/"
 
         target += "me"
         target += "?access_token=" + access_token
@@ -85,7 +104,7 @@ Friend NotInheritable Class OnenoteAPI
         Dim target As String
         ' Placeholder {3} is scope and {2} is the refresh token. The arguments are not in
         ' placeholder order.
-        target = String.Format("https://login.live.com/oauth20_token.srf?client_id={0}&client_secret={1}&scope={3}&redirect_uri=https://login.live.com/oauth20_desktop.srf&grant_type=refresh_token&refresh_token={2}",
+        target = String.Format(LiveLoginUrl & "/oauth20_token.srf?client_id={0}&client_secret={1}&scope={3}&redirect_uri=" & LiveLoginUrl & "/oauth20_desktop.srf&grant_type=refresh_token&refresh_token={2}",
                     client_id, client_secret, refresh_token, scope)
 
         Try
@@ -147,7 +166,7 @@ Friend NotInheritable Class OnenoteAPI
 
         Dim target As String
         ' Same layout as GetRefreshToken, except that {2} is the authorization code.
-        target = String.Format("https://login.live.com/oauth20_token.srf?client_id={0}&client_secret={1}&scope={3}&redirect_uri=https://login.live.com/oauth20_desktop.srf&grant_type=authorization_code&code={2}",
+        target = String.Format(LiveLoginUrl & "/oauth20_token.srf?client_id={0}&client_secret={1}&scope={3}&redirect_uri=" & LiveLoginUrl & "/oauth20_desktop.srf&grant_type=authorization_code&code={2}",
                                client_id, client_secret, auth_code, scope)
 
         Try
@@ -240,7 +259,7 @@ Friend NotInheritable Class OnenoteAPI
     End Function
     Public Shared Function UploadFIle(pageIdx As Integer, ws As CWorkSheet, access_token As String, srcFile As String, section_id As String, srcPageId As String, targetFile As String) As Integer
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/sections/{0}/pages", section_id)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/sections/{0}/pages", section_id)
         Dim cnt As Integer = 0
         ConsoleWriteLine("Update URL = {0}", target)
 
@@ -273,7 +292,7 @@ Friend NotInheritable Class OnenoteAPI
         Try
 
             Dim Response As String = ""
-            status = HttpUploadFile("POST", target, srcFile, image_Id, "image/jpeg", access_token, nvc, "text/html", Response)
+            status = HttpUploadFile("POST", target, srcFile, image_Id, "image/png", access_token, nvc, "text/html", Response)
 
             Select Case status
                 ' 404 means the section is gone on the server. Its stored id is removed so the
@@ -456,7 +475,7 @@ Friend NotInheritable Class OnenoteAPI
     Public Shared Function ReplaceFIle(pageIdx As Integer, ws As CWorkSheet, access_token As String, srcFile As String, targetSection As String, srcPageId As String, onePageId As String, targetFile As String) As Integer
 
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/beta/pages/{0}/content", onePageId)
+        target = String.Format(OneNoteApiUrl & "/api/beta/pages/{0}/content", onePageId)
         ConsoleWriteLine(target)
         Dim image_Id As String = "image1"
         Dim yyyy_mm_dd As String = Date.Now.ToString("dd-MM-yyyy")
@@ -491,7 +510,7 @@ Friend NotInheritable Class OnenoteAPI
         Try
 
             Dim Response As String = ""
-            status = HttpUploadFile("PATCH", target, srcFile, image_Id, "image/jpeg", access_token, nvc, "application/json", Response)
+            status = HttpUploadFile("PATCH", target, srcFile, image_Id, "image/png", access_token, nvc, "application/json", Response)
 
             Select Case status
                 ' 404 means the page is gone. The stored page id is removed so the stored mapping
@@ -512,7 +531,7 @@ Friend NotInheritable Class OnenoteAPI
     Public Shared Function ReplaceTitle(pageIdx As Integer, ws As CWorkSheet, access_token As String, onePageId As String) As Integer
 
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/beta/pages/{0}/content", onePageId)
+        target = String.Format(OneNoteApiUrl & "/api/beta/pages/{0}/content", onePageId)
         Dim httpRequest As System.Net.WebRequest = WebRequest.Create(target)
         ConsoleWriteLine(target)
         Dim yyyy_mm_dd As String = Date.Now.ToString("dd-MM-yyyy")
@@ -563,7 +582,7 @@ Friend NotInheritable Class OnenoteAPI
 
     Public Shared Function CreateSection(access_token As String, notebookId As String, sectionName As String, gB As CRedo, wk As CWorkSheet) As Integer
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/notebooks/{0}/sections", notebookId)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks/{0}/sections", notebookId)
         Dim httpRequest As System.Net.WebRequest = WebRequest.Create(target)
         Dim image_Id As String = "image1"
         Dim created As String = Date.Now.ToString("o")
@@ -642,7 +661,7 @@ Friend NotInheritable Class OnenoteAPI
     Public Shared Function CreateNoteBook(access_token As String, notebookName As String) As Integer
         Try
             Dim target As String
-            target = String.Format("https://www.onenote.com/api/v1.0/notebooks")
+            target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks")
 
             Dim httpRequest As System.Net.WebRequest = WebRequest.Create(target)
             Dim image_Id As String = "image1"
@@ -713,7 +732,7 @@ Friend NotInheritable Class OnenoteAPI
     Public Shared Function GetNotebookIDByName(access_token As String, notebookName As String) As String
         Dim target As String
         ' The name is placed inside single quotes in the filter expression.
-        target = String.Format("https://www.onenote.com/api/v1.0/notebooks?filter=name eq '{0}'", notebookName)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks?filter=name eq '{0}'", notebookName)
         Try
             ' Create the request.
             ConsoleWriteLine(target)
@@ -777,7 +796,7 @@ Friend NotInheritable Class OnenoteAPI
     ''' </summary>
     Public Shared Function GetNotebooks(access_token As String, bnArr As ArrayList)
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/notebooks")
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks")
         Try
             ' Create the request.
             ConsoleWriteLine(target)
@@ -835,7 +854,7 @@ Friend NotInheritable Class OnenoteAPI
     End Function
     Public Shared Function GetSectionId(access_token As String, notebookId As String, sectionName As String, ByRef sectionId As String) As Integer
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/notebooks/{0}/sections", notebookId)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks/{0}/sections", notebookId)
         ' An empty name returns -1 without any request.
         If sectionName <> "" Then
             target += String.Format("?filter=name eq '{0}'", sectionName)
@@ -920,7 +939,7 @@ Friend NotInheritable Class OnenoteAPI
     ''' </summary>
     Public Shared Function GetSections(access_token As String, notebookId As String, ByRef sectionInfo As ArrayList) As Integer
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/notebooks/{0}/sections", notebookId)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/notebooks/{0}/sections", notebookId)
         If sectionInfo Is Nothing Then
             Return -1
         End If
@@ -997,7 +1016,7 @@ Friend NotInheritable Class OnenoteAPI
     ''' </summary>
     Public Shared Function GetPages(access_token As String, pId As String)
         Dim target As String
-        target = String.Format("https://www.onenote.com/api/v1.0/pages/{0}/content", pId)
+        target = String.Format(OneNoteApiUrl & "/api/v1.0/pages/{0}/content", pId)
 
         Try
             ConsoleWriteLine(target)

@@ -181,7 +181,7 @@ Partial Public Class frmGround
             ' The name is bookId_workSheetId.png, so sending the same page again overwrites the
             ' earlier file.
             sPushFile = String.Format(CBizCom.GetPushDir() & "\{0}_{1}.png", bookId, workSheetId)
-            bmp.Save(sPushFile, ImageFormat.Png)
+            bmp.Save(Path.GetFullPath(sPushFile), ImageFormat.Png)
             ConsoleWriteLine("Call Onenote with filename {0}", sPushFile)
             ' With no stored page id a new page is created. Otherwise the page already stored for
             ' this worksheet, user and notebook is replaced.

@@ -34,7 +34,7 @@ Partial Public Class frmOneNote
 
             ' After consent the browser is redirected to the desktop endpoint with code= in the
             ' query. wl.offline_access asks for a refresh token as well.
-            url = String.Format("https://login.live.com/oauth20_authorize.srf?client_id={0}&redirect_uri=https://login.live.com/oauth20_desktop.srf&response_type=code&scope={1}", client_id, scope)
+            url = String.Format(OnenoteAPI.LiveLoginUrl & "/oauth20_authorize.srf?client_id={0}&redirect_uri=" & OnenoteAPI.LiveLoginUrl & "/oauth20_desktop.srf&response_type=code&scope={1}", client_id, scope)
 
             wbLogin.Navigate(New Uri(url))
 
@@ -53,9 +53,9 @@ Partial Public Class frmOneNote
         ' Every page load passes through here. Only the redirect carrying code= finishes the
         ' login.
         If e.Uri.AbsoluteUri.Contains("code=") Then
-            ' Element 1 is the text after the first code=, cut before any parameter that follows
+            ' Element 1 is the text after the first code=, including any parameters that follow
             ' it.
-            Dim Authcode As String = System.Text.RegularExpressions.Regex.Split(e.Uri.AbsoluteUri, "code=")(1).Split("&"c)(0)
+            Dim Authcode As String = System.Text.RegularExpressions.Regex.Split(e.Uri.AbsoluteUri, "code=")(1)
             Dim accessToken As String = Nothing
             Dim refreshToken As String = Nothing
 

@@ -63,6 +63,47 @@ Public Class SharingTests
     End Sub
 
     <Fact>
+    Public Sub EvernoteOptionsSignInMakeAndPickANotebookChooseTheBooksAndSignOut()
+        Folder("MIRALIX_EVERNOTE_DIR")
+        Dim gr = SavedBook("Evernote book")
+        ' As start-up does before Options can open: the language and the settings.
+        GetLocale()
+        gr.frmMDI.LoadProperty()
+        Dim dlg As New frmOption(gr.frmMDI) With {.frmGr = gr}
+        Dim click = Sub(ByVal handler As String) GetType(frmOption).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, EventArgs.Empty})
+        click("lbSignState_Click")
+        Assert.Equal(Environment.UserName, dlg.lbEvernoteID.Text)
+        For Each sName In {"Lessons", "Archive"}
+            click("btAddNotebook_Click")
+            dlg.tbNoteBookName.Text = sName
+            click("btnCreatenote_Click")
+        Next
+        Assert.Equal({"Archive", "Lessons"}, dlg.cbNotebooklist.Items.Cast(Of String)())
+        ' OK stores the pick; the list shows it again the next time.
+        dlg.cbNotebooklist.SelectedIndex = 1
+        dlg.SetAccountProperty()
+        Dim again As New frmOption(gr.frmMDI) With {.frmGr = gr}
+        again.SetNotebookCombo()
+        Assert.Equal("Lessons", again.cbNotebooklist.SelectedItem)
+
+        Using Answering(Sub(frm)
+                            Dim list = CType(frm, frmSyncFileList)
+                            list.FlowLayoutPanel1.Controls.Cast(Of CheckPictureBox)().Single().Checked = True
+                            list.btnSave.PerformClick()
+                        End Sub)
+            click("btSelect_Click")
+        End Using
+        Assert.Equal({"Evernote book.lol2"}, EverSyncList.Cast(Of String)())
+        EverSyncList.Clear()
+        SqliteHelper.SelectEverSyncListDataTable()
+        Assert.Equal({"Evernote book.lol2"}, EverSyncList.Cast(Of String)())
+
+        click("lbSignState_Click")
+        Assert.False(EvernoteNewApi.bEvernoteLogin)
+        Assert.Equal("", dlg.lbEvernoteID.Text)
+    End Sub
+
+    <Fact>
     Public Sub TwitterTweetsThePageWithTheMessage()
         Dim tweets = Folder("MIRALIX_TWITTER_DIR")
         Dim gr = SavedBook("Twitter book")
@@ -109,5 +150,100 @@ Public Class SharingTests
         Next
         Assert.EndsWith(Environment.NewLine & "Call the printer on Monday", File.ReadAllText(Path.Combine(sent(2), "mail.txt")))
     End Sub
+
+    Private Shared Function Field(ByVal gr As frmGround, ByVal name As String) As Object
+        Return GetType(frmGround).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(gr)
+    End Function
+
+    ' The menu's OneNote sync shows the loading window, which starts the push once it is on screen (WPF: its
+    ' ContentRendered, which the shells never raise); the push ends by closing it.
+    Private Shared Sub SyncOneNote(ByVal gr As frmGround)
+        gr.OnenoteLoadingProcessBarStart()
+        Dim loading = Field(gr, "m_frmEvernoteLoading")
+        GetType(frmloading2).GetMethod("frmloading2_ContentRendered", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(loading, {loading, EventArgs.Empty})
+        Dim until = DateTime.Now.AddSeconds(60)
+        ' No events meanwhile: the page is drawn on the push thread (GDI+ under Mono is not safe across threads).
+        Do Until (Field(gr, "m_frmEvernoteLoading") Is Nothing AndAlso Field(gr, "m_OnenotePushThread") Is Nothing) OrElse DateTime.Now > until
+            Threading.Thread.Sleep(50)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub OneNoteGetsTheBooksPagesThenTheirUpdatesAndKeepsTheQueueAcrossARestart()
+        Dim account = Path.Combine(Path.GetTempPath(), "miralix-onenote-" & Guid.NewGuid().ToString("N"))
+        Dim port As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        port.Start()
+        Dim sUrl = "http://127.0.0.1:" & CType(port.LocalEndpoint, Net.IPEndPoint).Port
+        port.Stop()
+        Dim exe = Path.GetFullPath(Path.Combine(ThisFile(), "../../../stubs/OneNoteServer/bin/Debug/OneNoteServer.exe"))
+        Dim server = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", exe, sUrl.Split(":"c)(2), account)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Try
+            server.StandardOutput.ReadLine() ' it has started listening
+            For Each sKey In {"OneNoteLoginUrl", "OneNoteUserUrl", "OneNoteApiUrl"}
+                SetRegistryKey(sKey, sUrl)
+            Next
+            Dim mdi = Headless.MainWindow()
+            Dim gr = mdi.frmGr
+            ' Start-up asks for the name of its new book: the default is kept.
+            Using Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
+                Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
+            End Using
+            gr.SetPen()
+            CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 60)).ToArray())
+            gr.PushBoardSave()
+            CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 160)).ToArray())
+            gr.CheckModifySave()
+
+            ' The sign-in page (WPF browser) ends at the redirect that carries the code; then Options finds or
+            ' makes the target notebook and the queue takes the book's pages.
+            Dim redirect = Net.WebRequest.Create(OnenoteAPI.LiveLoginUrl & "/oauth20_authorize.srf?redirect_uri=" & OnenoteAPI.LiveLoginUrl & "/oauth20_desktop.srf").GetResponse().ResponseUri
+            Dim login As New frmOneNote(mdi.MainMenuStripControl1)
+            Dim loaded = GetType(frmOneNote).GetMethod("wbLogin_LoadCompleted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim args = Activator.CreateInstance(loaded.GetParameters()(1).ParameterType, True)
+            args.GetType().GetProperty("Uri").SetValue(args, redirect)
+            loaded.Invoke(login, {Nothing, args})
+            Assert.True(bOnenoteLogin)
+            Dim dlg As New frmOption(mdi) With {.frmGr = gr}
+            dlg.SetOnenoteCondition(False)
+            Assert.Equal("Obvanor Note", dlg.cboOnenoteTarget.SelectedItem)
+            gr.LoadOnenoteSendArrDB()
+            gr.SetOneNoteRunBook()
+            SyncOneNote(gr)
+            Dim pages = Directory.GetFiles(account, "page.html", SearchOption.AllDirectories).Select(Function(f) Path.GetDirectoryName(f)).ToArray()
+            Assert.Equal(2, pages.Length)
+            Assert.Equal("Obvanor Note", File.ReadAllText(Path.Combine(pages(0), "..", "..", "name.txt")))
+            Assert.Equal(gr.BoardSave.bookName, File.ReadAllText(Path.Combine(pages(0), "..", "name.txt")))
+            For Each sPage In pages
+                Assert.Equal(Text.Encoding.ASCII.GetBytes("PNG"), File.ReadAllBytes(Path.Combine(sPage, "image1.png")).Skip(1).Take(3).ToArray())
+            Next
+
+            ' A stroke more on page 2 replaces its image, a new title on page 1 its title.
+            Dim first = gr.BoardSave.GetWorkSheet(0), second = gr.BoardSave.GetWorkSheet(1)
+            Dim secondPage = pages.Single(Function(p) File.ReadAllText(Path.Combine(p, "page.html")).Contains(second.title & "-02"))
+            Dim before = File.ReadAllBytes(Path.Combine(secondPage, "image1.png"))
+            CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 260)).ToArray())
+            gr.PushOnenoteSendArr(second.workSheetId, 1)
+            first.title = "Renamed"
+            gr.PushOnenoteSendArr(first.workSheetId, 2)
+            SyncOneNote(gr)
+            Assert.Equal(2, Directory.GetFiles(account, "page.html", SearchOption.AllDirectories).Length)
+            Assert.NotEqual(before, File.ReadAllBytes(Path.Combine(secondPage, "image1.png")))
+            Assert.Single(pages, Function(p) File.ReadAllText(Path.Combine(p, "page.html")).Contains("<title data-id='titleID'>Renamed-01 ("))
+
+            ' What is still queued at close is queued again at the next start.
+            gr.PushOnenoteSendArr(second.workSheetId, 2)
+            mdi.Close()
+            bOnenoteLogin = False
+            g_OneNoteUsrID = ""
+            Dim queue = CType(Field(Headless.MainWindow().frmGr, "OneNoteSendArr"), ArrayList).Cast(Of frmGround.OneNoteSendCls)()
+            Assert.Contains(queue, Function(c) c.workSheetId = CStr(second.workSheetId) And c.sendFlag = 2)
+        Finally
+            server.Kill()
+        End Try
+    End Sub
+
+    Private Shared Function ThisFile(<Runtime.CompilerServices.CallerFilePath> Optional ByVal f As String = "") As String
+        Return f
+    End Function
 
 End Class
