@@ -68,4 +68,12 @@ Partial Public Class FacebookRestClient
         ProcessPages = lcl_Count
     End Function
 
+    ''' <summary>
+    ''' The address (scheme://host[:port]) of the REST and login server: the FacebookServer
+    ''' setting, which a run points at this machine, else the address the code names.
+    ''' </summary>
+    Private Function ServerAddress(ByVal DefaultAddress As String) As String
+        Return GetNetworkSetting("FacebookServer", DefaultAddress)
+    End Function
+
 End Class

@@ -57,7 +57,7 @@ Partial Public Class FacebookRestClient
 
         Get
 
-            UserLogonURL = "http://api.facebook.com/login.php?api_key=" & m_APIKey & "&auth_token=" & m_AuthToken & "&v=1.0"
+            UserLogonURL = ServerAddress("http://api.facebook.com") & "/login.php?api_key=" & m_APIKey & "&auth_token=" & m_AuthToken & "&v=1.0"
 
             If InfiniteSession = True Then
 
@@ -2683,9 +2683,9 @@ Partial Public Class FacebookRestClient
 
             ' The three shorter overloads all pass True here.
             If UseSSL = False Then
-                lcl_POSTData = lcl_Uploader.UploadData("http://api.facebook.com/restserver.php", "POST", lcl_SendData)
+                lcl_POSTData = lcl_Uploader.UploadData(ServerAddress("http://api.facebook.com") & "/restserver.php", "POST", lcl_SendData)
             Else
-                lcl_POSTData = lcl_Uploader.UploadData("https://api.facebook.com/restserver.php", "POST", lcl_SendData)
+                lcl_POSTData = lcl_Uploader.UploadData(ServerAddress("https://api.facebook.com") & "/restserver.php", "POST", lcl_SendData)
             End If
 
 
@@ -4301,11 +4301,11 @@ Partial Public Class FacebookRestClient
 
             If UseSSL = False Then
 
-                lcl_ReturnData = lcl_Response.UploadData("http://api.facebook.com/restserver.php", "POST", lcl_Data)
+                lcl_ReturnData = lcl_Response.UploadData(ServerAddress("http://api.facebook.com") & "/restserver.php", "POST", lcl_Data)
 
             Else
 
-                lcl_ReturnData = lcl_Response.UploadData("https://api.facebook.com/restserver.php", "POST", lcl_Data)
+                lcl_ReturnData = lcl_Response.UploadData(ServerAddress("https://api.facebook.com") & "/restserver.php", "POST", lcl_Data)
 
             End If
 

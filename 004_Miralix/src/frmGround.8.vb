@@ -431,7 +431,7 @@ Partial Public Class frmGround
         Dim ph2 As New FacebookRestClient.Photo()
         ' The bitmap is loaded from the temporary file and disposed before the delete below,
         ' because a Bitmap opened from a file keeps that file locked.
-        Dim bp As Bitmap = New Bitmap(imgFile)
+        Dim bp As Bitmap = New Bitmap(Path.GetFullPath(imgFile))
         Dim bRet As Boolean = True
         Try
             bRet = app.photosUpload(bp, ph2)
