@@ -673,7 +673,12 @@ Partial Public Class frmGround
             PrintDoc.DefaultPageSettings.Landscape = False
         End If
 
-        If PrintPreviewDlg.ShowDialog() = DialogResult.OK Then
+        ' Mono's preview leaves its own page collector as the document's controller: the print
+        ' that follows goes to the printer again.
+        Dim printController As PrintController = PrintDoc.PrintController
+        Dim result As DialogResult = PrintPreviewDlg.ShowDialog()
+        PrintDoc.PrintController = printController
+        If result = DialogResult.OK Then
             m_bPrintStart = True
             PrintScreen()
         Else

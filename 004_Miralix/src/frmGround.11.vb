@@ -120,7 +120,9 @@ Partial Public Class frmGround
             Dim height As Integer = If(picRect.Height < targetHeight, picRect.Height, targetHeight)
             Dim imagePos As Rectangle = New Rectangle(startX, startY, width, height)
 
-            e.Graphics.DrawImage(img, imagePos, Rectangle.Round(img.GetBounds(unit)), GraphicsUnit.Pixel)
+            ' The whole image into imagePos; Mono's printer ignores the page unit when a source
+            ' rectangle is given, and the page came out at 1.4 times its size.
+            e.Graphics.DrawImage(img, imagePos)
 
             ' Printing stops after the (iToPage - ej) * addIdx-th page, or after ek - 1 when no To
             ' page is set. For 5 to 3 that is ec = 2, the third page.
