@@ -267,7 +267,7 @@ Partial Public Class MDIParent1forWPF
         Dim msgItem As New PNFOBJ_TextSelect(fig.Font.FontFamily.Name, fig.Font.Size, fig.ForeColor, fig.Text, ptStart, ptEnd, fig.SelectionAlignment)
 
         Dim msgHeader As New PNFMSG_DocHeader()
-        MakeDocHeader(PNF_TEXT_TYPE.PNF_TT_FIXED, 0, PNFOBJ_ActionType.PNF_ACT_TEXT_OBJECT, fig.m_objId, msgItem.TotalSize, False).CopyTo(msgHeader)
+        MakeDocHeader(PNF_TEXT_TYPE.PNF_TT_FIXED, PNF_TEXT_TYPE.PNF_TT_FIXED, PNFOBJ_ActionType.PNF_ACT_TEXT_OBJECT, fig.m_objId, msgItem.TotalSize, False).CopyTo(msgHeader)
 
         SendAllFigure(msgHeader, msgItem)
         ConsoleWriteLine("Send Text - Start.X : {0}, Start.Y : {1}, End.X : {2}, End.Y : {3}", ptStart.X / 1000, ptStart.Y / 1000, ptEnd.X / 1000, ptEnd.Y / 1000)

@@ -11,7 +11,7 @@ Module Module_Network
 
 #Region "Proxy"
     ''' <summary>
-    ''' These hold the values last read by SetProxy or Network_LoadProperty.
+    ''' These hold the values last read by Network_LoadProperty.
     ''' </summary>
     Public ProxyIP As String = ""
     Public ProxyPort As Integer = 0
@@ -390,30 +390,7 @@ Module Module_Network
     End Function
 
     Public Sub SetProxy(ByRef req As HttpWebRequest)
-        Dim regWord As Microsoft.Win32.RegistryKey = Nothing
-
-        If GetRegistryKey(regWord, True) Then
-            ' Missing values take these defaults. A stored value that cannot convert makes CBool
-            ' or CInt throw.
-            ProxyUseOn = CBool(regWord.GetValue("ProxyUseOn", False))
-            ProxyIP = CStr(regWord.GetValue("ProxyIP", ""))
-            ProxyPort = CInt(regWord.GetValue("ProxyPort", 0))
-            ProxyUserName = CStr(regWord.GetValue("ProxyUserName", ""))
-            ProxyUserPswd = CStr(regWord.GetValue("ProxyUserPswd", ""))
-
-            ' Without the flag, the request keeps its existing proxy.
-            If ProxyUseOn Then
-                Dim myProxy As New WebProxy(ProxyIP, ProxyPort)
-                ' Credentials are set only when a user name is stored.
-                If String.IsNullOrEmpty(ProxyUserName) Then
-                Else
-                    myProxy.Credentials = New NetworkCredential(ProxyUserName, ProxyUserPswd)
-                End If
-
-                req.Proxy = myProxy
-            End If
-        End If
-
+        PenRecognize.Module_Network.SetProxy(req)
     End Sub
 
     ''' <summary>

@@ -1260,9 +1260,9 @@ Partial Public Class ObvanorSocket
 
     End Sub
 
-    Private Sub DeferTimerStart(loginUsrId As String, bWrite As Boolean)
+    Private Sub DeferTimerStart(loginUsrId As String, bWrite As Boolean, Optional nNotice As Byte = 208)
 
-        frmMDI.SetJoinMemberInfo(208, loginUsrId, bWrite)
+        frmMDI.SetJoinMemberInfo(If(nNotice = 208, 1, 0), loginUsrId, bWrite)
 
     End Sub
 
@@ -1524,7 +1524,7 @@ Partial Public Class ObvanorSocket
 
         SendGrupMessage(209, member)
         frmMDI.StreamWritingMemberWaitDelete(member.USERID)
-        DeferTimerStart(member.USERID, False)
+        DeferTimerStart(member.USERID, False, 209)
     End Sub
 
     Private Sub RecvDocAck(Msg As Byte())
@@ -1572,7 +1572,7 @@ Partial Public Class ObvanorSocket
 
                 frmMDI.SendUserScreenReply(uniMsg.GetSenderID, False)
             Case 208, 209
-                DeferTimerStart(uniMsg.GetSenderID, False)
+                DeferTimerStart(uniMsg.GetSenderID, False, uniMsg.Cmd)
             Case 161
 
             Case 162

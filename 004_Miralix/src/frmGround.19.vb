@@ -325,8 +325,8 @@ Partial Public Class frmGround
         Dim ws As CWorkSheet = BoardSave.GetCurrentWorkSheet()
         If ws Is Nothing Then Exit Sub
         Dim cur As CDrawings = ws.GetCurrentDrawings()
-        Dim drawing As New CDrawings(myInk.Ink, FigureL, If(cur Is Nothing, Nothing, cur.m_ImgPath), If(cur Is Nothing, Nothing, cur.m_ImgTag), If(cur Is Nothing, 3.0F, cur.m_Layout), False)
-        If cur IsNot Nothing Then cur.CopyTo(drawing.FigRecv)
+        Dim drawing As New CDrawings(myInk.Ink, FigureL, If(m_bStreamConnect, m_RecvFigList, Nothing), If(cur Is Nothing, Nothing, cur.m_ImgPath), If(cur Is Nothing, Nothing, cur.m_ImgTag), If(cur Is Nothing, 3.0F, cur.m_Layout), False)
+        If cur IsNot Nothing AndAlso Not m_bStreamConnect Then cur.CopyTo(drawing.FigRecv)
         Do While ws.RedoBuf.Count - 1 > ws.Offset
             ws.RedoBuf.RemoveAt(ws.RedoBuf.Count - 1)
         Loop

@@ -1,6 +1,6 @@
 Imports System.Net
 
-Module Module_Network
+Public Module Module_Network
 
 #Region ""
     ''' <summary>

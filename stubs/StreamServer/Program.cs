@@ -3,8 +3,10 @@
 //  - HTTP (web port): mintWeb/api/login.php, memberList.php, docReset.php and
 //    mintWeb/files/upload.php, answered with the XML that Module_Network.XmlParse reads;
 //  - TCP (socket port): frames of a 19-byte header (Cmd at 10, dtSize UInt32 LE at 11) and a
-//    payload, relayed between the members of a group as the client's ObvanorSocket expects.
-// Usage: StreamServer [webPort] [sockPort] [uploadDir]   (defaults 18080 18081 ./uploads)
+//    payload, relayed between the members of a group as the client's ObvanorSocket expects;
+//  - UDP (udp port, when given): the server search. A query "1" is answered with one record of
+//    port (8 bytes), name (64), IP (20) and the server type (1 byte), as frmUdpList reads it.
+// Usage: StreamServer [webPort] [sockPort] [uploadDir] [udpPort]   (defaults 18080 18081 ./uploads, no UDP)
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -59,6 +61,7 @@ namespace StreamServer
             var listener = new TcpListener(IPAddress.Loopback, sockPort);
             listener.Start();
             new Thread(() => { while (true) { var s = listener.AcceptSocket(); new Thread(() => Serve(s)) { IsBackground = true }.Start(); } }) { IsBackground = true }.Start();
+            if (args.Length > 3) new Thread(() => AnswerSearch(int.Parse(args[3]), webPort)) { IsBackground = true }.Start();
             var http = new HttpListener();
             http.Prefixes.Add("http://127.0.0.1:" + webPort + "/");
             http.Start();
@@ -68,6 +71,21 @@ namespace StreamServer
                 var ctx = http.GetContext();
                 try { Answer(ctx); } catch (Exception ex) { Console.WriteLine("web error " + ex.Message); }
                 ctx.Response.Close();
+            }
+        }
+
+        static void AnswerSearch(int udpPort, int webPort)
+        {
+            var udp = new UdpClient(new IPEndPoint(IPAddress.Loopback, udpPort));
+            var record = new byte[93];
+            Encoding.ASCII.GetBytes(webPort.ToString()).CopyTo(record, 0);
+            Encoding.UTF8.GetBytes("StreamServer").CopyTo(record, 8);
+            Encoding.ASCII.GetBytes("127.0.0.1").CopyTo(record, 72);
+            record[92] = 1;
+            while (true)
+            {
+                var from = new IPEndPoint(IPAddress.Any, 0);
+                if (Encoding.ASCII.GetString(udp.Receive(ref from)) == "1") udp.Send(record, record.Length, from);
             }
         }
 
@@ -123,7 +141,7 @@ namespace StreamServer
             else if (path.EndsWith("/upload.php"))
             {
                 string name = Guid.NewGuid().ToString("N") + ".upload", file = Path.Combine(uploadDir, name);
-                using (var fs = File.Create(file)) ctx.Request.InputStream.CopyTo(fs);
+                File.WriteAllBytes(file, FilePart(ctx.Request));
                 xml = "<mint><rtn>ok</rtn><path>" + X("http://127.0.0.1:" + ctx.Request.Url.Port + "/files/" + name) + "</path></mint>";
             }
             else if (path.StartsWith("/files/") && File.Exists(Path.Combine(uploadDir, Path.GetFileName(path))))
@@ -136,6 +154,25 @@ namespace StreamServer
             var body = Encoding.UTF8.GetBytes("<root>" + xml + "</root>");
             ctx.Response.ContentType = "text/xml";
             ctx.Response.OutputStream.Write(body, 0, body.Length);
+        }
+
+        // The file of a multipart/form-data upload: the bytes after the head of the part that names
+        // a filename, up to the next boundary.
+        static byte[] FilePart(HttpListenerRequest req)
+        {
+            var body = new MemoryStream();
+            req.InputStream.CopyTo(body);
+            var raw = body.ToArray();
+            var text = Encoding.GetEncoding(28591).GetString(raw); // one char a byte
+            int at = req.ContentType.IndexOf("boundary=");
+            if (at < 0) return raw;
+            string boundary = "\r\n--" + req.ContentType.Substring(at + 9).Trim('"');
+            int part = text.IndexOf("filename=");
+            int start = part < 0 ? -1 : text.IndexOf("\r\n\r\n", part);
+            if (start < 0) return raw;
+            start += 4;
+            int end = text.IndexOf(boundary, start);
+            return raw.Skip(start).Take((end < 0 ? raw.Length : end) - start).ToArray();
         }
 
         static string Text(byte[] b, int offset) { return Encoding.UTF8.GetString(b, offset, Math.Min(40, b.Length - offset)).TrimEnd('\0'); }

@@ -14,13 +14,15 @@ Public Class StreamingTests
     Private ReadOnly uploads As String = Path.Combine(Path.GetTempPath(), "streamup" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
-        Dim webPort = FreePort(), sockPort = FreePort()
+        Dim webPort = FreePort(), sockPort = FreePort(), udpPort = FreePort()
         Dim exe = Path.GetFullPath(Path.Combine(ThisFile(), "../../../stubs/StreamServer/bin/Debug/StreamServer.exe"))
-        server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} ""{3}""", exe, webPort, sockPort, uploads)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        server.StandardOutput.ReadLine() ' it has started listening
         SetRegistryKey("MeetingServer", "127.0.0.1")
         SetRegistryKey("MeetingWebPort", webPort.ToString())
         SetRegistryKey("MeetingSockPort", sockPort.ToString())
+        SetRegistryKey("UdpPort", udpPort.ToString())
+        SetRegistryKey("UdpBroadcast", "127.0.0.1")
+        server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} ""{3}"" {4}", exe, webPort, sockPort, uploads, udpPort)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        server.StandardOutput.ReadLine() ' it has started listening
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -69,6 +71,16 @@ Public Class StreamingTests
         Return mdi
     End Function
 
+    Private Shared Sub OpenDatabase()
+        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
+        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
+        SqliteHelper.CreateDB()
+    End Sub
+
+    Private Shared Function Field(ByVal obj As Object, ByVal sName As String) As Object
+        Return obj.GetType().GetField(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(obj)
+    End Function
+
     ' What the login box does for the first server of its list: the web login, then the socket.
     Private Sub SignIn(ByVal mdi As MDIParent1forWPF, ByVal name As String, ByVal nUserType As Integer, ByVal sCode As String)
         LoginDomain = MeetingDomain
@@ -88,8 +100,7 @@ Public Class StreamingTests
         SignIn(host, "Host", UserType.OWNER, "")
         Assert.True(WaitFor(Function() m_bStreamConnect))
         SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Thread.Sleep(1000)
-        Application.DoEvents()
+        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
 
         host.frmGr.m_nMode = 90
         CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(150, 120), New PointF(200, 150))
@@ -107,13 +118,10 @@ Public Class StreamingTests
         SignIn(host, "Host", UserType.OWNER, "")
         Assert.True(WaitFor(Function() m_bStreamConnect))
         SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Thread.Sleep(1000)
-        Application.DoEvents()
+        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
         host.frmGr.m_nMode = 90
         CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        SqliteHelper.CreateDB()
+        OpenDatabase()
         host.frmGr.m_szOPenFileName = CBizCom.DEFAULT_PATH & "\Lesson.lol2"
         Dim yes As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler yes.Tick, Sub()
@@ -126,5 +134,84 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() Directory.GetFiles(uploads).Length = 1))
         yes.Stop()
         Assert.False(m_bStreamConnect)
+    End Sub
+
+    ' The owner's member window follows the server's member list as a joiner comes and goes.
+    <Fact>
+    Public Sub TheHostSeesTheJoinerJoinAndLeave()
+        Dim host = Window(), joiner = Window()
+        OpenDatabase()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        host.SavePrepareNetWork(MakeMD5Hash("FNPHost1MNTI"), "Host", "", UserType.OWNER, 0, "Lesson", False, "", "", Nothing, "Lesson")
+        host.ShowClientInfo()
+        Dim members = Function() CType(Field(host, "m_clientInfoWindow"), ObvanorClientInfo).MemberIDs
+        Dim guestId = MakeMD5Hash("FNPGuest1MNTI")
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(WaitFor(Function() members().Contains(guestId)))
+        ' The joiner's connection ends; the server tells the owner (31).
+        CType(Field(joiner, "socketClient"), ObvanorSocket).DisposeThreadAndSocket(0)
+        Assert.True(WaitFor(Function() Not members().Contains(guestId)))
+    End Sub
+
+    ' The joiner's connection drops: it connects again without a word (frmNetworkLooking retries
+    ' on its own) and the host's strokes go on arriving.
+    <Fact>
+    Public Sub AfterTheConnectionDropsTheJoinerReconnectsAndGoesOn()
+        Dim host = Window(), joiner = Window()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim client = Field(joiner, "socketClient")
+        Dim dropped = CType(Field(client, "m_RemoteSocket"), Socket)
+        dropped.Shutdown(SocketShutdown.Both)
+        Assert.True(WaitFor(Function()
+                                Dim sock = CType(Field(client, "m_RemoteSocket"), Socket)
+                                Return sock IsNot Nothing AndAlso sock IsNot dropped AndAlso sock.Connected
+                            End Function))
+        Thread.Sleep(1000)
+        Application.DoEvents()
+        host.frmGr.m_nMode = 90
+        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
+        Dim hostId = MakeMD5Hash("FNPHost1MNTI")
+        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
+    End Sub
+
+    ' The server search lists the server that answers the broadcast (on loopback here).
+    <Fact>
+    Public Sub TheServerSearchListsTheServerThatAnswers()
+        Dim search As New frmUdpList With {.m_UserType = UserType.JOINER}
+        search.Show()
+        Assert.True(WaitFor(Function() search.lwUdp.Items.Count = 1))
+        Assert.Equal("127.0.0.1", search.lwUdp.Items(0).Text)
+        Assert.Equal(MeetingWebPort, search.lwUdp.Items(0).SubItems(2).Text)
+        search.Close()
+    End Sub
+
+    ' While connected, an image, a text and a new page of the host reach the joiner's book.
+    <Fact>
+    Public Sub AnImageATextAndANewPageOfTheHostArriveOnTheJoinersBook()
+        Dim host = Window(), joiner = Window()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim hostId = MakeMD5Hash("FNPHost1MNTI")
+        Dim received = Function() If(m_RecvFigList.ContainsKey(hostId), m_RecvFigList(hostId).Cast(Of CFigure)(), {}).Concat(CanvasTests.Figures(joiner.frmGr).Cast(Of CFigure)()).ToList()
+        Dim png = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+        Using bmp As New Bitmap(40, 30)
+            bmp.SetPixel(5, 5, Color.Red)
+            bmp.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Assert.True(host.SendImage(png, New PointF(100000, 100000), New PointF(140000, 130000), 7, 0))
+        Assert.True(WaitFor(Function() received().Any(Function(f) f.m_Img IsNot Nothing AndAlso f.m_Img.Width = 40 AndAlso CType(f.m_Img, Bitmap).GetPixel(5, 5).ToArgb() = Color.Red.ToArgb())))
+
+        host.SendText(New TransparentRichTextBox With {.Text = "Hello", .Bounds = New Rectangle(50, 60, 200, 40), .m_objId = 8})
+        Assert.True(WaitFor(Function() received().Any(Function(f) f.m_text = "Hello")))
+
+        Dim nPages = joiner.frmGr.BoardSave.Cnt()
+        host.SendAction(START_NEW_PAGE, pnfSvrCommon.ePNFMessageType.PNF_MTYPE_ADDPAGE, DEFAULT_PAPER_TYPE, -1)
+        Assert.True(WaitFor(Function() joiner.frmGr.BoardSave.Cnt() = nPages + 1))
     End Sub
 End Class
