@@ -374,7 +374,7 @@ Partial Public Class MDIParent1forWPF
 
         Dim sTmpImagePath As String
 
-        sTmpImagePath = String.Format("{2}\{0}_{1}.png", frmGr.BoardSave.bookId, frmGr.BoardSave.GetCurrentWorkSheet.workSheetId, Path.GetTempPath)
+        sTmpImagePath = Path.Combine(Path.GetTempPath, String.Format("{0}_{1}.png", frmGr.BoardSave.bookId, frmGr.BoardSave.GetCurrentWorkSheet.workSheetId))
         If bFullScreen Then
             'create full screen size image(full screen screenshot)
             Dim nExportWidth As Integer

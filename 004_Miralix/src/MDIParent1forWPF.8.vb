@@ -258,8 +258,8 @@ Partial Public Class MDIParent1forWPF
         If login.ShowDialog() = True Then
             SavePrepareNetWork(login.GetUserID, login.GetUserName, login.GetGroupPwd, nUserType, login.GetState, login.GetNotePath, login.IsPaper,
                                login.GetTargetPath, login.GetUserLocalImgPath, login.GetSelectedIndex, login.GetNotePath)
-            PrePareStartNetwork()
             Start_Network(login.GetUserID, login.GetGroupPwd, m_sCode, nUserType, login.GetUserName, login.GetUserImgPath, login.GetUserLocalImgPath)
+            PrePareStartNetwork()
         End If
     End Sub
 #End Region

@@ -1044,6 +1044,9 @@ Partial Public Class frmGround
                 FigureL.Remove(fig)
                 m_SelFig.Remove(fig)
                 bChanged = True
+            ElseIf bChanged AndAlso m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+                box.m_objId = fig.m_ObjSeq
+                If bEditOriginalText Then frmMDI.SendEditText(New PNFOBJ_Edit(0, PNF_EDIT_ACTIONSUB.PNF_EDITSUB_CHG_TEXT, 1, 1, 0, Color.FromArgb(0, 0, 0, 0), 0, 0, Point.Empty, 0), box) Else frmMDI.SendText(box)
             End If
         End If
         picMain.Controls.Remove(box)

@@ -91,7 +91,10 @@ Public Class StreamingTests
         Assert.NotNull(tables("meetinginfo"))
         m_sCode = tables("meetinginfo").Rows(0)("code").ToString()
         SetLocalServerInfo(tables("localSvrInfo"))
+        ' Then what StartStreamingLogin does with the box's answers.
+        mdi.SavePrepareNetWork(userId, name, "", nUserType, 0, "Lesson", False, "", "", Nothing, "Lesson")
         mdi.Start_Network(userId, "", m_sCode, nUserType, name, "", "")
+        mdi.PrePareStartNetwork()
     End Sub
 
     <Fact>
@@ -143,8 +146,6 @@ Public Class StreamingTests
         OpenDatabase()
         SignIn(host, "Host", UserType.OWNER, "")
         Assert.True(WaitFor(Function() m_bStreamConnect))
-        host.SavePrepareNetWork(MakeMD5Hash("FNPHost1MNTI"), "Host", "", UserType.OWNER, 0, "Lesson", False, "", "", Nothing, "Lesson")
-        host.ShowClientInfo()
         Dim members = Function() CType(Field(host, "m_clientInfoWindow"), ObvanorClientInfo).MemberIDs
         Dim guestId = MakeMD5Hash("FNPGuest1MNTI")
         SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
@@ -178,6 +179,35 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
     End Sub
 
+    ' The owner's viewer asks the members for their screens: the joiner's program captures its page
+    ' and sends it, and the viewer shows it in the joiner's tile.
+    <Fact>
+    Public Sub TheHostsViewerShowsTheJoinersScreen()
+        Dim host = Window(), joiner = Window()
+        OpenDatabase()
+        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(WaitFor(Function() m_bStreamConnect))
+        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim hostId = MakeMD5Hash("FNPHost1MNTI")
+        host.frmGr.m_nMode = 90
+        For Each y As Integer In {100, 120, 140}
+            CanvasTests.Drag(host.frmGr, New PointF(100, y), New PointF(300, y))
+        Next
+        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 3))
+        host.ShowGetViewer()
+        Dim viewer = CType(Field(host, "m_GetViewer"), frmGetViewer)
+        viewer.btmGet.PerformClick()
+        Dim tile = Function() viewer.GetMemberInfo(MakeMD5Hash("FNPGuest1MNTI"))
+        Assert.True(WaitFor(Function() tile() IsNot Nothing AndAlso tile().pic.Image IsNot Nothing AndAlso tile().pic.Image IsNot tile().pic.InitialImage))
+        Dim shot = CType(tile().pic.Image, Bitmap)
+        ' The joiner's page at 280 on its short side, with the host's (black) middle stroke on it.
+        Dim scale = 280 / Math.Min(joiner.frmGr.picMain.Width, joiner.frmGr.picMain.Height)
+        Assert.Equal(280, Math.Min(shot.Width, shot.Height))
+        Assert.Contains(Enumerable.Range(CInt(118 * scale), 5).Select(Function(y) shot.GetPixel(CInt(200 * scale), y)), Function(px) px.R < 64 AndAlso px.G < 64 AndAlso px.B < 64)
+        Assert.Equal(Color.White.ToArgb(), shot.GetPixel(CInt(200 * scale), CInt(110 * scale)).ToArgb())
+    End Sub
+
     ' The server search lists the server that answers the broadcast (on loopback here).
     <Fact>
     Public Sub TheServerSearchListsTheServerThatAnswers()
@@ -207,7 +237,10 @@ Public Class StreamingTests
         Assert.True(host.SendImage(png, New PointF(100000, 100000), New PointF(140000, 130000), 7, 0))
         Assert.True(WaitFor(Function() received().Any(Function(f) f.m_Img IsNot Nothing AndAlso f.m_Img.Width = 40 AndAlso CType(f.m_Img, Bitmap).GetPixel(5, 5).ToArgb() = Color.Red.ToArgb())))
 
-        host.SendText(New TransparentRichTextBox With {.Text = "Hello", .Bounds = New Rectangle(50, 60, 200, 40), .m_objId = 8})
+        host.frmGr.SetModeChange(9, 9)
+        CanvasTests.Drag(host.frmGr, New PointF(50, 60), New PointF(50, 60))
+        host.frmGr.RTB.Text = "Hello"
+        host.frmGr.SetPen()
         Assert.True(WaitFor(Function() received().Any(Function(f) f.m_text = "Hello")))
 
         Dim nPages = joiner.frmGr.BoardSave.Cnt()
