@@ -169,6 +169,8 @@ Partial Public Class MDIParent1forWPF
             Dim sCurrentBookPath = BookPanelControl.GetCurrentCollectionPath()
             Dim nSaveOffSet = frmGr.BoardSave.OffSet
             frmGr.CloseAllPage(False)
+            ' NewBroadcast adds the session's page: the new book's empty page goes.
+            frmGr.BoardSave.DeleteAllPage()
 
             BroadCastVisible(True)
 

@@ -104,6 +104,8 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() m_bStreamConnect))
         SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
         Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        ' The session's book starts with the one page it is drawn on.
+        Assert.Equal({1, 0}, {host.frmGr.BoardSave.Cnt(), host.frmGr.BoardSave.OffSet})
 
         host.frmGr.m_nMode = 90
         CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(150, 120), New PointF(200, 150))
