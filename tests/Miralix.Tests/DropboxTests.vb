@@ -3,37 +3,9 @@ Imports System.IO
 ' The Dropbox sync of the book panel, against the stand-in that keeps the account in a local folder.
 <Collection("UI")>
 Public Class DropboxTests
-    Private Shared Function Folder(ByVal variable As String) As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "miralix-dropbox-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Environment.SetEnvironmentVariable(variable, dir)
-        Return dir
-    End Function
-
-    ' Answers each modal dialog that the call shows, as its user would.
-    Private Shared Function Answering(ByVal answer As Action(Of Form)) As Timer
-        Dim answered As New HashSet(Of Form)
-        Dim dialogs As New Timer With {.Interval = 100}
-        AddHandler dialogs.Tick, Sub()
-                                     For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                                         If frm.Modal AndAlso answered.Add(frm) Then answer(frm)
-                                     Next
-                                 End Sub
-        dialogs.Start()
-        Return dialogs
-    End Function
-
-    ' A book of two pages saved in the library, as SaveNewFile does once it has the name.
+    ' A book of two pages saved in the library, with the settings that start-up reads.
     Private Shared Function SavedBook(ByVal name As String) As frmGround
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        SqliteHelper.CreateDB()
-        Dim gr = CanvasTests.NewPage()
-        gr.PushBoardSave()
-        gr.m_szOPenFileName = String.Format("{0}\{1}.lol2", CBizCom.DEFAULT_PATH, name)
-        gr.BoardSave.bookName = name
-        gr.CheckModifySave()
-        ' The settings that start-up reads.
+        Dim gr = SharingTests.SavedBook(name)
         GetLocale()
         gr.frmMDI.LoadProperty()
         Return gr
@@ -41,12 +13,12 @@ Public Class DropboxTests
 
     ' Signs in, or out when signed in, from the Dropbox tab of Options.
     Private Shared Sub ClickSignState(ByVal mdi As MDIParent1forWPF)
-        Using Answering(Sub(frm)
-                            If TypeOf frm Is frmOption Then
-                                GetType(frmOption).GetMethod("lbDropboxSignState_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-                            End If
-                            frm.Close()
-                        End Sub)
+        Using SharingTests.Answering(Sub(frm)
+                                         If TypeOf frm Is frmOption Then
+                                             GetType(frmOption).GetMethod("lbDropboxSignState_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+                                         End If
+                                         frm.Close()
+                                     End Sub)
             mdi.MainMenuStripControl1.CallOptionDialog("DROPBOX")
         End Using
     End Sub
@@ -58,14 +30,14 @@ Public Class DropboxTests
         mdi.MainMenuStripControl1.GetFileList(SyncList)
         mdi.BookPanelControl.ResetAllList()
         mdi.m_frmLoading2 = New frmloading2(gr, mdi.BookPanelControl)
-        Using Answering(If(answer, Sub(frm) frm.Close()))
+        Using SharingTests.Answering(If(answer, Sub(frm) frm.Close()))
             mdi.BookPanelControl.downLoadFileContent()
         End Using
     End Sub
 
     ' A new library (another PC on the same account) with its own database.
     Private Shared Function OtherLibrary() As String
-        CBizCom.DEFAULT_PATH = Folder("MIRALIX_OTHER_LIBRARY")
+        CBizCom.DEFAULT_PATH = SharingTests.Folder("MIRALIX_OTHER_LIBRARY")
         SqliteHelper.CloseDB()
         SqliteHelper.CreateDB(True)
         Return CBizCom.DEFAULT_PATH
@@ -73,7 +45,7 @@ Public Class DropboxTests
 
     <Fact>
     Public Sub DropboxSyncSendsLocalBooksUpAndBringsRemoteBooksIn()
-        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
         Dim gr = SavedBook("Dropbox book")
         Dim mdi = gr.frmMDI
         ClickSignState(mdi)
@@ -101,7 +73,7 @@ Public Class DropboxTests
 
     <Fact>
     Public Sub DropboxSyncAsksOnANameClashAndBeforeDeletingWhatTheOtherSideDeleted()
-        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
         Dim gr = SavedBook("Clash book")
         ClickSignState(gr.frmMDI)
         Sync(gr)
@@ -123,7 +95,7 @@ Public Class DropboxTests
 
     <Fact>
     Public Sub CloudClipboardCarriesCopiedFiguresToAnotherPage()
-        Dim account = Folder("MIRALIX_DROPBOX_DIR")
+        Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
         Dim gr = SavedBook("Cloud book")
         ClickSignState(gr.frmMDI)
         gr.SetPen()

@@ -165,19 +165,6 @@ Public Class NotebookTests
         Assert.Equal(1, Page(gr, 2).FigBuf.Count)
     End Sub
 
-    ' Answers each modal dialog that the call shows, as its user would.
-    Private Shared Function Answering(ByVal answer As Action(Of Form)) As Timer
-        Dim answered As New HashSet(Of Form)
-        Dim dialogs As New Timer With {.Interval = 100}
-        AddHandler dialogs.Tick, Sub()
-                                     For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                                         If frm.Modal AndAlso answered.Add(frm) Then answer(frm)
-                                     Next
-                                 End Sub
-        dialogs.Start()
-        Return dialogs
-    End Function
-
     ' The menu's Save as writes the open book again, as a book of its own, under the name typed in
     ' its dialog; the book list's Delete, once confirmed, removes a book's file and rows, and the
     ' canvas opens the book that is left.
@@ -186,12 +173,12 @@ Public Class NotebookTests
         Dim gr = SavedBook("Original")
         Dim original As String = gr.m_szOPenFileName
         gr.frmMDI.AddFileViewItem(original, "Original")
-        Using Answering(Sub(frm)
-                            For Each box As TextBox In frm.Controls.OfType(Of TextBox)()
-                                box.Text = "Copy"
-                            Next
-                            frm.DialogResult = DialogResult.OK
-                        End Sub)
+        Using SharingTests.Answering(Sub(frm)
+                                         For Each box As TextBox In frm.Controls.OfType(Of TextBox)()
+                                             box.Text = "Copy"
+                                         Next
+                                         frm.DialogResult = DialogResult.OK
+                                     End Sub)
             Member(gr.frmMDI, "MainMenuStripControl1").SaveFileAs()
             Assert.Equal(CBizCom.DEFAULT_PATH & "\Copy.lol2", gr.m_szOPenFileName)
             Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath("\Copy.lol2").Rows.Count)

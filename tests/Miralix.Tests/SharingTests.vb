@@ -5,7 +5,7 @@ Imports EvernoteSDK
 ' outside services, each pointed at a folder of its own.
 <Collection("UI")>
 Public Class SharingTests
-    Private Shared Function Folder(ByVal variable As String) As String
+    Friend Shared Function Folder(ByVal variable As String) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "miralix-share-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Environment.SetEnvironmentVariable(variable, dir)
@@ -13,7 +13,7 @@ Public Class SharingTests
     End Function
 
     ' Answers each modal dialog that the share call shows, as its user would.
-    Private Shared Function Answering(ByVal answer As Action(Of Form)) As Timer
+    Friend Shared Function Answering(ByVal answer As Action(Of Form)) As Timer
         Dim answered As New HashSet(Of Form)
         Dim dialogs As New Timer With {.Interval = 100}
         AddHandler dialogs.Tick, Sub()
@@ -27,7 +27,7 @@ Public Class SharingTests
 
     ' A book of two pages (the canvas's new book and one page pushed) saved in the library, as
     ' SaveNewFile does once it has the name.
-    Private Shared Function SavedBook(ByVal name As String) As frmGround
+    Friend Shared Function SavedBook(ByVal name As String) As frmGround
         If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
         Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
         SqliteHelper.CreateDB()

@@ -97,13 +97,19 @@ Public Class StreamingTests
         mdi.PrePareStartNetwork()
     End Sub
 
-    <Fact>
-    Public Sub HostAndJoinerSignInAndAStrokeOfTheHostArrivesOnTheJoinersPage()
+    ' Two windows: the host signed in, then the joiner with the session's document ready.
+    Private Function HostAndJoiner() As MDIParent1forWPF()
         Dim host = Window(), joiner = Window()
         SignIn(host, "Host", UserType.OWNER, "")
         Assert.True(WaitFor(Function() m_bStreamConnect))
         SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
         Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Return {host, joiner}
+    End Function
+
+    <Fact>
+    Public Sub HostAndJoinerSignInAndAStrokeOfTheHostArrivesOnTheJoinersPage()
+        Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         ' The session's book starts with the one page it is drawn on.
         Assert.Equal({1, 0}, {host.frmGr.BoardSave.Cnt(), host.frmGr.BoardSave.OffSet})
 
@@ -119,11 +125,7 @@ Public Class StreamingTests
     ' The owner ends the session: the book is saved and, answered Yes, uploaded to the server.
     <Fact>
     Public Sub TheOwnerEndsTheSessionAndTheBookIsUploaded()
-        Dim host = Window(), joiner = Window()
-        SignIn(host, "Host", UserType.OWNER, "")
-        Assert.True(WaitFor(Function() m_bStreamConnect))
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         host.frmGr.m_nMode = 90
         CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
         OpenDatabase()
@@ -161,11 +163,7 @@ Public Class StreamingTests
     ' on its own) and the host's strokes go on arriving.
     <Fact>
     Public Sub AfterTheConnectionDropsTheJoinerReconnectsAndGoesOn()
-        Dim host = Window(), joiner = Window()
-        SignIn(host, "Host", UserType.OWNER, "")
-        Assert.True(WaitFor(Function() m_bStreamConnect))
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         Dim client = Field(joiner, "socketClient")
         Dim dropped = CType(Field(client, "m_RemoteSocket"), Socket)
         dropped.Shutdown(SocketShutdown.Both)
@@ -185,12 +183,8 @@ Public Class StreamingTests
     ' and sends it, and the viewer shows it in the joiner's tile.
     <Fact>
     Public Sub TheHostsViewerShowsTheJoinersScreen()
-        Dim host = Window(), joiner = Window()
         OpenDatabase()
-        SignIn(host, "Host", UserType.OWNER, "")
-        Assert.True(WaitFor(Function() m_bStreamConnect))
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
         host.frmGr.m_nMode = 90
         For Each y As Integer In {100, 120, 140}
@@ -224,11 +218,7 @@ Public Class StreamingTests
     ' While connected, an image, a text and a new page of the host reach the joiner's book.
     <Fact>
     Public Sub AnImageATextAndANewPageOfTheHostArriveOnTheJoinersBook()
-        Dim host = Window(), joiner = Window()
-        SignIn(host, "Host", UserType.OWNER, "")
-        Assert.True(WaitFor(Function() m_bStreamConnect))
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
-        Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
+        Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
         Dim received = Function() If(m_RecvFigList.ContainsKey(hostId), m_RecvFigList(hostId).Cast(Of CFigure)(), {}).Concat(CanvasTests.Figures(joiner.frmGr).Cast(Of CFigure)()).ToList()
         Dim png = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
