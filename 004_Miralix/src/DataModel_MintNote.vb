@@ -136,7 +136,7 @@ Public Class DataModel_MintNote
         End If
     End Sub
 
-    Private Shared Function ReadObject(ByVal fileName As String) As Object
+    Friend Shared Function ReadObject(ByVal fileName As String) As Object
         If Not File.Exists(fileName) OrElse New FileInfo(fileName).Length = 0 Then Return Nothing
         Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Return New BinaryFormatter().Deserialize(fs)
@@ -248,7 +248,7 @@ Public Class DataModel_MintNote
         Return dic
     End Function
 
-    Private Shared Sub WriteObject(ByVal fileName As String, ByVal obj As Object)
+    Friend Shared Sub WriteObject(ByVal fileName As String, ByVal obj As Object)
         Using fs As New FileStream(fileName, FileMode.Create, FileAccess.Write)
             Call New BinaryFormatter().Serialize(fs, obj)
         End Using

@@ -291,9 +291,7 @@ Partial Public Class DropBoxPanelControl
     ''' </summary>
     Public Sub CopyCloudFigure(ByVal figures As ArrayList)
         Directory.CreateDirectory(CBizCom.DEFAULT_PATH & "\Cloud")
-        Using fs As New FileStream(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol", FileMode.Create)
-            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, figures)
-        End Using
+        DataModel_MintNote.WriteObject(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol", figures)
         UploadCloudFigure()
     End Sub
 
@@ -303,11 +301,8 @@ Partial Public Class DropBoxPanelControl
     ''' </summary>
     Public Function PasteCloudFigure(ByVal curSize As System.Drawing.Size) As ArrayList
         DownLoadCloudFigure()
-        If Not File.Exists(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol") Then Return Nothing
-        Dim figures As ArrayList
-        Using fs As New FileStream(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol", FileMode.Open, FileAccess.Read)
-            figures = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(fs), ArrayList)
-        End Using
+        Dim figures As ArrayList = DataModel_MintNote.ReadObject(CBizCom.DEFAULT_PATH & "\Cloud\Figure.lol")
+        If figures Is Nothing Then Return Nothing
         For Each fig As CFigure In figures
             fig.ZoomFigure(curSize)
         Next

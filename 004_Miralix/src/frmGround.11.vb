@@ -106,7 +106,6 @@ Partial Public Class frmGround
             Using gr As Graphics = picMain.CreateGraphics()
                 img = BoardSave.MakeScreenShot(index, targetWidth, targetHeight, gr)
             End Using
-            Dim unit As System.Drawing.GraphicsUnit = System.Drawing.GraphicsUnit.Pixel
             Dim picRect As Rectangle = e.PageBounds
             ' targetWidth equals the page width here, so the centring terms cancel and only the
             ' hard-margin term is left. In touch mode that term goes negative and startX clamps it
