@@ -12,6 +12,7 @@ Public Class StreamingTests
 
     Private ReadOnly server As Process
     Private ReadOnly uploads As String = Path.Combine(Path.GetTempPath(), "streamup" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly windows As New List(Of MDIParent1forWPF)
 
     Public Sub New()
         Dim webPort = FreePort(), sockPort = FreePort(), udpPort = FreePort()
@@ -28,6 +29,8 @@ Public Class StreamingTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not server.HasExited Then server.Kill()
         server.WaitForExit(5000)
+        ' The clients let their sockets go on the server's end before the runner unloads them.
+        WaitFor(Function() windows.All(Function(w) Field(w, "socketClient") Is Nothing OrElse Field(Field(w, "socketClient"), "m_RemoteSocket") Is Nothing))
         m_bStreamConnect = False
     End Sub
 
@@ -57,6 +60,7 @@ Public Class StreamingTests
     ' either connects: the stream state is global, as in the program (one window a process).
     Private Function Window() As MDIParent1forWPF
         Dim mdi As New MDIParent1forWPF()
+        windows.Add(mdi)
         Dim host As New Form With {.Width = 1000, .Height = 800}
         Dim gr As New frmGround() With {.TopLevel = False}
         host.Controls.Add(gr)
