@@ -29,8 +29,12 @@ Public Class StreamingTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not server.HasExited Then server.Kill()
         server.WaitForExit(5000)
-        ' The clients let their sockets go on the server's end before the runner unloads them.
-        WaitFor(Function() windows.All(Function(w) Field(w, "socketClient") Is Nothing OrElse Field(Field(w, "socketClient"), "m_RemoteSocket") Is Nothing))
+        ' The clients let their sockets go on the server's end (on their socket threads; the windows'
+        ' own handling is not pumped) before the runner unloads them.
+        Dim until = DateTime.Now.AddSeconds(10)
+        Do Until windows.All(Function(w) Field(w, "socketClient") Is Nothing OrElse Field(Field(w, "socketClient"), "m_RemoteSocket") Is Nothing) OrElse DateTime.Now > until
+            Thread.Sleep(20)
+        Loop
         m_bStreamConnect = False
     End Sub
 
