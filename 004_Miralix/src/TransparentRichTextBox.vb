@@ -238,9 +238,14 @@ Public Class TransparentRichTextBox
     End Property
 
     Private Function GetText(ByVal WindowHandle As IntPtr) As String
+        ' Mono's RichTextBox is a managed control: user32 holds no window text for its handle.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Return Control.FromHandle(WindowHandle).Text
 
-        ' The text that the window of the handle holds, read through its control.
-        Return Control.FromHandle(WindowHandle).Text
+        Dim TextLength As Integer = GetWindowTextLength(WindowHandle)
+        ' The extra slot leaves room for the terminating null that GetWindowText writes.
+        Dim sb As New System.Text.StringBuilder("", TextLength + 1)
+        GetWindowText(WindowHandle, sb, sb.Capacity)
+        Return sb.ToString()
     End Function
 
     ''' <summary>
@@ -378,11 +383,76 @@ Public Class TransparentRichTextBox
     End Sub
 
     ''' <summary>
-    ''' Renders charFrom to charTo of the rich edit behind rHandle onto g, on its back colour, in
-    ''' its font, colour and alignment, wrapped to MarginBounds. Returns the index after the last
-    ''' character drawn.
+    ''' Renders charFrom to charTo of the rich edit behind rHandle onto g. Returns the rich
+    ''' edit's reply to EM_FORMATRANGE.
     ''' </summary>
     Public Function Print(ByVal rHandle As IntPtr, ByVal charFrom As Integer, ByVal charTo As Integer, ByVal MarginBounds As RectangleF, ByVal PageBounds As RectangleF, ByVal spacing As Integer, g As System.Drawing.Graphics) As Int32
+        ' Mono's RichTextBox is a managed control, with no native rich edit behind its handle to take
+        ' EM_FORMATRANGE (Mono answers SendMessageA with a stub that draws nothing).
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Return PrintWithoutRichEdit(rHandle, charFrom, charTo, MarginBounds, PageBounds, g)
+
+        ' Converts pixel bounds to the rich edit's layout units. For example, GLOBAL_DPIX = 96
+        ' gives a factor of 18, so 100 px becomes 1800.
+        Dim scaleFactor As Double = 1728 / GLOBAL_DPIX
+        Dim cRange As CHARRANGE
+
+        cRange.cpMin = charFrom
+        cRange.cpMax = charTo
+
+        Dim fRange As FORMATRANGE
+
+        Dim hdc As IntPtr
+        Dim wParam As IntPtr = IntPtr.Zero
+        Dim lParam As IntPtr = IntPtr.Zero
+        Dim res As IntPtr = IntPtr.Zero
+        Dim rect As RECT
+        Dim rect2 As RECT
+
+        rect2.Top = CInt(MarginBounds.Top * scaleFactor)
+        rect2.Bottom = CInt(MarginBounds.Bottom * scaleFactor)
+        rect2.Left = CInt(MarginBounds.Left * scaleFactor)
+        rect2.Right = CInt(MarginBounds.Right * scaleFactor)
+
+        rect.Top = CInt(PageBounds.Top * scaleFactor)
+        rect.Bottom = CInt(PageBounds.Bottom * scaleFactor)
+        rect.Left = CInt(PageBounds.Left * scaleFactor)
+        rect.Right = CInt(PageBounds.Right * scaleFactor)
+
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        ' While the HDC is held, g must not be used for GDI+ drawing. It is released only
+        ' after the message returns.
+        hdc = g.GetHdc()
+
+        fRange.chrg = cRange
+        fRange.hdc = hdc
+        fRange.hdcTarget = hdc
+        fRange.rc = rect2
+        fRange.rcPage = rect
+        Dim lpfr As IntPtr
+        ' A non-zero wParam makes the control draw, not just measure.
+        wParam = New IntPtr(1)
+
+        lpfr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(fRange))
+
+        System.Runtime.InteropServices.Marshal.StructureToPtr(fRange, lpfr, False)
+
+        res = SendMessageA(rHandle, EM_FORMATRANGE, wParam, lpfr)
+        ' The native copy is only needed for the duration of the synchronous SendMessage, so
+        ' it is freed right after.
+        System.Runtime.InteropServices.Marshal.FreeCoTaskMem(lpfr)
+        g.ReleaseHdc(hdc)
+
+        Return res.ToInt32
+
+    End Function
+
+    ''' <summary>
+    ''' Print where no native rich edit can be had (Mono): charFrom to charTo on the box's back
+    ''' colour, in its font, colour and alignment, wrapped to MarginBounds. Returns the index after
+    ''' the last character drawn.
+    ''' </summary>
+    Private Function PrintWithoutRichEdit(ByVal rHandle As IntPtr, ByVal charFrom As Integer, ByVal charTo As Integer, ByVal MarginBounds As RectangleF, ByVal PageBounds As RectangleF, g As System.Drawing.Graphics) As Int32
         Dim box As RichTextBox = CType(Control.FromHandle(rHandle), RichTextBox)
         Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.NoPadding
         If box.SelectionAlignment = HorizontalAlignment.Center Then flags = flags Or TextFormatFlags.HorizontalCenter
