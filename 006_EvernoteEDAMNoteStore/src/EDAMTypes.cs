@@ -1,4 +1,6 @@
 // Evernote EDAM structs and errors that the NoteStore calls carry, with only the fields that these calls need.
+// Note.Attributes and EDAMSystemException.RateLimitDuration are not carried by these calls: the program reads them
+// through the Evernote SDK stand-in (stubs/EvernoteSDK), which builds its notes and errors from these types.
 using System;
 using System.Collections.Generic;
 using Thrift;
@@ -15,6 +17,7 @@ namespace Evernote.EDAM.Type
     public int? UpdateSequenceNum { get; set; }
     public string NotebookGuid { get; set; }
     public List<Resource> Resources { get; set; }
+    public NoteAttributes Attributes { get; set; }
 
     public void Read(TProtocol iprot)
     {
@@ -106,6 +109,11 @@ namespace Evernote.EDAM.Type
       oprot.WriteFieldStop();
       oprot.WriteStructEnd();
     }
+  }
+
+  public partial class NoteAttributes {
+    public string SourceApplication { get; set; }
+    public string Source { get; set; }
   }
 
   public partial class Data {
@@ -725,6 +733,9 @@ namespace Evernote.EDAM.Error
   public partial class EDAMSystemException : TException {
     public int? ErrorCode { get; set; }
     public new string Message { get; set; }
+
+    /// <summary>Seconds to wait before the next call, when ErrorCode is RATE_LIMIT_REACHED.</summary>
+    public int? RateLimitDuration { get; set; }
 
     public void Read(TProtocol iprot)
     {

@@ -45,7 +45,7 @@ namespace EvernoteSDK
 
     static void RequireSignIn()
     {
-      if (UserName == null) throw new EDAMUserException(EDAMErrorCode.INVALID_AUTH, "authenticationToken");
+      if (UserName == null) throw new EDAMUserException { ErrorCode = (int)EDAMErrorCode.INVALID_AUTH, Parameter = "authenticationToken" };
     }
 
     internal static List<Notebook> ListNotebooks()
@@ -60,9 +60,9 @@ namespace EvernoteSDK
     /// <summary>Adds a notebook. Names are unique regardless of case, as on the service.</summary>
     internal static Notebook CreateNotebook(Notebook notebook)
     {
-      if (string.IsNullOrWhiteSpace(notebook.Name)) throw new EDAMUserException(EDAMErrorCode.BAD_DATA_FORMAT, "Notebook.name");
+      if (string.IsNullOrWhiteSpace(notebook.Name)) throw new EDAMUserException { ErrorCode = (int)EDAMErrorCode.BAD_DATA_FORMAT, Parameter = "Notebook.name" };
       if (ListNotebooks().Any(nb => string.Equals(nb.Name, notebook.Name, StringComparison.OrdinalIgnoreCase)))
-        throw new EDAMUserException(EDAMErrorCode.DATA_CONFLICT, "Notebook.name");
+        throw new EDAMUserException { ErrorCode = (int)EDAMErrorCode.DATA_CONFLICT, Parameter = "Notebook.name" };
       var created = new Notebook { Guid = Guid.NewGuid().ToString(), Name = notebook.Name };
       string dir = Path.Combine(Folder, created.Guid);
       Directory.CreateDirectory(dir);
@@ -120,7 +120,7 @@ namespace EvernoteSDK
     internal static ENNoteRef WriteNote(ENNote note, string notebookGuid, ENNoteRef noteRef)
     {
       RequireSignIn();
-      if (!Directory.Exists(Path.Combine(Folder, notebookGuid))) throw new EDAMUserException(EDAMErrorCode.BAD_DATA_FORMAT, "Note.notebookGuid");
+      if (!Directory.Exists(Path.Combine(Folder, notebookGuid))) throw new EDAMUserException { ErrorCode = (int)EDAMErrorCode.BAD_DATA_FORMAT, Parameter = "Note.notebookGuid" };
       var written = new ENNoteRef(notebookGuid, noteRef != null ? noteRef.Guid : Guid.NewGuid().ToString());
       try
       {
