@@ -211,14 +211,15 @@ Partial Public Class CDrawings : Implements IDisposable
     ''' </summary>
     Public Sub SetBKImg(ByVal sImg As Image)
         If sImg IsNot Nothing Then
-            ' The file goes to Documents\_PNF_WORKTEMP\Pages\<guid>.png. If saving fails, a
-            ' message is shown and path and tag keep their old values.
+            ' The file goes to Documents\_PNF_WORKTEMP\Pages\<guid>.png, its full path in this
+            ' system's separators, as GDI+ takes the name as given. If saving fails, a message is
+            ' shown and path and tag keep their old values.
             Dim outPath As String = String.Format("{0}\_PNF_WORKTEMP\Pages", Environment.GetFolderPath(Environment.SpecialFolder.Personal))
             Try
                 If Not IO.Directory.Exists(outPath) Then
                     IO.Directory.CreateDirectory(outPath)
                 End If
-                Dim destFile As String = String.Format("{0}\{1}.png", outPath, System.Guid.NewGuid.ToString)
+                Dim destFile As String = IO.Path.GetFullPath(String.Format("{0}\{1}.png", outPath, System.Guid.NewGuid.ToString))
                 sImg.Save(destFile, Drawing.Imaging.ImageFormat.Png)
                 Me.m_ImgPath = destFile
                 Me.m_ImgTag = If(sImg.Tag Is Nothing = True, "", sImg.Tag)

@@ -2942,8 +2942,8 @@ End_Label:
         m_bSaveImgThick = False
     End Sub
     ''' <summary>
-    ''' Keys must match OnDeserialization. m_WorkAreaCur, m_WorkAreaRatio, m_text, m_ObjSeq,
-    ''' m_orderKey, m_bShared and selection state are not written.
+    ''' Keys must match OnDeserialization. The text (m_text) goes under szInput. m_WorkAreaCur,
+    ''' m_WorkAreaRatio, m_ObjSeq, m_orderKey, m_bShared and selection state are not written.
     ''' </summary>
     Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal cotext As StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
         info.AddValue("Mode", m_nMode)
@@ -2957,7 +2957,7 @@ End_Label:
         info.AddValue("Color", m_Color)
         info.AddValue("FillYN", m_bFillYN)
         info.AddValue("PointCnt", m_nPointCnt)
-        info.AddValue("szInput", m_szInput)
+        info.AddValue("szInput", m_text)
         info.AddValue("FontName", m_FontName)
         info.AddValue("FontSize", m_FontSize)
         info.AddValue("EraserThick", m_nEraserThick)
@@ -3014,7 +3014,7 @@ End_Label:
             m_Color = CType(m_Info.GetValue("Color", GetType(System.Drawing.Color)), System.Drawing.Color)
             m_bFillYN = CType(m_Info.GetValue("FillYN", GetType(Boolean)), Boolean)
             m_nPointCnt = CType(m_Info.GetValue("PointCnt", GetType(Integer)), Integer)
-            m_szInput = CType(m_Info.GetValue("szInput", GetType(String)), String)
+            m_text = CType(m_Info.GetValue("szInput", GetType(String)), String)
             m_FontName = CType(m_Info.GetValue("FontName", GetType(String)), String)
             m_FontSize = CType(m_Info.GetValue("FontSize", GetType(Double)), Single)
             m_nEraserThick = CType(m_Info.GetValue("EraserThick", GetType(Integer)), Integer)

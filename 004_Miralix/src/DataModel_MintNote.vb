@@ -100,7 +100,7 @@ Public Class DataModel_MintNote
             ReadDrawings(sSheetDir, drawing)
             Dim sBg As String = sSheetDir & "\PDFbg.png"
             If File.Exists(sBg) Then
-                Using bg As New Bitmap(sBg)
+                Using bg As New Bitmap(Path.GetFullPath(sBg))
                     drawing.SetBKImg(bg)
                 End Using
                 drawing.m_ImgTag = GetValue(wsDic, "imgTag", String.Empty)

@@ -1016,6 +1016,7 @@ Partial Public Class FilePathTreeViewControl
 
     Private Sub FilePathTreeView_PreviewMouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles FilePathTreeView.PreviewMouseLeftButtonUp
         ConsoleWriteLine("FilePathTreeView_PreviewMouseLeftButtonUp")
+        ClickTreeViewItem()
     End Sub
 
     Public Sub ClickTreeViewItem()

@@ -368,7 +368,7 @@ Partial Public Class frmGround
         m_szOPenFileName = String.Format("{0}\{1}.lol2", BizCom.CBizCom.DEFAULT_PATH, szSaveName)
         If IO.File.Exists(m_szOPenFileName) Then
             ' On a name clash only the path changes. bookName and the view item keep szSaveName.
-            m_szOPenFileName = CheckFileNameToChange(m_szOPenFileName, True, String.Empty)
+            m_szOPenFileName = String.Format("{0}\{1}", BizCom.CBizCom.DEFAULT_PATH, CheckFileNameToChange(m_szOPenFileName, True, String.Empty))
         End If
         BoardSave.bookName = IO.Path.GetFileNameWithoutExtension(szSaveName)
         SaveFile(m_szOPenFileName, szSaveName, True)

@@ -404,18 +404,31 @@ Partial Public Class frmGround
     End Sub
 
     ''' <summary>
-    ''' Adds a page after the current one and makes it current. With bBackgroundCopy the new page
-    ''' keeps the current background.
+    ''' Adds a page after the current one and makes it current, as DIPushBoardSave makes its pages:
+    ''' the canvas's ink and figures (AddCurScreen clears the canvas first, DuplicateScreen keeps
+    ''' it) on the gallery paper, or with bBackgroundCopy or without that file on a copy of the
+    ''' current background. With bCopy the page copies the current page's stored drawings, as
+    ''' DIPushBoardSaveDuplicate does. Without arguments the page is empty.
     ''' </summary>
     Public Sub PushBoardSave()
+        AllClearObject()
         PushBoardSave(-1, False, False)
     End Sub
 
-    Public Sub PushBoardSave(ByVal nIndex As Integer, ByVal bBackgroundCopy As Boolean, ByVal bCopyFigures As Boolean)
+    Public Sub PushBoardSave(ByVal nIndex As Integer, ByVal bBackgroundCopy As Boolean, ByVal bCopy As Boolean)
         SyncLock PushBoardSync
             Dim bk As Image = Nothing
-            If bBackgroundCopy AndAlso picMain.BackgroundImage IsNot Nothing Then bk = CType(picMain.BackgroundImage.Clone(), Image)
-            Dim drawing As New CDrawings(myInk.Ink, If(bCopyFigures, FigureL, Nothing), bk, 3.0F, False)
+            Dim sPaper As String = String.Format("{0}\Gallery\Note\no_01.png", Application.StartupPath)
+            If Not bBackgroundCopy AndAlso File.Exists(sPaper) Then
+                bk = New Bitmap(New MemoryStream(File.ReadAllBytes(sPaper)))
+                bk.Tag = "no_01.png"
+            ElseIf picMain.BackgroundImage IsNot Nothing Then
+                bk = CType(picMain.BackgroundImage.Clone(), Image)
+                bk.Tag = picMain.BackgroundImage.Tag
+            End If
+            Dim drawing As CDrawings = If(bCopy, New CDrawings, New CDrawings(myInk.Ink, FigureL, bk, 3.0F, False))
+            If bCopy Then BoardSave.GetCurrentDrawings().CopyTo(drawing)
+            If bk IsNot Nothing Then bk.Dispose()
             Dim ws As New CWorkSheet
             ws.Add(drawing)
             ws.calibrationRect = GetSelectPaperSize()
@@ -983,6 +996,7 @@ Partial Public Class frmGround
                     SetOffice(f, pt)
             End Select
         Next
+        SnapShot(True)
     End Sub
 #End Region
 
@@ -1262,9 +1276,9 @@ Partial Public Class frmGround
             Select Case Path.GetExtension(f).ToLower()
                 Case ".jpg", ".bmp", ".gif", ".png", ".tif"
                     nIdx += 1
-                    PushBoardSave(nIdx, False, False)
                     FigureL.Clear()
                     myInk.Ink.DeleteStrokes(myInk.Ink.Strokes)
+                    PushBoardSave(nIdx, False, False)
                     BoardSave.m_nPageOrient = nOrientation
                     SetBKImage(f, False, 3)
             End Select

@@ -69,6 +69,74 @@ Public Class NotebookTests
         Return target
     End Function
 
+    ' Answers the book name dialog as its user does.
+    Private Shared Function Naming(ByVal name As String) As Action(Of Form)
+        Return Sub(frm)
+                   For Each box As TextBox In frm.Controls.OfType(Of TextBox)()
+                       box.Text = name
+                   Next
+                   frm.DialogResult = DialogResult.OK
+               End Sub
+    End Function
+
+    ' A text figure typed on the current page, in the colour picked for it.
+    Private Shared Sub TypeText(ByVal gr As frmGround, ByVal text As String)
+        gr.SetModeChange(9, 9)
+        CanvasTests.Drag(gr, New PointF(300, 500), New PointF(300, 500))
+        gr.RTB.ForeColor = Color.Blue
+        gr.RTB.Text = text
+        gr.SetPen()
+    End Sub
+
+    Private Shared Function Reopened(ByVal gr As frmGround) As frmGround
+        gr.CheckModifySave()
+        Dim file As String = gr.m_szOPenFileName
+        gr.CloseAllPage()
+        gr.SetPNF(file)
+        Return gr
+    End Function
+
+    ' The page menu's Duplicate puts a copy of the page after it: its strokes and its background.
+    <Fact>
+    Public Sub DuplicatedPageKeepsTheStrokesAndBackgroundOfItsSource()
+        Dim gr = SavedBook("Duplicated")
+        Dim paper As New Bitmap(8, 8)
+        paper.Tag = "paper.png"
+        gr.SetBKImage(paper, True, 2)
+        Member(gr.frmMDI, "WorkPanelControl1.MenuToolBar").DuplicateNote()
+        Reopened(gr)
+        Assert.Equal(3, gr.BoardSave.Cnt)
+        Assert.Equal(Page(gr, 1).FigBuf.Cast(Of CFigure)().Select(AddressOf Points), Page(gr, 2).FigBuf.Cast(Of CFigure)().Select(AddressOf Points))
+        Assert.Equal("paper.png", Page(gr, 2).m_ImgTag)
+    End Sub
+
+    ' A typed text and an image dropped on the page just before the save come back with the book.
+    <Fact>
+    Public Sub TypedTextAndDroppedImageComeBackWithTheBook()
+        Dim gr = SavedBook("Text and image")
+        TypeText(gr, "Hello notebook")
+        Dim image As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+        Call New Bitmap(40, 30).Save(image)
+        Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, {image}), 0, 100, 100, DragDropEffects.Copy, DragDropEffects.Copy)
+        GetType(frmGround).GetMethod("picMain_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr, {gr.picMain, drop})
+        Dim figs = Reopened(gr).BoardSave.GetWorkSheet(1).GetCurrentDrawings().FigBuf.Cast(Of CFigure)()
+        Assert.Equal("Hello notebook", figs.Single(Function(fig) fig.m_nMode = 9).m_text)
+        Assert.Equal(New Size(40, 30), figs.Single(Function(fig) fig.m_nMode = 18).m_Img.Size)
+    End Sub
+
+    ' A new book saved under a name that the library holds already is saved beside it as Name(1).
+    <Fact>
+    Public Sub NewBookUnderATakenNameIsSavedInTheLibraryAsItsCopy()
+        Dim gr = SavedBook("Taken")
+        gr.CloseAllPage()
+        Draw(gr, 100)
+        Using SharingTests.Answering(Naming("Taken"))
+            gr.CheckModifySave()
+        End Using
+        Assert.Equal(CBizCom.DEFAULT_PATH & "\Taken(1).lol2", gr.m_szOPenFileName)
+        Assert.True(IO.File.Exists(gr.m_szOPenFileName))
+    End Sub
+
     ' The book list's rename, after its name dialog: the new name goes to the database, and the
     ' book file is rewritten with it.
     <Fact>
@@ -166,26 +234,25 @@ Public Class NotebookTests
     End Sub
 
     ' The menu's Save as writes the open book again, as a book of its own, under the name typed in
-    ' its dialog; the book list's Delete, once confirmed, removes a book's file and rows, and the
-    ' canvas opens the book that is left.
+    ' its dialog; Delete in the context menu of the book clicked in the list, once confirmed,
+    ' removes that book's file and rows, and the canvas keeps the book that is left.
     <Fact>
     Public Sub BookIsCopiedBySaveAsAndDeletedFromTheList()
         Dim gr = SavedBook("Original")
         Dim original As String = gr.m_szOPenFileName
         gr.frmMDI.AddFileViewItem(original, "Original")
-        Using SharingTests.Answering(Sub(frm)
-                                         For Each box As TextBox In frm.Controls.OfType(Of TextBox)()
-                                             box.Text = "Copy"
-                                         Next
-                                         frm.DialogResult = DialogResult.OK
-                                     End Sub)
+        Using SharingTests.Answering(Naming("Copy"))
             Member(gr.frmMDI, "MainMenuStripControl1").SaveFileAs()
             Assert.Equal(CBizCom.DEFAULT_PATH & "\Copy.lol2", gr.m_szOPenFileName)
             Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath("\Copy.lol2").Rows.Count)
             Assert.Equal(2, SqliteHelper.SelectFileTableToFilePath("\Original.lol2").Rows.Count)
             Dim list As Object = Member(gr.frmMDI, "BookPanelControl.NoteBookListView")
             Dim item As Object = CType(Member(list, "FilePathTreeView.Items"), IEnumerable).Cast(Of Object)().First(Function(i) original.Equals(i.Tag))
-            list.Contents_Delete(item, False, True)
+            ' A click on the book in the list, as WPF selects it, then Delete in its context menu.
+            Member(list, "FilePathTreeView").SelectedItem = item
+            For Each handler As String In {"FilePathTreeView_PreviewMouseLeftButtonUp", "ContentsDelete_Click"}
+                list.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {Nothing, Nothing})
+            Next
         End Using
         Assert.False(IO.File.Exists(original))
         Assert.Equal(0, SqliteHelper.SelectFileTableToFilePath("\Original.lol2").Rows.Count)
