@@ -2,15 +2,15 @@ Imports Microsoft.Ink
 
 Partial Public Class CDrawings
     ''' <summary>
-    ''' Renders the step at cWidth x cHeight on a transparent bitmap: the background image when
-    ''' bBackground is set, then the ink, the own figures and the received figures, each figure
-    ''' scaled from its stored work area. gr gives the screen DPI of the ink. The caller owns the
-    ''' bitmap.
+    ''' Renders the step at cWidth x cHeight: with bBackground on its paper (white, then the
+    ''' background image), else on a transparent bitmap; then the ink, the own figures and the
+    ''' received figures, each figure scaled from its stored work area. gr gives the screen DPI of
+    ''' the ink. The caller owns the bitmap.
     ''' </summary>
     Public Function MakeScreenShot(ByVal cWidth As Integer, ByVal cHeight As Integer, ByVal gr As System.Drawing.Graphics, ByVal bBackground As Boolean) As System.Drawing.Bitmap
         Dim bmp As New Bitmap(Math.Max(1, cWidth), Math.Max(1, cHeight))
         Using g As Graphics = Graphics.FromImage(bmp)
-            g.Clear(Color.Transparent)
+            g.Clear(If(bBackground, Color.White, Color.Transparent))
             If bBackground Then
                 Dim bk As Image = GetBKImage()
                 If bk IsNot Nothing Then

@@ -79,6 +79,14 @@ Public Class NotebookTests
                End Sub
     End Function
 
+    ' Answers a file dialog (a form under Mono): the file name typed in, then its Save button.
+    Private Shared Function Choosing(ByVal file As String) As Action(Of Form)
+        Return Sub(frm)
+                   frm.Controls.OfType(Of ComboBox)().First(Function(box) box.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
+                   CType(frm.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
     ' A text figure typed on the current page, in the colour picked for it.
     Private Shared Sub TypeText(ByVal gr As frmGround, ByVal text As String)
         gr.SetModeChange(9, 9)
@@ -196,24 +204,44 @@ Public Class NotebookTests
         Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol2\{2}.lol", dir, gr.BoardSave.bookId, gr.BoardSave.GetWorkSheet(1).workSheetId)), String.Join(" ", IO.Directory.GetFiles(CBizCom.GetAutoSaveDir(), "*", IO.SearchOption.AllDirectories)))
     End Sub
 
+    ' The pixels of a page image over the place of a figure on the canvas.
+    Private Shared Function Over(ByVal page As Bitmap, ByVal fig As CFigure) As IEnumerable(Of Color)
+        Dim sx As Single = page.Width / fig.m_WorkAreaOrg.Width, sy As Single = page.Height / fig.m_WorkAreaOrg.Height
+        Dim rc = Rectangle.Round(New RectangleF(fig.m_Rect.X * sx, fig.m_Rect.Y * sy, fig.m_Rect.Width * sx, fig.m_Rect.Height * sy))
+        rc.Inflate(2, 2)
+        Return From x In Enumerable.Range(rc.Left, rc.Width) From y In Enumerable.Range(rc.Top, rc.Height) Select page.GetPixel(x, y)
+    End Function
+
+    ' The Export menu writes the saved book as a PDF, a TIFF or an image a page; a page shows its
+    ' dark ink and its text on the light paper.
     <Fact>
     Public Sub BookIsExportedAsPdfTiffAndImages()
         Dim gr = SavedBook("Exported")
+        TypeText(gr, "Hello notebook")
+        Reopened(gr)
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
-        gr.SaveFileToPdf(dir & "/book.pdf", False)
-        gr.SaveImgFileToTiff(dir & "/book.tif")
-        gr.SaveImgFileAll(dir & "/book.png")
-        Dim pdf As String = IO.File.ReadAllText(dir & "/book.pdf")
+        For Each name As String In {"book.pdf", "book.tif", "book.jpg"}
+            Using SharingTests.Answering(Choosing(dir & "/" & name))
+                gr.SaveFileDialogFunction(True)
+            End Using
+        Next
+        Dim latin1 = System.Text.Encoding.GetEncoding(28591)
+        Dim pdf As String = IO.File.ReadAllText(dir & "/book.pdf", latin1)
         Assert.StartsWith("%PDF", pdf)
         Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(pdf, "/Type\s*/Page\b").Count)
         Using tif As Image = Image.FromFile(dir & "/book.tif")
             Assert.Equal(2, tif.GetFrameCount(Imaging.FrameDimension.Page))
         End Using
-        Assert.True(IO.File.Exists(dir & "/book_1.png"))
-        Using png As New Bitmap(dir & "/book.png")
-            Assert.Contains(Enumerable.Range(0, png.Width * png.Height), Function(i) png.GetPixel(i Mod png.Width, i \ png.Width).A > 0)
-        End Using
+        ' The second page as the PDF holds it (a JPEG) and as its image file.
+        Dim jpeg = System.Text.RegularExpressions.Regex.Matches(pdf, "/DCTDecode /Length (\d+) >>\nstream\n")(1)
+        Dim pages As New List(Of Bitmap) From {New Bitmap(New IO.MemoryStream(latin1.GetBytes(pdf.Substring(jpeg.Index + jpeg.Length, CInt(jpeg.Groups(1).Value))))), New Bitmap(dir & "/book_1.jpg")}
+        Dim figs = Page(gr, 1).FigBuf.Cast(Of CFigure)()
+        For Each page As Bitmap In pages
+            Assert.True(page.GetPixel(2, 2).GetBrightness() > 0.9)
+            Assert.Contains(Over(page, figs.First(Function(fig) fig.m_nMode = 90)), Function(c) c.GetBrightness() < 0.4)
+            Assert.Contains(Over(page, figs.Single(Function(fig) fig.m_nMode = 9)), Function(c) c.B > 150 AndAlso c.R < 100)
+        Next
     End Sub
 
     ' Dropping a page's thumbnail on another moves the page there (ThumnailsListControl_Drop):
