@@ -16,6 +16,9 @@ Partial Public Class MDIParent1forWPF
         recvSync = "recvSync"
         recvAckSync = "recvAckSync"
         ImgDownLock = "ImgDownLock"
+        ' The locale first, before the panels are made: a first start writes the system's language,
+        ' which makes the Settings key that the options and the panels read.
+        GetLocale()
         ' The save path chosen in the options is needed before Load checks it.
         Dim regkey As Microsoft.Win32.RegistryKey = Nothing
         If GetRegistryKey(regkey, True) Then

@@ -5,27 +5,19 @@ Imports Xunit
 ' message boxes driven by clicking their buttons while they are shown.
 <Collection("UI")>
 Public Class DialogTests
-    ' Settings as a former session left them, read back the way start-up reads them.
+    ' A first start on a new profile (a system in English), then Options as the menu makes it: the
+    ' dialog shows the stored defaults.
     Private Shared Function OpenOptions() As frmOption
-        ' As start-up: the default save folder.
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        IO.Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        Dim gr = CanvasTests.NewPage()
-        For Each kv In {({"LocalLang", "German"}), ({"AutoSaveTime", "20"}), ({"DefaultPaperSize", CStr(WorkAreaType.A5)}),
-                        ({"SPPosition", "0"}), ({"ProxyUseOn", "True"}), ({"ProxyIP", "127.0.0.1"}), ({"ProxyPort", "3128"}),
-                        ({"AttachQuality", "LOW"}), ({"104", "3"})}
-            SetRegistryKey(kv(0), kv(1))
-        Next
-        GetLocale()
-        gr.frmMDI.LoadProperty()
-        Dim dlg As New frmOption(gr.frmMDI)
-        dlg.m_Caller = ""
-        dlg.frmGr = gr
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
+        Dim mdi = Headless.MainWindow()
+        Dim dlg As New frmOption(mdi) With {.m_Caller = "", .frmGr = mdi.frmGr}
         dlg.Show()
         Application.DoEvents()
-        Assert.Equal({5, 1, CInt(WorkAreaType.A5), 3}, {dlg.cboLang.SelectedIndex, dlg.cboAutoSaveTime.SelectedIndex, CInt(dlg.DefaultPaperSizeList.SelectedValue), dlg.ComboCircleClockwise.SelectedIndex})
-        Assert.True(dlg.rdoReceiverBottom.Checked And dlg.chkProxy.Checked)
-        Assert.Equal({"127.0.0.1", "3128", "LOW"}, {dlg.txtProxyIP.Text, dlg.txtProxyPort.Text, CStr(dlg.QualityList.SelectedValue)})
+        Assert.Empty(Headless.Faults)
+        Assert.Equal("English", Settings()("LocalLang"))
+        Assert.Equal({4, 3, CInt(WorkAreaType.LETTER), 15}, {dlg.cboLang.SelectedIndex, dlg.cboAutoSaveTime.SelectedIndex, CInt(dlg.DefaultPaperSizeList.SelectedValue), dlg.ComboCircleClockwise.SelectedIndex})
+        Assert.True(dlg.rdoReceiverTop.Checked And Not dlg.chkProxy.Checked)
+        Assert.Equal({"", "0", "HIGH"}, {dlg.txtProxyIP.Text, dlg.txtProxyPort.Text, CStr(dlg.QualityList.SelectedValue)})
         Return dlg
     End Function
 
@@ -39,13 +31,14 @@ Public Class DialogTests
 
     ' The user's choices, a gesture committed from its list among them.
     Private Shared Sub ChangeEverything(ByVal dlg As frmOption)
-        dlg.cboLang.SelectedIndex = 4
+        dlg.cboLang.SelectedIndex = 5
         dlg.cboAutoSaveTime.SelectedIndex = 2
         dlg.DefaultPaperSizeList.SelectedIndex = 3 ' B5
         dlg.BoardHSizeList.SelectedIndex = 0 ' 6' x 4'
         dlg.BoardVSizeList.SelectedIndex = 1 ' 3' x 6'
-        dlg.rdoReceiverTop.Checked = True
+        dlg.rdoReceiverBottom.Checked = True
         dlg.QualityList.SelectedIndex = 1 ' MEDIUM
+        dlg.chkProxy.Checked = True
         dlg.txtProxyIP.Text = "127.0.0.2"
         dlg.txtProxyPort.Text = "8080"
         dlg.chkAllowMouse.Checked = True
@@ -55,7 +48,7 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub OptionsShowTheStoredSettingsAndOkStoresTheChangesWhereStartUpReadsThem()
+    Public Sub OptionsShowTheDefaultsOfAFirstStartAndOkStoresTheChangesWhereStartUpReadsThem()
         Dim dlg = OpenOptions()
         ChangeEverything(dlg)
         ' The save folder moves with its books.
@@ -72,12 +65,10 @@ Public Class DialogTests
 
         ' A new start reads them again.
         sAttachQuality = "" : nAutoSaveTime = 0 : gDefaultWorkAreaTypeForSP = 0 : nSPPosition = 0 : ProxyIP = ""
-        Dim mdi As New MDIParent1forWPF()
+        Headless.MainWindow()
         Assert.Equal(sMoved, CBizCom.DEFAULT_PATH)
-        GetLocale()
-        mdi.LoadProperty()
-        Assert.Equal("English", GetLanguage())
-        Assert.Equal({30, CInt(WorkAreaType.B5), CInt(WorkAreaType.FT6X4), CInt(WorkAreaType.FT3X6), CInt(StationPosition.TOP), 7},
+        Assert.Equal("German", GetLanguage())
+        Assert.Equal({30, CInt(WorkAreaType.B5), CInt(WorkAreaType.FT6X4), CInt(WorkAreaType.FT3X6), CInt(StationPosition.BOTTOM), 7},
                      {nAutoSaveTime, gDefaultWorkAreaTypeForSP, gDefaultWorkAreaTypeForSM_H, gDefaultWorkAreaTypeForSM_V, nSPPosition, dlg.Gesture_RegLoad(104)})
         Assert.Equal({"MEDIUM", "127.0.0.2"}, {sAttachQuality, ProxyIP})
         Assert.True(ProxyUseOn And ProxyPort = 8080 And bAllowMouseDrawWithPen And Not bShowCursor)
@@ -91,8 +82,7 @@ Public Class DialogTests
         dlg.btnCancel.PerformClick()
         Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
         Assert.Equal(before, Settings())
-        Assert.Equal("German", GetLanguage())
-        SetLocale("English")
+        Assert.Equal("English", GetLanguage())
     End Sub
 
     ' Clicks a button of the dialog of type T once it is shown, as its user would.

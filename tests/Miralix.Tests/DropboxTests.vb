@@ -6,7 +6,6 @@ Public Class DropboxTests
     ' A book of two pages saved in the library, with the settings that start-up reads.
     Private Shared Function SavedBook(ByVal name As String) As frmGround
         Dim gr = SharingTests.SavedBook(name)
-        GetLocale()
         gr.frmMDI.LoadProperty()
         Return gr
     End Function

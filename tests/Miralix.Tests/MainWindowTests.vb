@@ -32,4 +32,17 @@ Public Class MainWindowTests
         Assert.Equal("notes.localhost", LoginDomain)
         mdi.Close()
     End Sub
+
+    ' A first start on a new profile: the page toolbar's Loaded handler reads the pen ports and fills the
+    ' zoom list (the WPF shells raise no Loaded, so the handler is called as WPF calls it).
+    <Fact>
+    Public Sub OnAFirstStartTheToolbarFillsItsZoomList()
+        Dim mdi = Headless.MainWindow()
+        Dim toolbar = mdi.WorkPanelControl1.MenuToolBar
+        GetType(MainMenuStripControl2).GetMethod("MainMenuStripControl2_Loaded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar, {toolbar, Nothing})
+        Dim zoom = toolbar.ScaleWorkSpace.ItemsSource.Cast(Of String)().ToArray()
+        Assert.Equal(10, zoom.Length)
+        Assert.Equal({"25%", "100%", "200%"}, {zoom(0), zoom(3), zoom(7)})
+        mdi.Close()
+    End Sub
 End Class

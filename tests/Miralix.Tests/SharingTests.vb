@@ -66,8 +66,7 @@ Public Class SharingTests
     Public Sub EvernoteOptionsSignInMakeAndPickANotebookChooseTheBooksAndSignOut()
         Folder("MIRALIX_EVERNOTE_DIR")
         Dim gr = SavedBook("Evernote book")
-        ' As start-up does before Options can open: the language and the settings.
-        GetLocale()
+        ' As start-up does: the settings.
         gr.frmMDI.LoadProperty()
         Dim dlg As New frmOption(gr.frmMDI) With {.frmGr = gr}
         Dim click = Sub(ByVal handler As String) GetType(frmOption).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, EventArgs.Empty})
