@@ -286,16 +286,25 @@ Module Module_Network
 #Region "Web API"
     ''' <summary>
     ''' The login.php URL with the login values as query parameters; XmlParse reads the reply.
+    ''' sOffline is the login box's "N", or "Y" when the owner is asked to let the user in.
     ''' </summary>
     Public Function ReadyToWeb(ByVal sId As String, ByVal sName As String, ByVal sImg As String, ByVal sStreamName As String,
                                ByVal sCode As String, ByVal sPwd As String, ByVal sCookie As String, ByVal nDevice As Integer,
-                               ByVal nLocale As Integer, ByVal nOffline As Integer, ByVal nUserType As Integer) As String
+                               ByVal nLocale As Integer, ByVal sOffline As String, ByVal nUserType As Integer) As String
+        Return String.Format("{0}://{1}:{2}/mintWeb/api/login.php?{3}&img={4}&type={5}", HTTP_HTTPS(), GetLoginDomain(nUserType), WebPort,
+                             LoginQuery(sId, Uri.EscapeDataString(sName), Uri.EscapeDataString(sStreamName), sCode, sPwd, sCookie, nDevice, nLocale, sOffline),
+                             Uri.EscapeDataString(sImg), nUserType)
+    End Function
+
+    ''' <summary>
+    ''' The login values that both logins send; sName and sStreamName come escaped.
+    ''' </summary>
+    Private Function LoginQuery(ByVal sId As String, ByVal sName As String, ByVal sStreamName As String, ByVal sCode As String, ByVal sPwd As String,
+                                ByVal sCookie As String, ByVal nDevice As Integer, ByVal nLocale As Integer, ByVal sOffline As String) As String
         Dim ts As Long = DateTime.UtcNow.Ticks
-        Return String.Format("{0}://{1}:{2}/mintWeb/api/login.php?usrid={3}&usrname={4}&img={5}&grupname={6}&mc={7}&pw={8}&cookie={9}&dv={10}&lc={11}&off={12}&type={13}&ts={14}&ck={15}",
-                             HTTP_HTTPS(), GetLoginDomain(nUserType), WebPort, Uri.EscapeDataString(sId), Uri.EscapeDataString(sName),
-                             Uri.EscapeDataString(sImg), Uri.EscapeDataString(sStreamName), Uri.EscapeDataString(sCode),
-                             Uri.EscapeDataString(sPwd), Uri.EscapeDataString(sCookie), nDevice, nLocale, nOffline, nUserType,
-                             ts, MakeMD5Hash(sId & ts.ToString))
+        Return String.Format("usrid={0}&usrname={1}&grupname={2}&mc={3}&pw={4}&cookie={5}&dv={6}&lc={7}&off={8}&ts={9}&ck={10}",
+                             Uri.EscapeDataString(sId), sName, sStreamName, Uri.EscapeDataString(sCode), Uri.EscapeDataString(sPwd),
+                             Uri.EscapeDataString(sCookie), nDevice, nLocale, Uri.EscapeDataString(sOffline), ts, MakeMD5Hash(sId & ts.ToString))
     End Function
 
     ''' <summary>
@@ -337,16 +346,15 @@ Module Module_Network
     End Function
 
     ''' <summary>
-    ''' The login with the user's photo: a multipart POST to sUrl with the login values and the
-    ''' image file. Returns the reply text.
+    ''' The login with the user's photo: the login values on sUrl's query as ReadyToWeb sends them
+    ''' (its callers pass the name and the stream name escaped), the image file in a multipart
+    ''' POST. Returns the reply text.
     ''' </summary>
     Public Function SendLoginInfoWithImg(ByVal sUrl As String, ByVal sImgPath As String, ByVal sId As String, ByVal sName As String,
                                          ByVal sStreamName As String, ByVal sCode As String, ByVal sPwd As String, ByVal sCookie As String,
-                                         ByVal nDevice As Integer, ByVal nLocale As Integer, ByVal nOffline As Integer, ByVal frmMDI As Object) As String
-        Dim fields As New Dictionary(Of String, String) From {
-            {"usrid", sId}, {"usrname", sName}, {"grupname", sStreamName}, {"mc", sCode}, {"pw", sPwd},
-            {"cookie", sCookie}, {"dv", nDevice.ToString}, {"lc", nLocale.ToString}, {"off", nOffline.ToString}}
-        Return PostMultipart(sUrl, fields, "img", sImgPath, 30000)
+                                         ByVal nDevice As Integer, ByVal nLocale As Integer, ByVal sOffline As String, ByVal frmMDI As Object) As String
+        Return PostMultipart(sUrl & "?" & LoginQuery(sId, sName, sStreamName, sCode, sPwd, sCookie, nDevice, nLocale, sOffline),
+                             New Dictionary(Of String, String), "img", sImgPath, 30000)
     End Function
 
     ''' <summary>

@@ -1,7 +1,9 @@
 // Stand-in for the streaming server that Miralix logs in to and streams through (an outside
 // program that can't be had). It listens on 127.0.0.1 only:
 //  - HTTP (web port): mintWeb/api/login.php, memberList.php, docReset.php and
-//    mintWeb/files/upload.php, answered with the XML that Module_Network.XmlParse reads;
+//    mintWeb/files/upload.php, answered with the XML that Module_Network.XmlParse reads; login.php
+//    takes the login values on its query (a login with the user's photo POSTs the image), and a
+//    member must give the stream password that the owner set;
 //  - TCP (socket port): frames of a 19-byte header (Cmd at 10, dtSize UInt32 LE at 11) and a
 //    payload, relayed between the members of a group as the client's ObvanorSocket expects;
 //  - UDP (udp port, when given): the server search. A query "1" is answered with one record of
@@ -39,6 +41,7 @@ namespace StreamServer
     class Group
     {
         public Client Owner;
+        public string OwnerId = "", Password = "";
         public readonly List<Client> Clients = new List<Client>();
         public readonly List<byte[]> Docs = new List<byte[]>();
         public readonly Dictionary<string, Member> Members = new Dictionary<string, Member>();
@@ -97,25 +100,36 @@ namespace StreamServer
             string path = ctx.Request.Url.AbsolutePath, xml;
             if (path.EndsWith("/login.php"))
             {
-                string code = q["mc"] ?? "", id = q["usrid"] ?? "";
-                bool owner = q["type"] == "100";
+                string code = q["mc"] ?? "", id = q["usrid"] ?? "", img = q["img"];
+                // The login with a photo (a POST of the image) names no type: it is the owner's when it
+                // opens a new group or when its user made the group.
+                if (ctx.Request.HttpMethod == "POST")
+                {
+                    img = "http://127.0.0.1:" + ctx.Request.Url.Port + "/files/" + Guid.NewGuid().ToString("N") + ".upload";
+                    File.WriteAllBytes(Path.Combine(uploadDir, Path.GetFileName(img)), FilePart(ctx.Request));
+                }
                 lock (Gate)
                 {
                     Group g;
+                    Groups.TryGetValue(code, out g);
+                    bool owner = q["type"] == null ? code == "" || (g != null && g.OwnerId == id) : q["type"] == "100";
                     if (owner && string.IsNullOrEmpty(code)) code = (nextCode++).ToString();
                     if (string.IsNullOrEmpty(id)) xml = "<mint><rtn>Err_NotEnoughParam</rtn></mint>";
-                    else if (!Groups.TryGetValue(code, out g) && !owner) xml = "<mint><rtn>Err_WrongMeetingCode</rtn></mint>";
+                    else if (g == null && !owner) xml = "<mint><rtn>Err_WrongMeetingCode</rtn></mint>";
+                    else if (!owner && (q["pw"] ?? "") != g.Password) xml = "<mint><rtn>Err_WrongMeetingPw</rtn></mint>";
                     else
                     {
                         if (g == null) Groups[code] = g = new Group();
+                        // The owner sets the stream's password; a member must give the same one.
+                        if (owner) { g.OwnerId = id; g.Password = q["pw"] ?? ""; }
                         if (!owner && g.Members.Count(m => m.Value.Type != "O" && m.Key != id) >= shareLimit)
                             xml = "<mint><rtn>Err_FullUsrConnected</rtn></mint>";
                         else
                         {
-                            g.Members[id] = new Member { Id = id, Name = q["usrname"], Img = q["img"], Type = owner ? "O" : "M" };
+                            g.Members[id] = new Member { Id = id, Name = q["usrname"], Img = img, Type = owner ? "O" : "M" };
                             xml = string.Format("<mint><rtn>ok</rtn><code>{0}</code><cookie>{1}</cookie><img>{2}</img><SharingLimit>{3}</SharingLimit><FIN>N</FIN></mint>" +
                                 "<meetinginfo><code>{0}</code><cookie>{1}</cookie><img>{2}</img><SharingLimit>{3}</SharingLimit></meetinginfo>" +
-                                "<localSvrInfo><ip>127.0.0.1</ip><port>{4}</port></localSvrInfo>", X(code), X(Guid.NewGuid().ToString("N")), X(q["img"]), shareLimit, sockPort);
+                                "<localSvrInfo><ip>127.0.0.1</ip><port>{4}</port></localSvrInfo>", X(code), X(Guid.NewGuid().ToString("N")), X(img), shareLimit, sockPort);
                         }
                     }
                 }

@@ -89,28 +89,37 @@ Public Class StreamingTests
         Return obj.GetType().GetField(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(obj)
     End Function
 
-    ' What the login box does for the first server of its list: the web login, then the socket.
-    Private Sub SignIn(ByVal mdi As MDIParent1forWPF, ByVal name As String, ByVal nUserType As Integer, ByVal sCode As String)
-        LoginDomain = MeetingDomain
-        SockPort = MeetingSockPort
-        WebPort = MeetingWebPort
-        Dim userId = MakeMD5Hash(String.Format("FNP{0}1MNTI", name))
-        Dim tables = XmlParse(ReadyToWeb(userId, name, "", "Lesson", sCode, "", "", 0, 0, 0, nUserType)).Tables
-        Assert.NotNull(tables("meetinginfo"))
-        m_sCode = tables("meetinginfo").Rows(0)("code").ToString()
-        SetLocalServerInfo(tables("localSvrInfo"))
-        ' Then what StartStreamingLogin does with the box's answers.
-        mdi.SavePrepareNetWork(userId, name, "", nUserType, 0, "Lesson", False, "", "", Nothing, "Lesson")
-        mdi.Start_Network(userId, "", m_sCode, nUserType, name, "", "")
+    ' The login box as its user fills it in and starts it, on the first server of its list (the shells
+    ' raise no Loaded and show nothing: its handlers are called as WPF calls them), then what
+    ' StartStreamingLogin does with the box's answers: the socket. False when the box stays open.
+    Private Function SignIn(ByVal mdi As MDIParent1forWPF, ByVal name As String, ByVal nUserType As Integer, ByVal sCode As String, ByVal sPwd As String) As Boolean
+        Dim box As New ObvanorLogInBox(nUserType, mdi) ' with its markup's page range, which the shells do not read
+        box.NoteFromIndexBox.Text = "1"
+        box.NoteToIndexBox.Text = "1"
+        Dim handle = Sub(ByVal sHandler As String) GetType(ObvanorLogInBox).GetMethod(sHandler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {box, Nothing})
+        handle("ObvanorLogInBox_Loaded")
+        box.UsernameBox.Text = name
+        box.GroupTitleBox.Text = "Lesson"
+        box.GroupCodeBox.Text = sCode
+        box.btnLockPassword.IsChecked = True
+        box.PasswordBox.Text = sPwd
+        handle("btnStartLogin_Click")
+        If Not box.DialogResult.GetValueOrDefault() Then Return False
+        mdi.SavePrepareNetWork(box.GetUserID, box.GetUserName, box.GetGroupPwd, nUserType, box.GetState, box.GetNotePath, box.IsPaper,
+                               box.GetTargetPath, box.GetUserLocalImgPath, box.GetSelectedIndex, box.GetNotePath)
+        mdi.Start_Network(box.GetUserID, box.GetGroupPwd, m_sCode, nUserType, box.GetUserName, box.GetUserImgPath, box.GetUserLocalImgPath)
         mdi.PrePareStartNetwork()
-    End Sub
+        Return True
+    End Function
 
-    ' Two windows: the host signed in, then the joiner with the session's document ready.
+    ' Two windows: the host signed in with a stream password, then the joiner who gives it, with the
+    ' session's document ready.
     Private Function HostAndJoiner() As MDIParent1forWPF()
         Dim host = Window(), joiner = Window()
-        SignIn(host, "Host", UserType.OWNER, "")
+        OpenDatabase()
+        Assert.True(SignIn(host, "Host", UserType.OWNER, "", "1234"))
         Assert.True(WaitFor(Function() m_bStreamConnect))
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(SignIn(joiner, "Guest", UserType.JOINER, m_sCode, "1234"))
         Assert.True(WaitFor(Function() CBool(Field(Field(joiner, "socketClient"), "m_bDocReady"))))
         Return {host, joiner}
     End Function
@@ -130,13 +139,28 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1 AndAlso CType(m_RecvFigList(hostId)(0), CFigure).m_Stroke.Count = 4))
     End Sub
 
+    ' A joiner who gives another password than the owner set is told so and stays out.
+    <Fact>
+    Public Sub AWrongStreamPasswordGetsTheWrongPasswordMessage()
+        Dim host = Window(), joiner = Window()
+        OpenDatabase()
+        Assert.True(SignIn(host, "Host", UserType.OWNER, "", "1234"))
+        Dim shown As String = Nothing
+        Using SharingTests.Answering(Sub(frm)
+                                         shown = CType(frm, ObvanorMsgBox).lblMsg.Text
+                                         frm.Close()
+                                     End Sub)
+            Assert.False(SignIn(joiner, "Guest", UserType.JOINER, m_sCode, "4321"))
+        End Using
+        Assert.Equal("The password is wrong.", shown)
+    End Sub
+
     ' The owner ends the session: the book is saved and, answered Yes, uploaded to the server.
     <Fact>
     Public Sub TheOwnerEndsTheSessionAndTheBookIsUploaded()
         Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         host.frmGr.m_nMode = 90
         CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
-        OpenDatabase()
         host.frmGr.m_szOPenFileName = CBizCom.DEFAULT_PATH & "\Lesson.lol2"
         Dim yes As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler yes.Tick, Sub()
@@ -156,11 +180,11 @@ Public Class StreamingTests
     Public Sub TheHostSeesTheJoinerJoinAndLeave()
         Dim host = Window(), joiner = Window()
         OpenDatabase()
-        SignIn(host, "Host", UserType.OWNER, "")
+        Assert.True(SignIn(host, "Host", UserType.OWNER, "", ""))
         Assert.True(WaitFor(Function() m_bStreamConnect))
         Dim members = Function() CType(Field(host, "m_clientInfoWindow"), ObvanorClientInfo).MemberIDs
         Dim guestId = MakeMD5Hash("FNPGuest1MNTI")
-        SignIn(joiner, "Guest", UserType.JOINER, m_sCode)
+        Assert.True(SignIn(joiner, "Guest", UserType.JOINER, m_sCode, ""))
         Assert.True(WaitFor(Function() members().Contains(guestId)))
         ' The joiner's connection ends; the server tells the owner (31).
         CType(Field(joiner, "socketClient"), ObvanorSocket).DisposeThreadAndSocket(0)
@@ -191,7 +215,6 @@ Public Class StreamingTests
     ' and sends it, and the viewer shows it in the joiner's tile.
     <Fact>
     Public Sub TheHostsViewerShowsTheJoinersScreen()
-        OpenDatabase()
         Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
         host.frmGr.m_nMode = 90

@@ -446,7 +446,8 @@ namespace System.Windows.Controls.Primitives
         private int _SelectedIndex;
         public int SelectedIndex { get { return _SelectedIndex; } set { _SelectedIndex = value; } }
         private object _SelectedItem;
-        public object SelectedItem { get { return _SelectedItem ?? (_SelectedItem = ShellValue.Of<object>()); } set { _SelectedItem = value; } }
+        // Unless one is set, the selected item is the item at SelectedIndex, as WPF keeps them.
+        public object SelectedItem { get { return _SelectedItem ?? (_SelectedIndex >= 0 && _SelectedIndex < Items.Count ? Items[_SelectedIndex] : null); } set { _SelectedItem = value; } }
         public event global::System.Windows.Controls.SelectionChangedEventHandler SelectionChanged;
     }
     public class TextBoxBase : System.Windows.Controls.Control
