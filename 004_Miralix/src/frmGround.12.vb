@@ -423,7 +423,7 @@ Partial Public Class frmGround
             If myInk.Ink.CanPaste Then
                 blReturn = True
             Else
-                Dim IData As IDataObject = Clipboard.GetDataObject()
+                Dim IData As IDataObject = If(Clipboard.GetDataObject(), New DataObject())
                 If IData.GetDataPresent(GetType(ListView.SelectedListViewItemCollection)) = True Then
                     blReturn = True
                 ElseIf IData.GetDataPresent(DataFormats.Rtf) Then

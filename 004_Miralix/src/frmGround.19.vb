@@ -778,7 +778,7 @@ Partial Public Class frmGround
     ''' Selects the figures inside the dragged rectangle; with Ctrl they are added to the selection.
     ''' </summary>
     Public Sub SelectRegionAll(ByVal bCtrlKey As Boolean)
-        Dim rc As RectangleF = GetRegularRectFromPoint(m_ptMouseDown, m_ptMouseUp)
+        Dim rc As RectangleF = GetRegularRectFromPoint(GetEditPoint(Point.Round(m_ptMouseDown)), GetEditPoint(Point.Round(m_ptMouseUp)))
         If Not bCtrlKey Then SetFigUnSelect()
         For Each fig As CFigure In FigureL
             If fig.m_nMode <> 12 AndAlso Not m_SelFig.Contains(fig) AndAlso rc.Contains(fig.GetSelectRect()) Then
@@ -812,6 +812,7 @@ Partial Public Class frmGround
         m_nMode = nMode
         picEditLayer.Visible = True
         picEditLayer.BringToFront()
+        picEditLayer.AllowDrop = picMain.AllowDrop
         If m_EditLayer IsNot Nothing Then m_EditLayer.Clear(Color.Transparent)
         picMain.Cursor = Cursors.Arrow
     End Sub

@@ -391,7 +391,7 @@ Partial Public Class frmGround
         End If
 
         '' cut 
-        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.X Then
+        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.X Then
             '방송중 Cut, Copy,Paste 대한 처리 
             '방송중인경우 처리하지 않음.
             If m_bStreamConnect = True Then
@@ -401,14 +401,14 @@ Partial Public Class frmGround
         End If
 
         '' copy
-        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.C Then
+        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.C Then
             If m_bStreamConnect = True Then
                 Exit Sub
             End If
             Call DoCopyEvent()
         End If
         '' paste
-        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.V AndAlso RTB Is Nothing Then
+        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.V AndAlso RTB Is Nothing Then
             If m_bStreamConnect = True Then
                 Exit Sub
             End If
@@ -431,15 +431,15 @@ Partial Public Class frmGround
         End If
 
 
-        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.A AndAlso RTB Is Nothing Then
+        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.A AndAlso RTB Is Nothing Then
             SelectAllToolStripMenuItem_Click(Nothing, Nothing)
         End If
 
 
         ' Undo and redo are disabled during a live session.
-        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.Z AndAlso Not m_bStreamConnect Then
+        If My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.Z AndAlso Not m_bStreamConnect Then
             Call SetUndo()
-        ElseIf My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyValue = Keys.Y AndAlso Not m_bStreamConnect Then
+        ElseIf My.Computer.Keyboard.CtrlKeyDown = True AndAlso e.KeyCode = Keys.Y AndAlso Not m_bStreamConnect Then
             Call SetRedo()
         End If
 

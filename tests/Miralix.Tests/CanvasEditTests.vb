@@ -58,6 +58,49 @@ Public Class CanvasEditTests
     End Sub
 
     <Fact>
+    Public Sub RubberBandOnTheEditLayerSelectsTheFiguresInside()
+        Dim gr = CanvasTests.NewPage()
+        gr.SetInitVisible(True)
+        Dim figs = Strokes(gr, 40, 160, 280)
+        gr.SetEditFig()
+        EditDrag(gr, New PointF(20, 20), New PointF(100, 100), New PointF(180, 220))
+        Assert.Equal({True, True, False}, figs.Select(Function(f) f.m_bSelected))
+        Assert.Equal(71, gr.m_nMode)
+    End Sub
+
+    <Fact>
+    Public Sub RightClickInSelectModeOpensTheMenuOnAFreshStart()
+        Dim mdi = Headless.MainWindow()
+        Dim gr = mdi.frmGr
+        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
+            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
+        End Using
+        Strokes(gr, 40)
+        gr.SetEditFig()
+        Raise(gr.picEditLayer, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 50, 50, 0))
+        Assert.True(gr.popMenu.Visible)
+        ' Nothing has been copied: paste is off, select all is on.
+        Assert.False(gr.pasteMenuItem.Enabled)
+        Assert.True(gr.SelectAllToolStripMenuItem.Enabled)
+        gr.popMenu.Close()
+        mdi.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CtrlKeysTypedOnTheCanvasSelectCopyPasteAndUndo()
+        Dim gr = NewPageWithStrokes()
+        ' The pointer over the page gives the canvas the keyboard.
+        Raise(gr.picMain, "OnMouseHover", EventArgs.Empty)
+        TypeCtrl(gr, "a"c)
+        Assert.True(StreamingTests.WaitFor(Function() gr.m_nMode = 71))
+        TypeCtrl(gr, "c"c)
+        TypeCtrl(gr, "v"c)
+        Assert.True(StreamingTests.WaitFor(Function() CanvasTests.Figures(gr).Count = 4))
+        TypeCtrl(gr, "z"c)
+        Assert.True(StreamingTests.WaitFor(Function() CanvasTests.Figures(gr).Count = 2))
+    End Sub
+
+    <Fact>
     Public Sub BringToBackAndFrontReorderTheSelectedFigure()
         Dim gr = NewPageWithStrokes()
         Dim figs = CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
@@ -131,25 +174,33 @@ Public Class CanvasEditTests
     End Sub
 
     <Fact>
-    Public Sub ImageFileDroppedOnThePageBecomesAnImageAtTheDropPoint()
+    Public Sub ImageFilesDroppedOnThePageOrInSelectModeBecomeImagesAtTheDropPoint()
         Dim gr = CanvasTests.NewPage()
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "drop" & Guid.NewGuid().ToString("N") & ".png")
-        Using img As New Bitmap(40, 30)
-            Using g = Graphics.FromImage(img)
-                g.Clear(Color.Lime)
-            End Using
-            img.Save(file, Imaging.ImageFormat.Png)
-        End Using
-        ' The drag events as WinForms raises them, with the drop point in screen coordinates.
-        Dim pt = gr.picMain.PointToScreen(New Point(100, 80))
-        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, pt.X, pt.Y, DragDropEffects.Copy, DragDropEffects.None)
-        For Each sEvent In {"OnDragEnter", "OnDragDrop"}
-            GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr.picMain, {args})
-        Next
-        Assert.Equal(DragDropEffects.Copy, args.Effect)
+        ' The drag events as WinForms raises them on the box under the mouse, with the drop point
+        ' in screen coordinates; a refused drag gets no drop.
+        Dim drop = Sub(target As Control, format As Imaging.ImageFormat, at As Point)
+                       Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "drop" & Guid.NewGuid().ToString("N") & "." & format.ToString())
+                       Using img As New Bitmap(40, 30)
+                           Using g = Graphics.FromImage(img)
+                               g.Clear(Color.Lime)
+                           End Using
+                           img.Save(file, format)
+                       End Using
+                       Dim pt = gr.picMain.PointToScreen(at)
+                       Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, pt.X, pt.Y, DragDropEffects.Copy, DragDropEffects.None)
+                       Raise(target, "OnDragEnter", args)
+                       Assert.Equal(DragDropEffects.Copy, args.Effect)
+                       Raise(target, "OnDragDrop", args)
+                   End Sub
+        drop(gr.picMain, Imaging.ImageFormat.Png, New Point(100, 80))
         Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
         Assert.Equal(New RectangleF(80, 65, 40, 30), fig.m_Rect)
         Assert.Equal(Color.Lime.ToArgb(), gr.m_Bmp.GetPixel(100, 80).ToArgb())
+        ' In Select mode the edit layer covers the page and takes the drop.
+        gr.SetEditFig()
+        drop(gr.picEditLayer, Imaging.ImageFormat.Jpeg, New Point(200, 150))
+        Assert.Equal(New RectangleF(180, 135, 40, 30), CType(CanvasTests.Figures(gr)(1), CFigure).m_Rect)
+        Assert.True(gr.m_Bmp.GetPixel(200, 150).G > 200)
     End Sub
 
     <Fact>
@@ -235,10 +286,48 @@ Public Class CanvasEditTests
         Next
     End Sub
 
-    ' While editing, the edit layer lies over the page and takes the mouse in its own coordinates.
+    ' While editing, the edit layer lies over the page: a drag presses, moves and lifts on it, in its
+    ' own coordinates, as the mouse does. The points are given on the page.
     Private Shared Sub EditDrag(ByVal gr As frmGround, ByVal ParamArray pts() As PointF)
-        CanvasTests.Drag(gr, pts.Select(Function(p) CType(gr.picEditLayer.PointToClient(gr.picMain.PointToScreen(Point.Round(p))), PointF)).ToArray())
+        Dim at = pts.Select(Function(p) gr.picEditLayer.PointToClient(gr.picMain.PointToScreen(Point.Round(p)))).ToArray()
+        Raise(gr.picEditLayer, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, at(0).X, at(0).Y, 0))
+        For Each p In at.Skip(1)
+            Raise(gr.picEditLayer, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, p.X, p.Y, 0))
+        Next
+        Raise(gr.picEditLayer, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, at.Last().X, at.Last().Y, 0))
     End Sub
+
+    ' Raises a control's event as WinForms does for the mouse or a drag.
+    Private Shared Sub Raise(ByVal target As Control, ByVal sEvent As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {args})
+    End Sub
+
+    ' Ctrl+key as the X server hands it to the program: Ctrl pressed, the key pressed and released,
+    ' Ctrl released; the program routes it to the window that has the keyboard.
+    Private Shared Sub TypeCtrl(ByVal gr As frmGround, ByVal key As Char)
+        Dim dpy = XOpenDisplay(IntPtr.Zero)
+        Dim ctrl = XKeysymToKeycode(dpy, New IntPtr(&HFFE3))
+        Dim code = XKeysymToKeycode(dpy, New IntPtr(AscW(key)))
+        For Each ev In {(2, ctrl, 0), (2, code, 4), (3, code, 4), (3, ctrl, 4)}
+            Dim k As New XKeyEvent With {.type = ev.Item1, .display = dpy, .window = gr.Handle, .root = XDefaultRootWindow(dpy), .keycode = ev.Item2, .state = ev.Item3, .same_screen = 1}
+            XSendEvent(dpy, gr.Handle, False, New IntPtr(If(ev.Item1 = 2, 1, 2)), k)
+        Next
+        XCloseDisplay(dpy)
+    End Sub
+
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential, Size:=192)>
+    Private Structure XKeyEvent
+        Public type As Integer
+        Public serial As IntPtr
+        Public send_event As Integer
+        Public display, window, root, subwindow, time As IntPtr
+        Public x, y, x_root, y_root, state, keycode, same_screen As Integer
+    End Structure
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal dpy As IntPtr) As Integer
+    Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal keysym As IntPtr) As Byte
+    Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal dpy As IntPtr) As IntPtr
+    Private Declare Function XSendEvent Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal w As IntPtr, ByVal propagate As Boolean, ByVal mask As IntPtr, ByRef ev As XKeyEvent) As Integer
 
     Private Shared Function NewPageWithStrokes() As frmGround
         Dim gr = CanvasTests.NewPage()
