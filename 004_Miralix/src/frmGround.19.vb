@@ -180,6 +180,11 @@ Partial Public Class frmGround
         m_EditBackLayer = Graphics.FromImage(m_EditBackBmp)
     End Sub
 
+    ' The edit layer fills the form: its bitmaps follow its size.
+    Private Sub picEditLayer_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles picEditLayer.Resize
+        If m_Bmp IsNot Nothing Then CreateBmp(False)
+    End Sub
+
     Public Sub ReDrawBitmap()
         ReDrawBitmap(True, False)
     End Sub
@@ -248,6 +253,12 @@ Partial Public Class frmGround
     End Sub
 
     Private Sub picEditLayer_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles picEditLayer.Paint
+        ' The layer covers the page: the page is painted under the edit graphics, where it lies.
+        Dim pt As Point = picEditLayer.PointToClient(picMain.PointToScreen(Point.Empty))
+        e.Graphics.TranslateTransform(pt.X, pt.Y)
+        InvokePaintBackground(picMain, New PaintEventArgs(e.Graphics, picMain.ClientRectangle))
+        InvokePaint(picMain, New PaintEventArgs(e.Graphics, picMain.ClientRectangle))
+        e.Graphics.ResetTransform()
         If m_EditBackBmp IsNot Nothing Then e.Graphics.DrawImageUnscaled(m_EditBackBmp, 0, 0)
         If m_EditBmp IsNot Nothing Then e.Graphics.DrawImageUnscaled(m_EditBmp, 0, 0)
     End Sub

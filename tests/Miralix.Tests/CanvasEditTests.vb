@@ -59,22 +59,28 @@ Public Class CanvasEditTests
 
     <Fact>
     Public Sub RubberBandOnTheEditLayerSelectsTheFiguresInside()
-        Dim gr = CanvasTests.NewPage()
-        gr.SetInitVisible(True)
+        Dim gr = StartedCanvas()
         Dim figs = Strokes(gr, 40, 160, 280)
         gr.SetEditFig()
         EditDrag(gr, New PointF(20, 20), New PointF(100, 100), New PointF(180, 220))
         Assert.Equal({True, True, False}, figs.Select(Function(f) f.m_bSelected))
         Assert.Equal(71, gr.m_nMode)
+        ' The layer shows the page, and the selection frames wherever they lie on it.
+        Using shot As New Bitmap(gr.picEditLayer.Width, gr.picEditLayer.Height)
+            gr.picEditLayer.DrawToBitmap(shot, New Rectangle(Point.Empty, shot.Size))
+            Dim at = Function(x As Integer, y As Integer) gr.picEditLayer.PointToClient(gr.picMain.PointToScreen(New Point(x, y)))
+            Assert.Equal(Color.Black.ToArgb(), shot.GetPixel(at(90, 280).X, at(90, 280).Y).ToArgb())
+            ' The second stroke's lower right handle, in its green.
+            Dim handle = shot.GetPixel(at(142, 170).X, at(142, 170).Y)
+            Assert.True(handle.G > 200 And handle.B < 100)
+        End Using
+        ' The layer's own drawing (lasso, dragged figures) covers all of it.
+        Assert.Equal(gr.picEditLayer.Size, gr.m_EditBmp.Size)
     End Sub
 
     <Fact>
     Public Sub RightClickInSelectModeOpensTheMenuOnAFreshStart()
-        Dim mdi = Headless.MainWindow()
-        Dim gr = mdi.frmGr
-        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
-            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
-        End Using
+        Dim gr = StartedCanvas()
         Strokes(gr, 40)
         gr.SetEditFig()
         Raise(gr.picEditLayer, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 50, 50, 0))
@@ -82,8 +88,6 @@ Public Class CanvasEditTests
         ' Nothing has been copied: paste is off, select all is on.
         Assert.False(gr.pasteMenuItem.Enabled)
         Assert.True(gr.SelectAllToolStripMenuItem.Enabled)
-        gr.popMenu.Close()
-        mdi.Close()
     End Sub
 
     <Fact>
@@ -328,6 +332,15 @@ Public Class CanvasEditTests
     Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal keysym As IntPtr) As Byte
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal dpy As IntPtr) As IntPtr
     Private Declare Function XSendEvent Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal w As IntPtr, ByVal propagate As Boolean, ByVal mask As IntPtr, ByRef ev As XKeyEvent) As Integer
+
+    ' The canvas of the main window after the program's own start-up, its new book named as offered.
+    Private Shared Function StartedCanvas() As frmGround
+        Dim gr = Headless.MainWindow().frmGr
+        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
+            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
+        End Using
+        Return gr
+    End Function
 
     Private Shared Function NewPageWithStrokes() As frmGround
         Dim gr = CanvasTests.NewPage()
