@@ -92,7 +92,8 @@ Public Class CanvasEditTests
 
     <Fact>
     Public Sub CtrlKeysTypedOnTheCanvasSelectCopyPasteAndUndo()
-        Dim gr = NewPageWithStrokes()
+        Dim gr = StartedCanvas()
+        Strokes(gr, 40, 160)
         ' The pointer over the page gives the canvas the keyboard.
         Raise(gr.picMain, "OnMouseHover", EventArgs.Empty)
         TypeCtrl(gr, "a"c)
