@@ -180,6 +180,11 @@ Partial Public Class frmGround
         m_EditBackLayer = Graphics.FromImage(m_EditBackBmp)
     End Sub
 
+    ' The edit layer fills the form: its bitmaps follow its size.
+    Private Sub picEditLayer_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles picEditLayer.Resize
+        If m_Bmp IsNot Nothing Then CreateBmp(False)
+    End Sub
+
     Public Sub ReDrawBitmap()
         ReDrawBitmap(True, False)
     End Sub
@@ -248,6 +253,12 @@ Partial Public Class frmGround
     End Sub
 
     Private Sub picEditLayer_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles picEditLayer.Paint
+        ' The layer covers the page: the page is painted under the edit graphics, where it lies.
+        Dim pt As Point = picEditLayer.PointToClient(picMain.PointToScreen(Point.Empty))
+        e.Graphics.TranslateTransform(pt.X, pt.Y)
+        InvokePaintBackground(picMain, New PaintEventArgs(e.Graphics, picMain.ClientRectangle))
+        InvokePaint(picMain, New PaintEventArgs(e.Graphics, picMain.ClientRectangle))
+        e.Graphics.ResetTransform()
         If m_EditBackBmp IsNot Nothing Then e.Graphics.DrawImageUnscaled(m_EditBackBmp, 0, 0)
         If m_EditBmp IsNot Nothing Then e.Graphics.DrawImageUnscaled(m_EditBmp, 0, 0)
     End Sub
@@ -791,7 +802,7 @@ Partial Public Class frmGround
     ''' Selects the figures inside the dragged rectangle; with Ctrl they are added to the selection.
     ''' </summary>
     Public Sub SelectRegionAll(ByVal bCtrlKey As Boolean)
-        Dim rc As RectangleF = GetRegularRectFromPoint(m_ptMouseDown, m_ptMouseUp)
+        Dim rc As RectangleF = GetRegularRectFromPoint(GetEditPoint(Point.Round(m_ptMouseDown)), GetEditPoint(Point.Round(m_ptMouseUp)))
         If Not bCtrlKey Then SetFigUnSelect()
         For Each fig As CFigure In FigureL
             If fig.m_nMode <> 12 AndAlso Not m_SelFig.Contains(fig) AndAlso rc.Contains(fig.GetSelectRect()) Then
@@ -825,6 +836,7 @@ Partial Public Class frmGround
         m_nMode = nMode
         picEditLayer.Visible = True
         picEditLayer.BringToFront()
+        picEditLayer.AllowDrop = picMain.AllowDrop
         If m_EditLayer IsNot Nothing Then m_EditLayer.Clear(Color.Transparent)
         picMain.Cursor = Cursors.Arrow
     End Sub
