@@ -178,6 +178,13 @@ Partial Public Class DropBoxPanelControl
             If Not bOverwrite Then
                 bookFileName = CheckFileNameToChange(String.Format("{0}\{1}", DEFAULT_PATH, bookFileName), True, String.Empty)
             Else
+                ' The overwritten book leaves this sync, whose modify phase would look for its rows, and, as a book
+                ' deleted from the list does, leaves the account at the next sync.
+                Dim replaced As DataTable = SelectFileTableToFilePath("\" & bookFileName)
+                If replaced IsNot Nothing AndAlso replaced.Rows.Count > 0 Then
+                    m_DropboxModify.RemoveAll(Function(item) item.Path.StartsWith("/" & replaced.Rows(0)("BookID").ToString & ".lol2/"))
+                    DeleteSyncList(bookFileName)
+                End If
                 DeleteFileTableToFilePath("\" & bookFileName)
             End If
 

@@ -35,9 +35,9 @@ Public Class DropboxTests
         End Using
     End Sub
 
-    ' A new library (another PC on the same account) with its own database.
-    Private Shared Function OtherLibrary() As String
-        CBizCom.DEFAULT_PATH = SharingTests.Folder("MIRALIX_OTHER_LIBRARY")
+    ' A new library (another PC on the same account) with its own database, or back to the given one.
+    Private Shared Function OtherLibrary(Optional ByVal library As String = Nothing) As String
+        CBizCom.DEFAULT_PATH = If(library, SharingTests.Folder("MIRALIX_OTHER_LIBRARY"))
         SqliteHelper.CloseDB()
         SqliteHelper.CreateDB(True)
         Return CBizCom.DEFAULT_PATH
@@ -74,23 +74,35 @@ Public Class DropboxTests
     <Fact>
     Public Sub DropboxSyncAsksOnANameClashAndBeforeDeletingWhatTheOtherSideDeleted()
         Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
+        Dim answer = Function(choice As Integer) New Action(Of Form)(Sub(frm) CType(frm.Controls.Find("Button" & choice, True)(0), Button).PerformClick())
+        Dim first = OtherLibrary()
         Dim gr = SavedBook("Clash book")
         ClickSignState(gr.frmMDI)
         Sync(gr)
-        ' Another PC has a book of that name: the new one takes the next free name (1), or overwrites it (3).
-        For Each choice In {1, 3}
-            Dim library = OtherLibrary()
-            File.WriteAllText(Path.Combine(library, "Clash book.lol2"), "another book")
-            Sync(gr, Sub(frm) CType(frm.Controls.Find("Button" & choice, True)(0), Button).PerformClick())
-            Dim arrived = Path.Combine(library, If(choice = 1, "Clash book(1).lol2", "Clash book.lol2"))
-            Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(arrived).Take(2).ToArray())
-            Assert.Equal(If(choice = 1, 2, 1), Directory.GetFiles(library, "*.lol2").Length)
-        Next
+        ClickSignState(gr.frmMDI)
+        ' Another PC of the account has a book of that name: the first's book takes the next free name (1) there.
+        Dim second = OtherLibrary()
+        Dim other = SavedBook("Clash book")
+        ClickSignState(other.frmMDI)
+        Sync(other, answer(1))
+        ClickSignState(other.frmMDI)
+        Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(Path.Combine(second, "Clash book(1).lol2")).Take(2).ToArray())
+        Assert.Equal(2, Directory.GetFiles(second, "*.lol2").Length)
+        ' The first PC overwrites its own synced book with the other's (3): the other's stands on both sides, and the
+        ' next sync takes the overwritten one out of the account.
+        OtherLibrary(first)
+        ClickSignState(gr.frmMDI)
+        Sync(gr, answer(3))
+        Assert.Equal(other.BoardSave.bookId.ToString(), SqliteHelper.SelectFileTableToFilePath("\Clash book.lol2").Rows(0)("BookID").ToString())
+        Assert.Single(Directory.GetFiles(first, "*.lol2"))
+        Sync(gr)
+        Dim remote = Path.Combine(account, "files", other.BoardSave.bookId & ".lol2")
+        Assert.Equal({remote}, Directory.GetDirectories(Path.Combine(account, "files"), "*.lol2"))
         ' The book is deleted on the other side: asked, OK deletes it here too.
-        Directory.Delete(Path.Combine(account, "files", gr.BoardSave.bookId & ".lol2"), True)
+        Directory.Delete(remote, True)
         Sync(gr, Sub(frm) CType(frm, DropBoxDelete).btnOk.PerformClick())
-        Assert.Empty(Directory.GetFiles(CBizCom.DEFAULT_PATH, "*.lol2"))
-        Assert.Equal(0, SqliteHelper.SelectFileTableToBookID(gr.BoardSave.bookId.ToString()).Rows.Count)
+        Assert.Empty(Directory.GetFiles(first, "*.lol2"))
+        Assert.Equal(0, SqliteHelper.SelectFileTableToBookID(other.BoardSave.bookId.ToString()).Rows.Count)
     End Sub
 
     <Fact>
