@@ -957,6 +957,12 @@ Partial Public Class frmGround
         Dim rc As RectangleF
         If GetTranslateText(sText, rc, True) Then TransTextToMake(sText, rc)
     End Sub
+
+    Private Sub ConvertToEmail_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ConvertToEmail.Click
+        Dim sText As String = String.Empty
+        Dim rc As RectangleF
+        If GetTranslateText(sText, rc, False) Then TranslateToEmail(sText)
+    End Sub
 #End Region
 
 #Region "Drop"
