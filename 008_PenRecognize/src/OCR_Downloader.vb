@@ -103,9 +103,13 @@ Public Class OCR_Downloader
     End Sub
 
 
+    ' The worker keeps its cancelled state here: the BackgroundWorker clears CancellationPending once the worker
+    ' has ended, which can be before the waiter below reads it.
+    Private bCancel As Boolean
+
     Public Function BackgroundWorker_Set(ByVal sResource As String)
 
-        Dim bCancel As Boolean = False
+        bCancel = False
 
         BackgroundWorker1 = New System.ComponentModel.BackgroundWorker()
         BackgroundWorker1.WorkerSupportsCancellation = True
@@ -114,7 +118,6 @@ Public Class OCR_Downloader
 
         ResetClientDownload.WaitOne()
         ResetClientDownload.Reset()
-        bCancel = BackgroundWorker1.CancellationPending
 
         BackgroundWorker1.Dispose()
         BackgroundWorker1 = Nothing
@@ -164,6 +167,7 @@ Public Class OCR_Downloader
                 If tries = 3 Then
                     MsgBox(CBizCom.PSMGetString(1219), MsgBoxStyle.SystemModal, "Miralix")
                     BackgroundWorker1.CancelAsync()
+                    bCancel = True
                     ResetClientDownload.Set()
                     Exit Sub
                 End If
@@ -201,6 +205,7 @@ Public Class OCR_Downloader
 
         Catch ex As Exception
             BackgroundWorker1.CancelAsync()
+            bCancel = True
             ResetClientDownload.Set()
             Return
         End Try
@@ -259,6 +264,7 @@ Public Class OCR_Downloader
         'Hier wird überprüft ob die geladene Datei die ganze Größe hat
         If filestream.Length <> length Then
             BackgroundWorker1.CancelAsync()
+            bCancel = True
         End If
 
         filestream.Close()

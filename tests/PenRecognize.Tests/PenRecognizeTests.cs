@@ -76,13 +76,12 @@ namespace PenRecognize.Tests
         }
 
         [Fact]
-        public void DownloadWritesBothFilesFromTheServerAndTheLanguageMiralixReads()
+        public void DownloadGivesCancelForAFileMissingOnTheServerThenWritesBothFilesAndTheLanguageMiralixReads()
         {
             string languageFolder = Path.Combine(serverFolder, "download", "ios", "hwr", "03_de_DE");
             Directory.CreateDirectory(languageFolder);
             byte[] cur = Encoding.ASCII.GetBytes("GXAK" + new string('c', 9000));
             byte[] text = Encoding.ASCII.GetBytes("GXLK" + new string('t', 5000));
-            File.WriteAllBytes(Path.Combine(languageFolder, "de_DE-ak-cur.res"), cur);
             File.WriteAllBytes(Path.Combine(languageFolder, "de_DE-lk-text.res"), text);
 
             string script = Path.Combine(Path.GetDirectoryName(typeof(PenRecognizeTests).Assembly.Location), "serve.py");
@@ -95,12 +94,27 @@ namespace PenRecognize.Tests
                     using (RegistryKey settings = Registry.CurrentUser.CreateSubKey(SettingsKey))
                         settings.SetValue("OCRDownloadHost", "127.0.0.1:" + port);
 
-                    // Download_Dialog runs these after the WPF language chooser, which does not run under Mono.
+                    // Download_Dialog runs these after the WPF language chooser, which does not run under Mono: it stores
+                    // the language only when the download gives OK.
                     InputRecognition recognition = new InputRecognition(null, "German", application);
-                    using (OCR_Downloader download = new OCR_Downloader(null, recognition.GetTextResourcePath, recognition.GetCurResourcePath))
-                    // A failed download waits on its message box: the watchdog closes it, and the dialog gives Cancel.
-                    using (new System.Threading.Timer(_ => { foreach (Form box in Application.OpenForms) if (box != download) box.BeginInvoke((Action)box.Close); }, null, 30000, -1))
-                        Assert.Equal(DialogResult.OK, download.ShowDialog());
+                    Func<DialogResult> download = () =>
+                    {
+                        using (OCR_Downloader dialog = new OCR_Downloader(null, recognition.GetTextResourcePath, recognition.GetCurResourcePath))
+                        // The message box of a file the server lacks is closed, as its user would (forms that come and go
+                        // meanwhile are left to the next tick).
+                        using (new System.Threading.Timer(_ =>
+                        {
+                            try { foreach (Form box in Application.OpenForms) if (box != dialog) box.BeginInvoke((Action)box.Close); }
+                            catch (InvalidOperationException) { }
+                        }, null, 500, 500))
+                            return dialog.ShowDialog();
+                    };
+                    // The second file (the alphabet knowledge) is missing on the server.
+                    Assert.Equal(DialogResult.Cancel, download());
+                    Assert.False(File.Exists(recognition.GetCurResourcePath));
+
+                    File.WriteAllBytes(Path.Combine(languageFolder, "de_DE-ak-cur.res"), cur);
+                    Assert.Equal(DialogResult.OK, download());
                     typeof(InputRecognition).GetMethod("SetRegistry", BindingFlags.NonPublic | BindingFlags.Instance)
                         .Invoke(recognition, new object[] { recognition.GetOCRLang.Substring(0, 2) });
 
