@@ -70,9 +70,10 @@ Public Class CanvasEditTests
             gr.picEditLayer.DrawToBitmap(shot, New Rectangle(Point.Empty, shot.Size))
             Dim at = Function(x As Integer, y As Integer) gr.picEditLayer.PointToClient(gr.picMain.PointToScreen(New Point(x, y)))
             Assert.Equal(Color.Black.ToArgb(), shot.GetPixel(at(90, 280).X, at(90, 280).Y).ToArgb())
-            ' The second stroke's lower right handle, in its green.
-            Dim handle = shot.GetPixel(at(142, 170).X, at(142, 170).Y)
-            Assert.True(handle.G > 200 And handle.B < 100)
+            ' The second stroke's lower right handle, in its green (its outline may fall on the point itself).
+            Dim c = at(142, 170)
+            Assert.Contains(Enumerable.Range(-3, 7).SelectMany(Function(dx) Enumerable.Range(-3, 7).Select(Function(dy) shot.GetPixel(c.X + dx, c.Y + dy))),
+                            Function(p) p.G > 200 And p.B < 100)
         End Using
         ' The layer's own drawing (lasso, dragged figures) covers all of it.
         Assert.Equal(gr.picEditLayer.Size, gr.m_EditBmp.Size)
