@@ -59,7 +59,7 @@ Public Class CanvasEditTests
 
     <Fact>
     Public Sub RubberBandOnTheEditLayerSelectsTheFiguresInside()
-        Dim gr = StartedCanvas()
+        Dim gr = CanvasTests.NewPage()
         Dim figs = Strokes(gr, 40, 160, 280)
         gr.SetEditFig()
         EditDrag(gr, New PointF(20, 20), New PointF(100, 100), New PointF(180, 220))
@@ -81,7 +81,7 @@ Public Class CanvasEditTests
 
     <Fact>
     Public Sub RightClickInSelectModeOpensTheMenuOnAFreshStart()
-        Dim gr = StartedCanvas()
+        Dim gr = CanvasTests.NewPage()
         Strokes(gr, 40)
         gr.SetEditFig()
         Raise(gr.picEditLayer, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 50, 50, 0))
@@ -93,7 +93,7 @@ Public Class CanvasEditTests
 
     <Fact>
     Public Sub CtrlKeysTypedOnTheCanvasSelectCopyPasteAndUndo()
-        Dim gr = StartedCanvas()
+        Dim gr = CanvasTests.NewPage()
         Strokes(gr, 40, 160)
         ' The pointer over the page gives the canvas the keyboard.
         Raise(gr.picMain, "OnMouseHover", EventArgs.Empty)
@@ -334,15 +334,6 @@ Public Class CanvasEditTests
     Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal keysym As IntPtr) As Byte
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal dpy As IntPtr) As IntPtr
     Private Declare Function XSendEvent Lib "libX11.so.6" (ByVal dpy As IntPtr, ByVal w As IntPtr, ByVal propagate As Boolean, ByVal mask As IntPtr, ByRef ev As XKeyEvent) As Integer
-
-    ' The canvas of the main window after the program's own start-up, its new book named as offered.
-    Private Shared Function StartedCanvas() As frmGround
-        Dim gr = Headless.MainWindow().frmGr
-        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
-            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
-        End Using
-        Return gr
-    End Function
 
     Private Shared Function NewPageWithStrokes() As frmGround
         Dim gr = CanvasTests.NewPage()

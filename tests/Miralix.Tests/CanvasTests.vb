@@ -6,22 +6,12 @@ Imports Xunit
 ' press/move/lift entry points that the mouse handlers and the pen reader call.
 <Collection("UI")>
 Public Class CanvasTests
+    ' The program started on a fresh HOME, as from its icon; its first book's name is taken as offered.
     Friend Shared Function NewPage() As frmGround
-        Dim mdi As New MDIParent1forWPF()
-        Dim host As New Form With {.Width = 1000, .Height = 800}
-        Dim gr As New frmGround()
-        gr.TopLevel = False
-        host.Controls.Add(gr)
-        mdi.frmGr = gr
-        ' As the main window's Load does: it makes its panels, then joins them and the canvas.
-        For Each sName As String In {"ResizeLoadMainForm", "SetHandle"}
-            GetType(MDIParent1forWPF).GetMethod(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mdi, Nothing)
-        Next
-        host.Show()
-        gr.Show()
-        ' As SetFormGround does: a new book of one page, sized to the default work area.
-        gr.CloseAllPage()
-        gr.SetInitWorkSheet()
+        Dim gr = Headless.MainWindow().frmGr
+        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
+            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
+        End Using
         Return gr
     End Function
 

@@ -160,7 +160,7 @@ Public Class DialogTests
     ' Typed into the search box: the book is found by its name, and a double-click on it opens it.
     <Fact>
     Public Sub SearchFindsABookByNameAndOpensIt()
-        Dim gr = NotebookTests.NewBook()
+        Dim gr = CanvasTests.NewPage()
         Dim file As String = CBizCom.DEFAULT_PATH & "\Chemistry notes.lol2"
         gr.m_szOPenFileName = file
         gr.BoardSave.bookName = "Chemistry notes"
@@ -191,7 +191,7 @@ Public Class DialogTests
 
     <Fact>
     Public Sub TagsAreAddedToAndRemovedFromAPage()
-        Dim gr = NotebookTests.NewBook()
+        Dim gr = CanvasTests.NewPage()
         Dim tags = OpenTags(gr)
         tags.TextBox1.Text = "physics"
         Raise(tags, "KeyInput")
@@ -249,8 +249,8 @@ Public Class DialogTests
     <Fact>
     Public Sub NoticesShowAndCloseAsTheirCallersExpect()
         Dim records As String = IO.Path.GetTempFileName()
+        Dim gr = CanvasTests.NewPage()
         Environment.SetEnvironmentVariable("MIRALIX_PEN_RECORDS", records)
-        Dim gr = NotebookTests.NewBook()
         Dim mdi = gr.frmMDI
         mdi.ConnectObvanor()
         Assert.True(bShowConnectMsg And Application.OpenForms.OfType(Of frmPenLooking)().Any())

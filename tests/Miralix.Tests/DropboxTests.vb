@@ -3,13 +3,6 @@ Imports System.IO
 ' The Dropbox sync of the book panel, against the stand-in that keeps the account in a local folder.
 <Collection("UI")>
 Public Class DropboxTests
-    ' A book of two pages saved in the library, with the settings that start-up reads.
-    Private Shared Function SavedBook(ByVal name As String) As frmGround
-        Dim gr = SharingTests.SavedBook(name)
-        gr.frmMDI.LoadProperty()
-        Return gr
-    End Function
-
     ' Signs in, or out when signed in, from the Dropbox tab of Options.
     Private Shared Sub ClickSignState(ByVal mdi As MDIParent1forWPF)
         Using SharingTests.Answering(Sub(frm)
@@ -45,7 +38,7 @@ Public Class DropboxTests
     <Fact>
     Public Sub DropboxSyncSendsLocalBooksUpAndBringsRemoteBooksIn()
         Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
-        Dim gr = SavedBook("Dropbox book")
+        Dim gr = SharingTests.SavedBook("Dropbox book")
         Dim mdi = gr.frmMDI
         ClickSignState(mdi)
         Assert.True(mdi.m_bDropBox)
@@ -75,39 +68,41 @@ Public Class DropboxTests
         Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
         Dim answer = Function(choice As Integer) New Action(Of Form)(Sub(frm) CType(frm.Controls.Find("Button" & choice, True)(0), Button).PerformClick())
         Dim first = OtherLibrary()
-        Dim gr = SavedBook("Clash book")
+        Dim gr = SharingTests.SavedBook("Clash book")
         ClickSignState(gr.frmMDI)
         Sync(gr)
         ClickSignState(gr.frmMDI)
         ' Another PC of the account has a book of that name: the first's book takes the next free name (1) there.
         Dim second = OtherLibrary()
-        Dim other = SavedBook("Clash book")
+        Dim other = SharingTests.SavedBook("Clash book")
         ClickSignState(other.frmMDI)
         Sync(other, answer(1))
         ClickSignState(other.frmMDI)
         Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(Path.Combine(second, "Clash book(1).lol2")).Take(2).ToArray())
-        Assert.Equal(2, Directory.GetFiles(second, "*.lol2").Length)
+        Assert.Equal(2, Directory.GetFiles(second, "Clash book*.lol2").Length)
         ' The first PC overwrites its own synced book with the other's (3): the other's stands on both sides, and the
         ' next sync takes the overwritten one out of the account.
         OtherLibrary(first)
+        Dim overwritten = Path.Combine(account, "files", gr.BoardSave.bookId & ".lol2")
         ClickSignState(gr.frmMDI)
         Sync(gr, answer(3))
         Assert.Equal(other.BoardSave.bookId.ToString(), SqliteHelper.SelectFileTableToFilePath("\Clash book.lol2").Rows(0)("BookID").ToString())
-        Assert.Single(Directory.GetFiles(first, "*.lol2"))
+        Assert.Single(Directory.GetFiles(first, "Clash book*.lol2"))
         Sync(gr)
         Dim remote = Path.Combine(account, "files", other.BoardSave.bookId & ".lol2")
-        Assert.Equal({remote}, Directory.GetDirectories(Path.Combine(account, "files"), "*.lol2"))
+        Assert.Contains(remote, Directory.GetDirectories(Path.Combine(account, "files"), "*.lol2"))
+        Assert.False(Directory.Exists(overwritten))
         ' The book is deleted on the other side: asked, OK deletes it here too.
         Directory.Delete(remote, True)
         Sync(gr, Sub(frm) CType(frm, DropBoxDelete).btnOk.PerformClick())
-        Assert.Empty(Directory.GetFiles(first, "*.lol2"))
+        Assert.Empty(Directory.GetFiles(first, "Clash book*.lol2"))
         Assert.Equal(0, SqliteHelper.SelectFileTableToBookID(other.BoardSave.bookId.ToString()).Rows.Count)
     End Sub
 
     <Fact>
     Public Sub CloudClipboardCarriesCopiedFiguresToAnotherPage()
         Dim account = SharingTests.Folder("MIRALIX_DROPBOX_DIR")
-        Dim gr = SavedBook("Cloud book")
+        Dim gr = SharingTests.SavedBook("Cloud book")
         ClickSignState(gr.frmMDI)
         gr.SetPen()
         CanvasTests.Drag(gr, New PointF(20, 60), New PointF(120, 80), New PointF(220, 60))

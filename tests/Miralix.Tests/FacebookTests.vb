@@ -24,7 +24,6 @@ Public Class FacebookTests
         Using server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" YOUR_FACEBOOK_APP_ID YOUR_FACEBOOK_APP_SECRET", exe, port, photos)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
             server.StandardOutput.ReadLine() ' it has started listening
             SetRegistryKey("FacebookServer", "http://127.0.0.1:" & port)
-            If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
             gr = CanvasTests.NewPage()
             gr.SetPen()
             CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 60)).ToArray())

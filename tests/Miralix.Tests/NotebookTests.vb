@@ -7,18 +7,6 @@ Imports Xunit
 ' (frmGround) that the main window owns, with the database under DEFAULT_PATH.
 <Collection("UI")>
 Public Class NotebookTests
-    ' The save folder and the database as the main window's Load sets them up, and a new book
-    ' on the canvas it joins.
-    Friend Shared Function NewBook() As frmGround
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        IO.Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        SqliteHelper.CreateDB()
-        ' New pages take the work area of the paper chosen at start-up.
-        bFirstImport = False
-        WORKAREA_RECT_CURRENT = New Rectangle(0, 0, 800, 600)
-        Return CanvasTests.NewPage()
-    End Function
-
     Private Shared Sub Draw(ByVal gr As frmGround, ByVal y As Integer)
         gr.m_nMode = 90
         CanvasTests.Drag(gr, New PointF(100, y), New PointF(150, y + 20), New PointF(200, y + 30))
@@ -33,7 +21,7 @@ Public Class NotebookTests
     End Function
 
     Private Shared Function SavedBook(ByVal name As String) As frmGround
-        Dim gr = NewBook()
+        Dim gr = CanvasTests.NewPage()
         Draw(gr, 100)
         gr.AddCurScreen()
         Draw(gr, 200)

@@ -19,7 +19,7 @@ Public Class PrintTests
     ' in place of the printer.
     <Fact>
     Public Sub PreviewShowsTheBookAndPrintRendersTheChosenPages()
-        Dim gr = NotebookTests.NewBook()
+        Dim gr = CanvasTests.NewPage()
         For n As Integer = 1 To 3
             If n > 1 Then gr.AddCurScreen()
             For y As Integer = 100 To n * 100 Step 100

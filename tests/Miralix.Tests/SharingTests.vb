@@ -28,9 +28,6 @@ Public Class SharingTests
     ' A book of two pages (the canvas's new book and one page pushed) saved in the library, as
     ' SaveNewFile does once it has the name.
     Friend Shared Function SavedBook(ByVal name As String) As frmGround
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        SqliteHelper.CreateDB()
         Dim gr = CanvasTests.NewPage()
         gr.PushBoardSave()
         gr.m_szOPenFileName = String.Format("{0}\{1}.lol2", CBizCom.DEFAULT_PATH, name)
@@ -66,8 +63,6 @@ Public Class SharingTests
     Public Sub EvernoteOptionsSignInMakeAndPickANotebookChooseTheBooksAndSignOut()
         Folder("MIRALIX_EVERNOTE_DIR")
         Dim gr = SavedBook("Evernote book")
-        ' As start-up does: the settings.
-        gr.frmMDI.LoadProperty()
         Dim dlg As New frmOption(gr.frmMDI) With {.frmGr = gr}
         Dim click = Sub(ByVal handler As String) GetType(frmOption).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, EventArgs.Empty})
         click("lbSignState_Click")
@@ -87,7 +82,7 @@ Public Class SharingTests
 
         Using Answering(Sub(frm)
                             Dim list = CType(frm, frmSyncFileList)
-                            list.FlowLayoutPanel1.Controls.Cast(Of CheckPictureBox)().Single().Checked = True
+                            list.FlowLayoutPanel1.Controls.Cast(Of CheckPictureBox)().Single(Function(b) b.m_sBookFilePath = "Evernote book.lol2").Checked = True
                             list.btnSave.PerformClick()
                         End Sub)
             click("btSelect_Click")
