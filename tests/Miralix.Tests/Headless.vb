@@ -21,20 +21,29 @@ Friend Module Headless
         End If
         mono_runtime_set_main_args(1, {GetType(MDIParent1forWPF).Assembly.Location})
         Dim mdi As New MDIParent1forWPF()
-        ' A dialog that start-up shows modally (the first-launch tutorial) is closed as its user would.
+        ' Dialogs that start-up shows modally (the first-launch tutorial, the pen search's failure box)
+        ' are closed as their user would; its new book's name is taken as offered.
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToArray()
                                         If frm.Modal Then
                                             Console.WriteLine("Closing dialog " & frm.GetType().Name)
-                                            frm.Close()
+                                            If TypeOf frm Is dropboxFileName Then frm.DialogResult = DialogResult.OK Else frm.Close()
                                         End If
                                     Next
                                 End Sub
         closer.Start()
         mdi.Show()
-        Application.DoEvents()
+        ' The pen search runs on a thread of its own and the name is asked for by a timer, so start-up
+        ' is over when both have been answered, whenever they come.
+        Dim deadline As Date = Date.Now.AddSeconds(60)
+        Do While (bConnectObvanor Or String.IsNullOrEmpty(mdi.frmGr.m_szOPenFileName)) And Date.Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
         closer.Stop()
+        Assert.False(bConnectObvanor, "the start-up pen search did not end")
+        Assert.NotEmpty(mdi.frmGr.m_szOPenFileName)
         Return mdi
     End Function
 End Module
