@@ -329,7 +329,8 @@ Partial Public Class frmGround
 #Region "Undo"
     ''' <summary>
     ''' Saves the page as a new step of its undo history. Steps after the current one are
-    ''' dropped and the oldest go beyond m_nMaxUndoBuf. bModify marks the book as changed.
+    ''' dropped and the oldest go beyond m_nMaxUndoBuf. bModify marks the book as changed and
+    ''' restarts tmrSaveCache, whose tick takes the finished edit.
     ''' </summary>
     Public Sub SnapShot(Optional ByVal bModify As Boolean = True)
         If BoardSave Is Nothing Then Exit Sub
@@ -349,6 +350,8 @@ Partial Public Class frmGround
         If bModify Then
             m_bModified = True
             ws.Modified = True
+            tmrSaveCache.Stop()
+            tmrSaveCache.Start()
         End If
         frmMDI.MainMenuStripControl1.Set_UndoAndRedo()
     End Sub

@@ -304,7 +304,7 @@ Public Class CanvasEditTests
     End Sub
 
     ' Raises a control's event as WinForms does for the mouse or a drag.
-    Private Shared Sub Raise(ByVal target As Control, ByVal sEvent As String, ByVal args As EventArgs)
+    Friend Shared Sub Raise(ByVal target As Control, ByVal sEvent As String, ByVal args As EventArgs)
         GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {args})
     End Sub
 

@@ -181,13 +181,28 @@ Public Class NotebookTests
         Assert.Equal(0, found.Count)
     End Sub
 
-    ' The timed save writes the book into the auto-save folder after a pause in edits.
+    ' With auto-save at 10 s in Options, strokes drawn with the mouse are written into the auto-save
+    ' folder after a pause in edits, by the timers that the edit starts.
     <Fact>
     Public Sub AutoSaveTimerWritesTheBookAfterAnEdit()
         Dim gr = SavedBook("Auto saved")
-        Draw(gr, 400)
-        GetType(frmGround).GetMethod("tmrSaveFile_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr, {Nothing, EventArgs.Empty})
+        Dim dlg As New frmOption(gr.frmMDI) With {.m_Caller = "", .frmGr = gr}
+        dlg.Show()
+        dlg.cboAutoSaveTime.SelectedIndex = 0
+        dlg.btnOk.PerformClick()
         Dim dir As String = CBizCom.GetAutoSaveDir() & "\" & gr.BoardSave.bookId.ToString()
+        Assert.False(IO.Directory.Exists(dir))
+        For Each y As Integer In {400, 450, 500}
+            CanvasEditTests.Raise(gr.picMain, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 100, y, 0))
+            CanvasEditTests.Raise(gr.picMain, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 150, y + 20, 0))
+            CanvasEditTests.Raise(gr.picMain, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 200, y + 30, 0))
+        Next
+        Assert.Equal(5, Page(gr, 1).FigBuf.Count)
+        Dim until = DateTime.Now.AddSeconds(120)
+        Do Until IO.File.Exists(dir & "\info") OrElse DateTime.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
         Assert.True(IO.File.Exists(dir & "\info"))
         Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol2\{2}.lol", dir, gr.BoardSave.bookId, gr.BoardSave.GetWorkSheet(1).workSheetId)), String.Join(" ", IO.Directory.GetFiles(CBizCom.GetAutoSaveDir(), "*", IO.SearchOption.AllDirectories)))
     End Sub

@@ -211,12 +211,13 @@ Public Class SharingTests
                 Assert.Equal(Text.Encoding.ASCII.GetBytes("PNG"), File.ReadAllBytes(Path.Combine(sPage, "image1.png")).Skip(1).Take(3).ToArray())
             Next
 
-            ' A stroke more on page 2 replaces its image, a new title on page 1 its title.
+            ' A stroke more on page 2 queues it once its edit is taken, and replaces its image; a new
+            ' title on page 1 its title.
             Dim first = gr.BoardSave.GetWorkSheet(0), second = gr.BoardSave.GetWorkSheet(1)
             Dim secondPage = pages.Single(Function(p) File.ReadAllText(Path.Combine(p, "page.html")).Contains(second.title & "-02"))
             Dim before = File.ReadAllBytes(Path.Combine(secondPage, "image1.png"))
             CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 260)).ToArray())
-            gr.PushOnenoteSendArr(second.workSheetId, 1)
+            Assert.True(StreamingTests.WaitFor(Function() CType(Field(gr, "OneNoteSendArr"), ArrayList).Cast(Of frmGround.OneNoteSendCls)().Any(Function(c) c.workSheetId = CStr(second.workSheetId) And c.sendFlag = 1)))
             first.title = "Renamed"
             gr.PushOnenoteSendArr(first.workSheetId, 2)
             SyncOneNote(gr)
