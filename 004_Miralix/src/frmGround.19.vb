@@ -1004,6 +1004,7 @@ Partial Public Class frmGround
 
     ''' <summary>
     ''' Dropped images are inserted at the drop point, other documents through the office import.
+    ''' In Select mode the edit layer, which covers the page, is repainted with the new selection.
     ''' </summary>
     Private Sub picMain_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles picMain.DragDrop, picEditLayer.DragDrop
         Dim files() As String = TryCast(e.Data.GetData(DataFormats.FileDrop), String())
@@ -1018,6 +1019,10 @@ Partial Public Class frmGround
             End Select
         Next
         SnapShot(True)
+        If picEditLayer.Visible Then
+            ReDrawBitmap(False, True)
+            picEditLayer.Invalidate()
+        End If
     End Sub
 #End Region
 

@@ -202,11 +202,25 @@ Public Class CanvasEditTests
         Dim fig = Assert.Single(CanvasTests.Figures(gr).Cast(Of CFigure)())
         Assert.Equal(New RectangleF(80, 65, 40, 30), fig.m_Rect)
         Assert.Equal(Color.Lime.ToArgb(), gr.m_Bmp.GetPixel(100, 80).ToArgb())
-        ' In Select mode the edit layer covers the page and takes the drop.
+        ' In Select mode the edit layer covers the page and takes the drop: the screen shows the
+        ' image at once where it fell, and its handles, once the layer has been painted.
+        Dim painted As Integer = 0
+        AddHandler gr.picEditLayer.Paint, Sub() painted += 1
         gr.SetEditFig()
-        drop(gr.picEditLayer, Imaging.ImageFormat.Jpeg, New Point(200, 150))
-        Assert.Equal(New RectangleF(180, 135, 40, 30), CType(CanvasTests.Figures(gr)(1), CFigure).m_Rect)
-        Assert.True(gr.m_Bmp.GetPixel(200, 150).G > 200)
+        Assert.True(StreamingTests.WaitFor(Function() painted > 0))
+        drop(gr.picEditLayer, Imaging.ImageFormat.Jpeg, New Point(120, 200))
+        Assert.Equal(New RectangleF(100, 185, 40, 30), CType(CanvasTests.Figures(gr)(1), CFigure).m_Rect)
+        Dim onScreen = Function(x As Integer, y As Integer)
+                           Using shot As New Bitmap(7, 7)
+                               Using g = Graphics.FromImage(shot)
+                                   g.CopyFromScreen(gr.picMain.PointToScreen(New Point(x - 3, y - 3)), Point.Empty, shot.Size)
+                               End Using
+                               Return Enumerable.Range(0, 49).Select(Function(i) shot.GetPixel(i Mod 7, i \ 7)).ToList()
+                           End Using
+                       End Function
+        Assert.True(StreamingTests.WaitFor(Function() onScreen(120, 200).All(Function(p) p.G > 200 And p.R < 100)))
+        ' The lower right handle, just outside the image.
+        Assert.Contains(onScreen(143, 218), Function(p) p.G > 200 And p.B < 100)
     End Sub
 
     <Fact>
