@@ -329,7 +329,8 @@ Partial Public Class frmGround
 #Region "Undo"
     ''' <summary>
     ''' Saves the page as a new step of its undo history. Steps after the current one are
-    ''' dropped and the oldest go beyond m_nMaxUndoBuf. bModify marks the book as changed.
+    ''' dropped and the oldest go beyond m_nMaxUndoBuf. bModify marks the book as changed and
+    ''' restarts tmrSaveCache, whose tick takes the finished edit.
     ''' </summary>
     Public Sub SnapShot(Optional ByVal bModify As Boolean = True)
         If BoardSave Is Nothing Then Exit Sub
@@ -349,6 +350,8 @@ Partial Public Class frmGround
         If bModify Then
             m_bModified = True
             ws.Modified = True
+            tmrSaveCache.Stop()
+            tmrSaveCache.Start()
         End If
         frmMDI.MainMenuStripControl1.Set_UndoAndRedo()
     End Sub
@@ -1001,6 +1004,7 @@ Partial Public Class frmGround
 
     ''' <summary>
     ''' Dropped images are inserted at the drop point, other documents through the office import.
+    ''' In Select mode the edit layer, which covers the page, is repainted with the new selection.
     ''' </summary>
     Private Sub picMain_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles picMain.DragDrop, picEditLayer.DragDrop
         Dim files() As String = TryCast(e.Data.GetData(DataFormats.FileDrop), String())
@@ -1015,6 +1019,10 @@ Partial Public Class frmGround
             End Select
         Next
         SnapShot(True)
+        If picEditLayer.Visible Then
+            ReDrawBitmap(False, True)
+            picEditLayer.Invalidate()
+        End If
     End Sub
 #End Region
 
