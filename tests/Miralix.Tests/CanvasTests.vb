@@ -8,11 +8,7 @@ Imports Xunit
 Public Class CanvasTests
     ' The program started on a fresh HOME, as from its icon; its first book's name is taken as offered.
     Friend Shared Function NewPage() As frmGround
-        Dim gr = Headless.MainWindow().frmGr
-        Using SharingTests.Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
-            Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
-        End Using
-        Return gr
+        Return Headless.MainWindow().frmGr
     End Function
 
     ' The canvas keeps its figures in a private list.

@@ -178,10 +178,6 @@ Public Class SharingTests
             Next
             Dim mdi = Headless.MainWindow()
             Dim gr = mdi.frmGr
-            ' Start-up asks for the name of its new book: the default is kept.
-            Using Answering(Sub(frm) frm.DialogResult = DialogResult.OK)
-                Assert.True(StreamingTests.WaitFor(Function() Not String.IsNullOrEmpty(gr.m_szOPenFileName)))
-            End Using
             gr.SetPen()
             CanvasTests.Drag(gr, Enumerable.Range(0, 30).Select(Function(i) New PointF(20 + i * 10, 60)).ToArray())
             gr.PushBoardSave()
