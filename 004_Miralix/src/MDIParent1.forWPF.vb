@@ -670,9 +670,11 @@ Partial Public Class MDIParent1forWPF
             m_frmLoading.Top *= 96.0 / (Me.CurrentAutoScaleDimensions.Height)
 
             ' This signals only after m_frmLoading is assigned and positioned, because ShowDialog
-            ' below blocks this thread until the window closes.
+            ' below blocks this thread until the window closes. ShowDialog goes through a local, as
+            ' LoadingProcessBarEnd may clear m_frmLoading once this thread has signalled.
+            Dim frm As frmloadingCircled2 = m_frmLoading
             bResetLoading.Set()
-            m_frmLoading.ShowDialog()
+            frm.ShowDialog()
 
         Catch ex As Exception
             MsgBox("Loading start - " + ex.Message)

@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.Windows.Forms
 Imports Xunit
 
 ' Start-up and close of the main window, run through its own Load and OnClosing.
@@ -39,10 +40,36 @@ Public Class MainWindowTests
     Public Sub OnAFirstStartTheToolbarFillsItsZoomList()
         Dim mdi = Headless.MainWindow()
         Dim toolbar = mdi.WorkPanelControl1.MenuToolBar
-        GetType(MainMenuStripControl2).GetMethod("MainMenuStripControl2_Loaded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar, {toolbar, Nothing})
+        Click(toolbar, "MainMenuStripControl2_Loaded")
         Dim zoom = toolbar.ScaleWorkSpace.ItemsSource.Cast(Of String)().ToArray()
         Assert.Equal(10, zoom.Length)
         Assert.Equal({"25%", "100%", "200%"}, {zoom(0), zoom(3), zoom(7)})
         mdi.Close()
+    End Sub
+
+    ' A handler of the toolbar, called as WPF calls it on a click (or, for Loaded, when it is shown).
+    Private Shared Sub Click(ByVal toolbar As MainMenuStripControl2, ByVal handler As String)
+        GetType(MainMenuStripControl2).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar, {toolbar, Nothing})
+    End Sub
+
+    ' New page, Previous and Next from the page toolbar: the loading window is shown on its own thread
+    ' and closed around each change, and that thread shows no "Loading start" box.
+    <Fact>
+    Public Sub PageChangesCloseTheLoadingWindowWithoutAMessageBox()
+        Dim gr = CanvasTests.NewPage()
+        Dim toolbar = gr.frmMDI.WorkPanelControl1.MenuToolBar
+        Click(toolbar, "btnNewNote_Click")
+        Assert.Equal("2/2", gr.GetPageInfo())
+        Click(toolbar, "btnPrev_Click")
+        Assert.Equal("1/2", gr.GetPageInfo())
+        Click(toolbar, "btnNext_Click")
+        Assert.Equal("2/2", gr.GetPageInfo())
+        Click(toolbar, "btnZoomIn_Click")
+        Click(toolbar, "btnZoomOut_Click")
+        Assert.Null(gr.frmMDI.m_frmLoading)
+        Assert.False(gr.m_ReadQThreadPause)
+        ' The box would come from the loading window's thread, so it is waited for, bounded.
+        Assert.False(StreamingTests.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(frm) frm.GetType().DeclaringType Is GetType(MessageBox))))
+        gr.frmMDI.Close()
     End Sub
 End Class
