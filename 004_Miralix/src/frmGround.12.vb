@@ -499,6 +499,8 @@ Partial Public Class frmGround
         End If
 
         Zoom(scRate, False)
+        ' A step that brings the page back to 100% outside the zoom box puts the box back on 100%.
+        If val <> 0 AndAlso m_nZoomInx = 0 Then RaiseEvent ScaleChanged()
         ConsoleWriteLine("Zoom~~~~")
     End Sub
 
@@ -679,7 +681,6 @@ Partial Public Class frmGround
                 Call SetConfigPen()
         End Select
 
-        RaiseEvent ScaleChanged()
     End Sub
 
     Public Sub AutoScrollResetMargin(ByVal pLeft As Integer, ByVal pTop As Integer)

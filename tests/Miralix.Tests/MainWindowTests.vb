@@ -72,4 +72,22 @@ Public Class MainWindowTests
         Assert.False(StreamingTests.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(frm) frm.GetType().DeclaringType Is GetType(MessageBox))))
         gr.frmMDI.Close()
     End Sub
+
+    ' A pick in the zoom box (WPF sets the index, then raises SelectionChanged): the page takes the
+    ' zoom, the box keeps it, and at 25% the zoom-out button is disabled.
+    <Fact>
+    Public Sub TheZoomBoxKeepsThePickedZoomAndDisablesZoomOutAt25()
+        Dim gr = CanvasTests.NewPage()
+        Dim toolbar = gr.frmMDI.WorkPanelControl1.MenuToolBar
+        Click(toolbar, "MainMenuStripControl2_Loaded")
+        For Each pick In {Tuple.Create(3, 1.0), Tuple.Create(4, 1.25), Tuple.Create(6, 1.75), Tuple.Create(0, 0.25)}
+            toolbar.ScaleWorkSpace.SelectedIndex = pick.Item1
+            toolbar.ScaleWorkSpace_SelectionChanged(toolbar.ScaleWorkSpace, Nothing)
+            Assert.Equal(pick.Item1, toolbar.ScaleWorkSpace.SelectedIndex)
+            Assert.Equal(pick.Item2, gr.m_dZoomRate, 3)
+        Next
+        Assert.False(toolbar.btnZoomOut.IsEnabled)
+        Assert.True(toolbar.btnZoomIn.IsEnabled)
+        gr.frmMDI.Close()
+    End Sub
 End Class
