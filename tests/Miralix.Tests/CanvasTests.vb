@@ -112,15 +112,20 @@ Public Class CanvasTests
         Assert.Equal(0, gr.m_Bmp.GetPixel(60, 100).A)
     End Sub
 
+    ' The Red swatch of the toolbar's pen colour menu, picked and the menu closed, is the colour of the
+    ' next stroke (the shells read no markup: the swatch gets the background that its markup gives it).
     <Fact>
     Public Sub PenStrokeBecomesAFigureOfThePenColour()
         Dim gr = NewPage()
         gr.m_nMode = 90
-        gr.picMainDoMouseDown(New PointF(10, 10), MouseButtons.Left, 255)
-        For i As Integer = 1 To 10
-            gr.picMainDoMouseMove(New PointF(10 + i * 10, 10 + i * 5), MouseButtons.Left, 255)
-        Next
-        gr.picMainDoMouseUp(New PointF(110, 60), MouseButtons.Left, 255)
+        Dim toolbar = gr.frmMDI.WorkPanelControl1.DrawToolBar
+        toolbar.cp.MenuItem15.Background = New Windows.Media.SolidColorBrush(Windows.Media.Color.FromArgb(255, 255, 0, 0))
+        toolbar.ContextMenu_Opened(Nothing, Nothing)
+        GetType(DropDownColorSelector.CustomColorSelector).GetMethod("MenuItem1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar.cp, {toolbar.cp.MenuItem15, Nothing})
+        toolbar.ContextMenu_Closed(Nothing, Nothing)
+        Drag(gr, HLine(40))
         Assert.Equal(1, Figures(gr).Count)
+        Assert.Equal(Color.Red.ToArgb(), Last(gr).m_Color.ToArgb())
+        Assert.Equal(Color.Red.ToArgb(), gr.m_Bmp.GetPixel(200, 40).ToArgb())
     End Sub
 End Class

@@ -75,11 +75,10 @@ Public Class NotebookTests
                End Sub
     End Function
 
-    ' A text figure typed on the current page, in the colour picked for it.
+    ' A text figure typed on the current page, in the toolbar's default text colour.
     Private Shared Sub TypeText(ByVal gr As frmGround, ByVal text As String)
         gr.SetModeChange(9, 9)
         CanvasTests.Drag(gr, New PointF(300, 500), New PointF(300, 500))
-        gr.RTB.ForeColor = Color.Blue
         gr.RTB.Text = text
         gr.SetPen()
     End Sub
@@ -225,10 +224,13 @@ Public Class NotebookTests
         Dim jpeg = System.Text.RegularExpressions.Regex.Matches(pdf, "/DCTDecode /Length (\d+) >>\nstream\n")(1)
         Dim pages As New List(Of Bitmap) From {New Bitmap(New IO.MemoryStream(latin1.GetBytes(pdf.Substring(jpeg.Index + jpeg.Length, CInt(jpeg.Groups(1).Value))))), New Bitmap(dir & "/book_1.jpg")}
         Dim figs = Page(gr, 1).FigBuf.Cast(Of CFigure)()
+        Dim text = figs.Single(Function(fig) fig.m_nMode = 9)
+        ' The text, typed in the default colour, is dark on the screen's page too.
+        Assert.Contains(Over(gr.m_Bmp, text), Function(c) c.A > 200 AndAlso c.GetBrightness() < 0.4)
         For Each page As Bitmap In pages
             Assert.True(page.GetPixel(2, 2).GetBrightness() > 0.9)
             Assert.Contains(Over(page, figs.First(Function(fig) fig.m_nMode = 90)), Function(c) c.GetBrightness() < 0.4)
-            Assert.Contains(Over(page, figs.Single(Function(fig) fig.m_nMode = 9)), Function(c) c.B > 150 AndAlso c.R < 100)
+            Assert.Contains(Over(page, text), Function(c) c.GetBrightness() < 0.4)
         Next
     End Sub
 

@@ -1,4 +1,5 @@
-// Stand-in for WPF's PresentationCore under Mono: shells of the called members, doing nothing (see WindowsBase.cs).
+// Stand-in for WPF's PresentationCore under Mono: shells of the called members, doing nothing (see WindowsBase.cs);
+// a colour and a brush made from one keep their values, and Colors gives the named colours.
 
 namespace System.Windows
 {
@@ -179,7 +180,7 @@ namespace System.Windows.Media
     }
     public struct Color
     {
-        public static global::System.Windows.Media.Color FromArgb(byte a0, byte a1, byte a2, byte a3) { return ShellValue.Of<global::System.Windows.Media.Color>(); }
+        public static global::System.Windows.Media.Color FromArgb(byte a0, byte a1, byte a2, byte a3) { return new global::System.Windows.Media.Color { A = a0, R = a1, G = a2, B = a3 }; }
         public static global::System.Windows.Media.Color FromScRgb(float a0, float a1, float a2, float a3) { return ShellValue.Of<global::System.Windows.Media.Color>(); }
         private byte _A;
         public byte A { get { return _A; } set { _A = value; } }
@@ -192,11 +193,11 @@ namespace System.Windows.Media
     }
     public static class Colors
     {
-        static private global::System.Windows.Media.Color _Black;
+        static private global::System.Windows.Media.Color _Black = global::System.Windows.Media.Color.FromArgb(0xFF, 0, 0, 0);
         public static global::System.Windows.Media.Color Black { get { return _Black; } set { _Black = value; } }
-        static private global::System.Windows.Media.Color _DarkGray;
+        static private global::System.Windows.Media.Color _DarkGray = global::System.Windows.Media.Color.FromArgb(0xFF, 0xA9, 0xA9, 0xA9);
         public static global::System.Windows.Media.Color DarkGray { get { return _DarkGray; } set { _DarkGray = value; } }
-        static private global::System.Windows.Media.Color _White;
+        static private global::System.Windows.Media.Color _White = global::System.Windows.Media.Color.FromArgb(0xFF, 0xFF, 0xFF, 0xFF);
         public static global::System.Windows.Media.Color White { get { return _White; } set { _White = value; } }
     }
     public enum EdgeMode { }
@@ -217,7 +218,7 @@ namespace System.Windows.Media
     }
     public class SolidColorBrush : System.Windows.Media.Brush
     {
-        public SolidColorBrush(global::System.Windows.Media.Color a0) { }
+        public SolidColorBrush(global::System.Windows.Media.Color a0) { _Color = a0; }
         private global::System.Windows.Media.Color _Color;
         public global::System.Windows.Media.Color Color { get { return _Color; } set { _Color = value; } }
     }
