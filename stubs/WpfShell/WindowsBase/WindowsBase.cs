@@ -45,7 +45,8 @@ namespace System.Windows
             for (var t = component.GetType(); t != null && t.Assembly != typeof(ShellValue).Assembly && !t.Assembly.GetName().Name.StartsWith("Presentation"); t = t.BaseType)
                 foreach (var f in t.GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.DeclaredOnly))
                 {
-                    if (f.GetValue(component) != null || !typeof(DependencyObject).IsAssignableFrom(f.FieldType)) continue;
+                    // A named resource dictionary is made as well: the view looks its resources up in it.
+                    if (f.GetValue(component) != null || !(typeof(DependencyObject).IsAssignableFrom(f.FieldType) || f.FieldType.FullName == "System.Windows.ResourceDictionary")) continue;
                     // Only the elements that the view names: the generated part declares them WithEvents.
                     if (!f.IsDefined(typeof(System.Runtime.CompilerServices.AccessedThroughPropertyAttribute), false)) continue;
                     object element;
