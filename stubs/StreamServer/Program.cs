@@ -26,6 +26,7 @@ namespace StreamServer
     class Client
     {
         public Socket Sock; public string UserId = "", Group = ""; public bool Owner;
+        public int DocsAtLogin; // the group's documents stored before this connection's login; the relay gives it the later ones
         public readonly object SendLock = new object();
         public void Send(byte cmd, byte[] payload)
         {
@@ -43,7 +44,7 @@ namespace StreamServer
         public Client Owner;
         public string OwnerId = "", Password = "";
         public readonly List<Client> Clients = new List<Client>();
-        public readonly List<byte[]> Docs = new List<byte[]>();
+        public readonly List<Tuple<string, byte[]>> Docs = new List<Tuple<string, byte[]>>(); // sender, document
         public readonly Dictionary<string, Member> Members = new Dictionary<string, Member>();
     }
 
@@ -238,6 +239,7 @@ namespace StreamServer
                     var old = Find(g, me.UserId);
                     if (old != null) { old.Send(160, null); g.Clients.Remove(old); }
                     g.Clients.Add(me);
+                    me.DocsAtLogin = g.Docs.Count;
                     if (me.Owner) { g.Owner = me; me.Send(19, p); }
                     else g.Owner.Send(18, p);
                     break;
@@ -247,15 +249,16 @@ namespace StreamServer
                 case 1: me.Send(1, null); break;
                 case 48:
                     if (g == null || p.Length < 4) return;
-                    g.Docs.Add(p);
+                    g.Docs.Add(Tuple.Create(me.UserId, p));
                     foreach (var c in g.Clients) if (c != me) c.Send(48, p);
                     var ack = new byte[8]; Array.Copy(p, 0, ack, 0, 4);
                     me.Send(58, ack);
                     break;
-                case 50: // doc ready: the stored documents after the given count
+                case 50: // doc ready: what the relay would have given this member before its login, after the given count
                     if (g == null) return;
-                    int from = p.Length >= 4 ? (int)Math.Min(BitConverter.ToUInt32(p, 0), (uint)g.Docs.Count) : 0;
-                    for (int i = from; i < g.Docs.Count; i++) me.Send(48, g.Docs[i]);
+                    var others = g.Docs.Take(me.DocsAtLogin).Where(d => d.Item1 != me.UserId).Select(d => d.Item2).ToList();
+                    int from = p.Length >= 4 ? (int)Math.Min(BitConverter.ToUInt32(p, 0), (uint)others.Count) : 0;
+                    for (int i = from; i < others.Count; i++) me.Send(48, others[i]);
                     break;
                 case 42: case 64: case 160: // to one user, named first in the payload
                     if (g != null && p.Length >= 40) { var c = Find(g, Text(p, 0)); if (c != null) c.Send(cmd, p); }

@@ -174,24 +174,62 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() Not members().Contains(guestId)))
     End Sub
 
-    ' The joiner's connection drops: it connects again without a word (frmNetworkLooking retries
-    ' on its own) and the host's strokes go on arriving.
+    ' The window's connection drops (as on a server restart or a network drop): its socket ends.
+    Private Shared Function Drop(ByVal mdi As MDIParent1forWPF) As Socket
+        Dim sock = CType(Field(Field(mdi, "socketClient"), "m_RemoteSocket"), Socket)
+        sock.Shutdown(SocketShutdown.Both)
+        Return sock
+    End Function
+
+    ' The window has connected again, on another socket, and may send its documents.
+    Private Shared Function Reconnected(ByVal mdi As MDIParent1forWPF, ByVal dropped As Socket) As Boolean
+        Dim client = Field(mdi, "socketClient")
+        Dim sock = CType(Field(client, "m_RemoteSocket"), Socket)
+        Return sock IsNot Nothing AndAlso sock IsNot dropped AndAlso sock.Connected AndAlso CBool(Field(client, "m_bDocReady"))
+    End Function
+
+    ' The joiner's connection drops, then every connection: each connects again (frmNetworkLooking
+    ' retries on its own the first time, later on its Retry button), the host's strokes go on
+    ' arriving, both are unlocked, and neither is given a figure that it has already.
     <Fact>
     Public Sub AfterTheConnectionDropsTheJoinerReconnectsAndGoesOn()
         Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
-        Dim client = Field(joiner, "socketClient")
-        Dim dropped = CType(Field(client, "m_RemoteSocket"), Socket)
-        dropped.Shutdown(SocketShutdown.Both)
-        Assert.True(WaitFor(Function()
-                                Dim sock = CType(Field(client, "m_RemoteSocket"), Socket)
-                                Return sock IsNot Nothing AndAlso sock IsNot dropped AndAlso sock.Connected
-                            End Function))
-        Thread.Sleep(1000)
-        Application.DoEvents()
-        host.frmGr.m_nMode = 90
-        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
-        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
+        Dim received = Function() If(m_RecvFigList.ContainsKey(hostId), m_RecvFigList(hostId).Count, 0)
+        host.frmGr.m_nMode = 90
+        Dim joinerSock = Drop(joiner)
+        Assert.True(WaitFor(Function() Reconnected(joiner, joinerSock)))
+        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
+        Assert.True(WaitFor(Function() received() = 1))
+
+        ' The joiner's connection drops, and while its window waits on Retry, the host's: the host
+        ' connects again on its own, and then the joiner's user presses Retry. Each asks for the
+        ' documents after the count that it received, which the two windows share here (the program
+        ' keeps it in a module, one window a process): the host's own count is none.
+        joinerSock = Drop(joiner)
+        Dim hostSock As Socket = Nothing, nJoinerCount = GetSequence
+        Dim retry As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler retry.Tick, Sub()
+                                   Dim looking = CType(Field(joiner, "m_NeworkLooking"), frmNetworkLooking)
+                                   If looking Is Nothing OrElse Not looking.Visible OrElse Not looking.btnRetry.Visible Then Return
+                                   If hostSock Is Nothing Then
+                                       SetSequence = 0
+                                       hostSock = Drop(host)
+                                   End If
+                                   If Not Reconnected(host, hostSock) Then Return
+                                   SetSequence = 0
+                                   SetSequence = nJoinerCount
+                                   looking.btnRetry.PerformClick()
+                               End Sub
+        retry.Start()
+        Assert.True(WaitFor(Function() hostSock IsNot Nothing AndAlso Reconnected(host, hostSock) AndAlso Reconnected(joiner, joinerSock)))
+        retry.Stop()
+        CanvasTests.Drag(host.frmGr, New PointF(100, 200), New PointF(200, 250))
+        Assert.True(WaitFor(Function() received() >= 2))
+        Application.DoEvents()
+        Assert.Equal(2, received())
+        Assert.Equal(2, CanvasTests.Figures(host.frmGr).Count)
+        Assert.False(m_bStreamUnLock)
     End Sub
 
     ' The owner's viewer asks the members for their screens: the joiner's program captures its page
