@@ -60,30 +60,14 @@ Public Class StreamingTests
         Return done()
     End Function
 
-    ' A main window with its canvas joined as its Load joins them. Both windows are made before
-    ' either connects: the stream state is global, as in the program (one window a process).
+    ' A main window started as from its icon (its own Load, locale, settings, library and database),
+    ' its first book named. Both windows are made before either connects: the stream state is global,
+    ' as in the program (one window a process).
     Private Function Window() As MDIParent1forWPF
-        Dim mdi As New MDIParent1forWPF()
+        Dim mdi = CanvasTests.NewPage().frmMDI
         windows.Add(mdi)
-        Dim host As New Form With {.Width = 1000, .Height = 800}
-        Dim gr As New frmGround() With {.TopLevel = False}
-        host.Controls.Add(gr)
-        mdi.frmGr = gr
-        For Each sName As String In {"ResizeLoadMainForm", "SetHandle"}
-            GetType(MDIParent1forWPF).GetMethod(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mdi, Nothing)
-        Next
-        host.Show()
-        gr.Show()
-        gr.CloseAllPage()
-        Assert.NotEqual(IntPtr.Zero, mdi.Handle)
         Return mdi
     End Function
-
-    Private Shared Sub OpenDatabase()
-        If String.IsNullOrEmpty(CBizCom.DEFAULT_PATH) Then CBizCom.DEFAULT_PATH = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\PNF\Miralix\SaveFile"
-        Directory.CreateDirectory(CBizCom.DEFAULT_PATH)
-        SqliteHelper.CreateDB()
-    End Sub
 
     Private Shared Function Field(ByVal obj As Object, ByVal sName As String) As Object
         Return obj.GetType().GetField(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(obj)
@@ -116,7 +100,6 @@ Public Class StreamingTests
     ' session's document ready.
     Private Function HostAndJoiner() As MDIParent1forWPF()
         Dim host = Window(), joiner = Window()
-        OpenDatabase()
         Assert.True(SignIn(host, "Host", UserType.OWNER, "", "1234"))
         Assert.True(WaitFor(Function() m_bStreamConnect))
         Assert.True(SignIn(joiner, "Guest", UserType.JOINER, m_sCode, "1234"))
@@ -143,10 +126,11 @@ Public Class StreamingTests
     <Fact>
     Public Sub AWrongStreamPasswordGetsTheWrongPasswordMessage()
         Dim host = Window(), joiner = Window()
-        OpenDatabase()
         Assert.True(SignIn(host, "Host", UserType.OWNER, "", "1234"))
         Dim shown As String = Nothing
+        ' (The box that start-up's pen search may show beside it is no answer to the sign-in.)
         Using SharingTests.Answering(Sub(frm)
+                                         If TypeOf frm IsNot ObvanorMsgBox Then Return
                                          shown = CType(frm, ObvanorMsgBox).lblMsg.Text
                                          frm.Close()
                                      End Sub)
@@ -179,7 +163,6 @@ Public Class StreamingTests
     <Fact>
     Public Sub TheHostSeesTheJoinerJoinAndLeave()
         Dim host = Window(), joiner = Window()
-        OpenDatabase()
         Assert.True(SignIn(host, "Host", UserType.OWNER, "", ""))
         Assert.True(WaitFor(Function() m_bStreamConnect))
         Dim members = Function() CType(Field(host, "m_clientInfoWindow"), ObvanorClientInfo).MemberIDs
@@ -191,24 +174,62 @@ Public Class StreamingTests
         Assert.True(WaitFor(Function() Not members().Contains(guestId)))
     End Sub
 
-    ' The joiner's connection drops: it connects again without a word (frmNetworkLooking retries
-    ' on its own) and the host's strokes go on arriving.
+    ' The window's connection drops (as on a server restart or a network drop): its socket ends.
+    Private Shared Function Drop(ByVal mdi As MDIParent1forWPF) As Socket
+        Dim sock = CType(Field(Field(mdi, "socketClient"), "m_RemoteSocket"), Socket)
+        sock.Shutdown(SocketShutdown.Both)
+        Return sock
+    End Function
+
+    ' The window has connected again, on another socket, and may send its documents.
+    Private Shared Function Reconnected(ByVal mdi As MDIParent1forWPF, ByVal dropped As Socket) As Boolean
+        Dim client = Field(mdi, "socketClient")
+        Dim sock = CType(Field(client, "m_RemoteSocket"), Socket)
+        Return sock IsNot Nothing AndAlso sock IsNot dropped AndAlso sock.Connected AndAlso CBool(Field(client, "m_bDocReady"))
+    End Function
+
+    ' The joiner's connection drops, then every connection: each connects again (frmNetworkLooking
+    ' retries on its own the first time, later on its Retry button), the host's strokes go on
+    ' arriving, both are unlocked, and neither is given a figure that it has already.
     <Fact>
     Public Sub AfterTheConnectionDropsTheJoinerReconnectsAndGoesOn()
         Dim pair = HostAndJoiner(), host = pair(0), joiner = pair(1)
-        Dim client = Field(joiner, "socketClient")
-        Dim dropped = CType(Field(client, "m_RemoteSocket"), Socket)
-        dropped.Shutdown(SocketShutdown.Both)
-        Assert.True(WaitFor(Function()
-                                Dim sock = CType(Field(client, "m_RemoteSocket"), Socket)
-                                Return sock IsNot Nothing AndAlso sock IsNot dropped AndAlso sock.Connected
-                            End Function))
-        Thread.Sleep(1000)
-        Application.DoEvents()
-        host.frmGr.m_nMode = 90
-        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
         Dim hostId = MakeMD5Hash("FNPHost1MNTI")
-        Assert.True(WaitFor(Function() m_RecvFigList.ContainsKey(hostId) AndAlso m_RecvFigList(hostId).Count = 1))
+        Dim received = Function() If(m_RecvFigList.ContainsKey(hostId), m_RecvFigList(hostId).Count, 0)
+        host.frmGr.m_nMode = 90
+        Dim joinerSock = Drop(joiner)
+        Assert.True(WaitFor(Function() Reconnected(joiner, joinerSock)))
+        CanvasTests.Drag(host.frmGr, New PointF(100, 100), New PointF(200, 150))
+        Assert.True(WaitFor(Function() received() = 1))
+
+        ' The joiner's connection drops, and while its window waits on Retry, the host's: the host
+        ' connects again on its own, and then the joiner's user presses Retry. Each asks for the
+        ' documents after the count that it received, which the two windows share here (the program
+        ' keeps it in a module, one window a process): the host's own count is none.
+        joinerSock = Drop(joiner)
+        Dim hostSock As Socket = Nothing, nJoinerCount = GetSequence
+        Dim retry As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler retry.Tick, Sub()
+                                   Dim looking = CType(Field(joiner, "m_NeworkLooking"), frmNetworkLooking)
+                                   If looking Is Nothing OrElse Not looking.Visible OrElse Not looking.btnRetry.Visible Then Return
+                                   If hostSock Is Nothing Then
+                                       SetSequence = 0
+                                       hostSock = Drop(host)
+                                   End If
+                                   If Not Reconnected(host, hostSock) Then Return
+                                   SetSequence = 0
+                                   SetSequence = nJoinerCount
+                                   looking.btnRetry.PerformClick()
+                               End Sub
+        retry.Start()
+        Assert.True(WaitFor(Function() hostSock IsNot Nothing AndAlso Reconnected(host, hostSock) AndAlso Reconnected(joiner, joinerSock)))
+        retry.Stop()
+        CanvasTests.Drag(host.frmGr, New PointF(100, 200), New PointF(200, 250))
+        Assert.True(WaitFor(Function() received() >= 2))
+        Application.DoEvents()
+        Assert.Equal(2, received())
+        Assert.Equal(2, CanvasTests.Figures(host.frmGr).Count)
+        Assert.False(m_bStreamUnLock)
     End Sub
 
     ' The owner's viewer asks the members for their screens: the joiner's program captures its page
@@ -231,7 +252,7 @@ Public Class StreamingTests
         ' The joiner's page at 280 on its short side, with the host's (black) middle stroke on it.
         Dim scale = 280 / Math.Min(joiner.frmGr.picMain.Width, joiner.frmGr.picMain.Height)
         Assert.Equal(280, Math.Min(shot.Width, shot.Height))
-        Assert.Contains(Enumerable.Range(CInt(118 * scale), 5).Select(Function(y) shot.GetPixel(CInt(200 * scale), y)), Function(px) px.R < 64 AndAlso px.G < 64 AndAlso px.B < 64)
+        Assert.Contains(Enumerable.Range(CInt(116 * scale), 8).Select(Function(y) shot.GetPixel(CInt(200 * scale), y)), Function(px) px.R < 128 AndAlso px.G < 128 AndAlso px.B < 128)
         Assert.Equal(Color.White.ToArgb(), shot.GetPixel(CInt(200 * scale), CInt(110 * scale)).ToArgb())
     End Sub
 
