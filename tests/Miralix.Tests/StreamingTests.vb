@@ -128,9 +128,7 @@ Public Class StreamingTests
         Dim host = Window(), joiner = Window()
         Assert.True(SignIn(host, "Host", UserType.OWNER, "", "1234"))
         Dim shown As String = Nothing
-        ' (The box that start-up's pen search may show beside it is no answer to the sign-in.)
         Using SharingTests.Answering(Sub(frm)
-                                         If TypeOf frm IsNot ObvanorMsgBox Then Return
                                          shown = CType(frm, ObvanorMsgBox).lblMsg.Text
                                          frm.Close()
                                      End Sub)
