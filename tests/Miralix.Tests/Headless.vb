@@ -36,11 +36,7 @@ Friend Module Headless
         mdi.Show()
         ' The pen search runs on a thread of its own and the name is asked for by a timer, so start-up
         ' is over when both have been answered, whenever they come.
-        Dim deadline As Date = Date.Now.AddSeconds(60)
-        Do While (bConnectObvanor Or String.IsNullOrEmpty(mdi.frmGr.m_szOPenFileName)) And Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
+        StreamingTests.WaitFor(Function() Not bConnectObvanor AndAlso Not String.IsNullOrEmpty(mdi.frmGr.m_szOPenFileName), 60)
         closer.Stop()
         Assert.False(bConnectObvanor, "the start-up pen search did not end")
         Assert.NotEmpty(mdi.frmGr.m_szOPenFileName)

@@ -197,12 +197,7 @@ Public Class NotebookTests
             CanvasEditTests.Raise(gr.picMain, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 200, y + 30, 0))
         Next
         Assert.Equal(5, Page(gr, 1).FigBuf.Count)
-        Dim until = DateTime.Now.AddSeconds(120)
-        Do Until IO.File.Exists(dir & "\info") OrElse DateTime.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
-        Assert.True(IO.File.Exists(dir & "\info"))
+        Assert.True(StreamingTests.WaitFor(Function() IO.File.Exists(dir & "\info"), 120))
         Assert.True(IO.File.Exists(String.Format("{0}\{1}.lol2\{2}.lol", dir, gr.BoardSave.bookId, gr.BoardSave.GetWorkSheet(1).workSheetId)), String.Join(" ", IO.Directory.GetFiles(CBizCom.GetAutoSaveDir(), "*", IO.SearchOption.AllDirectories)))
     End Sub
 

@@ -51,8 +51,8 @@ Public Class StreamingTests
         Return port
     End Function
 
-    Friend Shared Function WaitFor(ByVal done As Func(Of Boolean)) As Boolean
-        Dim until = DateTime.Now.AddSeconds(10)
+    Friend Shared Function WaitFor(ByVal done As Func(Of Boolean), Optional ByVal nSeconds As Integer = 10) As Boolean
+        Dim until = DateTime.Now.AddSeconds(nSeconds)
         Do Until done() OrElse DateTime.Now > until
             Application.DoEvents()
             Thread.Sleep(20)
