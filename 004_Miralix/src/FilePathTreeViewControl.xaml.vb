@@ -649,7 +649,9 @@ Partial Public Class FilePathTreeViewControl
             fs.Sort(Function(d1 As FileSystemInfo, d2 As FileSystemInfo) d1.CreationTime.CompareTo(d2.CreationTime))
 
             For Each FileSystemInfo As FileSystemInfo In fs
-                Dim FileItem As String = FileSystemInfo.FullName
+                ' The path is written as the program writes its own (DEFAULT_PATH & "\" & name), which FullName
+                ' matches on Windows only: under Mono its separators are '/'.
+                Dim FileItem As String = CBizCom.DEFAULT_PATH & If(Array.IndexOf(fis, FileSystemInfo) < 0, "\Conflict\", "\") & FileSystemInfo.Name
 
                 If Path.GetExtension(FileItem).ToLower.Equals(".lol2") Then
                     If FilePathTreeView.Items.Contains(New Predicate(Of DirectoryTreeViewItem)(Function(ByVal s1 As DirectoryTreeViewItem) (s1.Tag.ToString.Equals(FileItem)))) = False Then

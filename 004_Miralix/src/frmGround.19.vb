@@ -1345,7 +1345,8 @@ Partial Public Class frmGround
 
     ''' <summary>
     ''' The most recently saved notebook under the default folder, or an empty string. The path
-    ''' starts with DEFAULT_PATH as written, which SetPNF takes for a book of the library.
+    ''' is written as the program writes its own (DEFAULT_PATH & "\" & name; Mono lists it with '/'), so SetPNF
+    ''' takes it for a book of the library and the book list finds it.
     ''' </summary>
     Public Function GetLastBookPath() As String
         If Not Directory.Exists(CBizCom.DEFAULT_PATH) Then Return String.Empty
@@ -1353,7 +1354,7 @@ Partial Public Class frmGround
         For Each f As String In Directory.GetFiles(CBizCom.DEFAULT_PATH, "*.lol2", SearchOption.AllDirectories)
             If last = String.Empty OrElse File.GetLastWriteTime(f) > File.GetLastWriteTime(last) Then last = f
         Next
-        Return last
+        Return If(last = String.Empty, last, CBizCom.DEFAULT_PATH & last.Substring(CBizCom.DEFAULT_PATH.Length).Replace("/", "\"))
     End Function
 
     Public Sub ShowVKeyboard()

@@ -16,6 +16,10 @@ Public Class NotebookTests
         Return gr.BoardSave.GetWorkSheet(i).GetCurrentDrawings()
     End Function
 
+    Private Shared Function StrokesPerPage(ByVal gr As frmGround) As Integer()
+        Return Enumerable.Range(0, gr.BoardSave.Cnt).Select(Function(i) Page(gr, i).FigBuf.Count).ToArray()
+    End Function
+
     Private Shared Function Points(ByVal fig As CFigure) As List(Of PointF)
         Return fig.m_Stroke.m_ItemList.Select(Function(item) item.Pt).ToList()
     End Function
@@ -286,5 +290,38 @@ Public Class NotebookTests
         Assert.Equal(0, SqliteHelper.SelectFileTableToFilePath("\Original.lol2").Rows.Count)
         Assert.Equal("Copy", gr.BoardSave.bookName)
         Assert.Equal(2, Page(gr, 1).FigBuf.Count)
+    End Sub
+
+    ' After a restart the book list is read from the library folder: a double-click on a listed book (the open
+    ' one, the other, then the first again) opens it with its strokes, with no error box, and leaves both files
+    ' in the library. Deleting the open book rebuilds the list and opens the book left, under the path as listed.
+    <Fact>
+    Public Sub BooksListedAfterARestartOpenFromTheList()
+        Dim strokes As New Dictionary(Of String, Integer())
+        For Each name As String In {"Listed one", "Listed two"}
+            Dim gr = SavedBook(name)
+            strokes.Add(gr.m_szOPenFileName, StrokesPerPage(gr))
+            gr.frmMDI.Close()
+        Next
+        Dim mdi = Headless.MainWindow()
+        Dim list As Object = Member(mdi, "BookPanelControl.NoteBookListView")
+        Dim boxes As New List(Of String)
+        Using SharingTests.Answering(Sub(frm)
+                                        boxes.Add(frm.Text)
+                                        frm.DialogResult = DialogResult.OK
+                                    End Sub)
+            For Each file As String In {strokes.Keys(1), strokes.Keys(0), strokes.Keys(1)}
+                Member(list, "FilePathTreeView").SelectedItem = CType(Member(list, "FilePathTreeView.Items"), IEnumerable).Cast(Of Object)().Single(Function(i) IO.Path.GetFileName(i.Tag.ToString()) = IO.Path.GetFileName(file))
+                GetType(MDIParent1forWPF).GetMethod("BookPanelControl_MouseDoubleClickEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mdi, {Nothing, Nothing})
+                Assert.Equal(file, mdi.frmGr.m_szOPenFileName)
+                Assert.Equal(strokes(file), StrokesPerPage(mdi.frmGr))
+            Next
+            Assert.Empty(boxes)
+            Assert.All(strokes.Keys, Sub(file) Assert.True(IO.File.Exists(file)))
+            For Each handler As String In {"FilePathTreeView_PreviewMouseLeftButtonUp", "ContentsDelete_Click"}
+                list.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {Nothing, Nothing})
+            Next
+        End Using
+        Assert.Equal(strokes.Keys(0), mdi.frmGr.m_szOPenFileName)
     End Sub
 End Class
