@@ -144,16 +144,12 @@ Public Class DialogTests
         mdi.ShowToast(300, "connected")
         Dim toast = Application.OpenForms.OfType(Of ToastForm)().Single()
         Assert.Equal("connected", toast.Controls.Find("messageLabel", True)(0).Text)
-        Dim until = DateTime.Now.AddSeconds(3)
-        While Application.OpenForms.OfType(Of ToastForm)().Any() And DateTime.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        StreamingTests.WaitFor(Function() Not Application.OpenForms.OfType(Of ToastForm)().Any(), 3)
         Assert.Empty(Application.OpenForms.OfType(Of ToastForm)())
     End Sub
 
     ' A handler of the dialog, run as the control's event runs it.
-    Private Shared Sub Raise(ByVal target As Object, ByVal handler As String, ByVal ParamArray args() As Object)
+    Friend Shared Sub Raise(ByVal target As Object, ByVal handler As String, ByVal ParamArray args() As Object)
         target.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, args)
     End Sub
 

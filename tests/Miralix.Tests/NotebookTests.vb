@@ -283,7 +283,7 @@ Public Class NotebookTests
             ' A click on the book in the list, as WPF selects it, then Delete in its context menu.
             Member(list, "FilePathTreeView").SelectedItem = item
             For Each handler As String In {"FilePathTreeView_PreviewMouseLeftButtonUp", "ContentsDelete_Click"}
-                list.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {Nothing, Nothing})
+                DialogTests.Raise(list, handler, Nothing, Nothing)
             Next
         End Using
         Assert.False(IO.File.Exists(original))
@@ -312,14 +312,14 @@ Public Class NotebookTests
                                     End Sub)
             For Each file As String In {strokes.Keys(1), strokes.Keys(0), strokes.Keys(1)}
                 Member(list, "FilePathTreeView").SelectedItem = CType(Member(list, "FilePathTreeView.Items"), IEnumerable).Cast(Of Object)().Single(Function(i) IO.Path.GetFileName(i.Tag.ToString()) = IO.Path.GetFileName(file))
-                GetType(MDIParent1forWPF).GetMethod("BookPanelControl_MouseDoubleClickEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mdi, {Nothing, Nothing})
+                DialogTests.Raise(mdi, "BookPanelControl_MouseDoubleClickEvent", Nothing, Nothing)
                 Assert.Equal(file, mdi.frmGr.m_szOPenFileName)
                 Assert.Equal(strokes(file), StrokesPerPage(mdi.frmGr))
             Next
             Assert.Empty(boxes)
             Assert.All(strokes.Keys, Sub(file) Assert.True(IO.File.Exists(file)))
             For Each handler As String In {"FilePathTreeView_PreviewMouseLeftButtonUp", "ContentsDelete_Click"}
-                list.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {Nothing, Nothing})
+                DialogTests.Raise(list, handler, Nothing, Nothing)
             Next
         End Using
         Assert.Equal(strokes.Keys(0), mdi.frmGr.m_szOPenFileName)
