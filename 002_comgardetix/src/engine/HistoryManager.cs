@@ -160,7 +160,7 @@ namespace com.gardetix.engine
      * @exception ExceptionErrorCode Some of possible error codes are:
      * @ref INVALID_OBJECT
      * @ref BAD_USE
-     * @exception InvalidArgumentException If value is < 1.
+     * @exception InvalidArgumentException If value is > 1.
      */
     public float AutoPurgeFactor
     {
@@ -170,9 +170,9 @@ namespace com.gardetix.engine
       }
       set
       {
-        // This range check runs before the native call, so values below 1, such as 0.5, never
+        // This range check runs before the native call, so values above 1, such as 1.5, never
         // reach the engine.
-        if (value < 1.0f) throw new ArgumentException("invalid value: must be >= 1");
+        if (value > 1.0f) throw new ArgumentException("invalid value: must be <= 1");
         iHistoryManagerInvoker.SetAutoPurgeFactor(this, value);
       }
     }
