@@ -20,9 +20,16 @@ namespace com.gardetix.impl.engine
 				string service = Library.TypeToServiceName(engine.NativeReference, type);
 				if (service != null)
 				{
-					// Assembly.Load throws when the assembly cannot be found, and this call is
-					// outside the try block.
-					Assembly sdkAssembly = Assembly.Load(new AssemblyName("com.gardetix." + service));
+					// Assembly.Load throws when the assembly cannot be found; a failed load
+					// leaves sdkAssembly null.
+					Assembly sdkAssembly = null;
+					try
+					{
+						sdkAssembly = Assembly.Load(new AssemblyName("com.gardetix." + service));
+					}
+					catch (Exception)
+					{
+					}
 					if (sdkAssembly != null)
 					{
 						string initialzerType = "com.gardetix.impl." + service + ".ServiceInitializer";
