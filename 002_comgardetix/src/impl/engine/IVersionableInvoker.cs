@@ -40,6 +40,7 @@ namespace com.gardetix.impl.engine
 
     private const int LOCK = 1;
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)]
+    [return: MarshalAs(UnmanagedType.I1)]
     private unsafe delegate bool LockD(void* engine, void* target);
     /// <summary>
     /// A false return means the lock failed and raises through GetError.
