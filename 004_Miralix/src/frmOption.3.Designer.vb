@@ -1,4 +1,0 @@
-Partial Class frmOption
-	Inherits System.Windows.Forms.Form
-
-End Class
