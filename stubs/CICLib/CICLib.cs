@@ -1,5 +1,5 @@
 // Stand-in for the CICLib type library: the COM interfaces of the Windows MMC taskpad controls
-// (MMCCtrl, ListPad, SysColorCtrl) that 001_AxCICLib wraps. There is no COM here, so nothing
+// (MMCCtrl, ListPad, SysColorCtrl) that AxCICLib wraps. There is no COM here, so nothing
 // implements them; they only let the AxHost wrappers compile.
 using System.Runtime.InteropServices;
 

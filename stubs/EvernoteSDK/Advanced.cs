@@ -1,5 +1,5 @@
 // Stand-in for the Evernote Cloud SDK's advanced classes (namespace EvernoteSDK.Advanced), with only the members that
-// 004_Miralix calls.
+// Miralix calls.
 using System.Collections.Generic;
 using Evernote.EDAM.Type;
 

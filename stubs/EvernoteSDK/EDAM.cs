@@ -1,5 +1,5 @@
-// Stand-in for the EDAM error codes that the Evernote Cloud SDK carries, with only the codes that 004_Miralix and this
-// SDK stand-in use. The EDAM note, notebook and errors themselves are 006_EvernoteEDAMNoteStore's (EDAMTypes.cs).
+// Stand-in for the EDAM error codes that the Evernote Cloud SDK carries, with only the codes that Miralix and this
+// SDK stand-in use. The EDAM note, notebook and errors themselves are EvernoteEDAMNoteStore's (EDAMTypes.cs).
 namespace Evernote.EDAM.Error
 {
   public enum EDAMErrorCode

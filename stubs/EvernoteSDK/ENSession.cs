@@ -1,5 +1,5 @@
 // Stand-in for the Evernote Cloud SDK's session and note classes (namespace EvernoteSDK), with only the members that
-// 004_Miralix calls. Notes and notebooks go to the local account folder of ENLocalAccount; sign-in is a plain stand-in.
+// Miralix calls. Notes and notebooks go to the local account folder of ENLocalAccount; sign-in is a plain stand-in.
 using System;
 using System.Collections.Generic;
 using System.Linq;

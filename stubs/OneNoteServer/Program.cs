@@ -1,5 +1,5 @@
 // Stand-in for the OneNote service and the account sign-in in front of it (outside services that can't be had). It
-// listens on 127.0.0.1 only and answers the calls of 004_Miralix's OnenoteAPI and frmOneNote with the JSON they read:
+// listens on 127.0.0.1 only and answers the calls of Miralix's OnenoteAPI and frmOneNote with the JSON they read:
 //  - sign-in: /oauth20_authorize.srf (a plain stand-in: no password, it redirects at once with a code),
 //    /oauth20_desktop.srf (the redirect page), /oauth20_token.srf (code or refresh token -> tokens);
 //  - user info: /v5.0/me;

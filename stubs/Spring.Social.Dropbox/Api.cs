@@ -1,5 +1,5 @@
 // Stand-in for Spring.Social.Dropbox's API types (namespace Spring.Social.Dropbox.Api), with only the members that
-// 004_Miralix calls. LocalDropbox implements IDropbox over a local folder.
+// Miralix calls. LocalDropbox implements IDropbox over a local folder.
 using System;
 using System.Collections.Generic;
 using System.Threading;

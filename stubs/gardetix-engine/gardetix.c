@@ -1,8 +1,8 @@
 /*
  * Stand-in for the native handwriting-recognition engine (libgardetix) that the managed bindings
- * 002/003 call through com.gardetix.impl.engine.Library. It is not the engine: it serves only the
- * entry points and interface functions that the program's recognition path reaches (engine,
- * recognizer, float input, resources, result, candidates).
+ * com.gardetix.engine and com.gardetix.text call through com.gardetix.impl.engine.Library. It is
+ * not the engine: it serves only the entry points and interface functions that the program's
+ * recognition path reaches (engine, recognizer, float input, resources, result, candidates).
  *
  * The engine refuses every certificate: it holds no key. Only a test's own call to
  * gxRegisterTestCertificate makes it accept the one certificate the test hands in.

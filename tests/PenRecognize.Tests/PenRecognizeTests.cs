@@ -18,7 +18,7 @@ namespace PenRecognize.Tests
         [DllImport("gardetix", CallingConvention = CallingConvention.Cdecl)]
         private static extern byte gxRegisterTestCertificate(sbyte[] certificate, UIntPtr length);
 
-        // The key Miralix reads its settings from (004 Module1.GetRegistryKey).
+        // The key Miralix reads its settings from (Miralix Module1.GetRegistryKey).
         private static readonly string SettingsKey = Environment.Is64BitOperatingSystem
             ? @"Software\Wow6432Node\PNF\Miralix\Settings" : @"Software\PNF\Miralix\Settings";
 
