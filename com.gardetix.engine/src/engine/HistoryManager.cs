@@ -197,7 +197,7 @@ namespace com.gardetix.engine
 
     /// <summary>
     /// Only built by the engine wrappers; for example, IVersionableInvoker creates it with type
-    /// 113-adjacent code 112 from a native reference.
+    /// VO_HistoryManager from a native reference.
     /// </summary>
     internal unsafe HistoryManager(Engine engine, void* reference)
       : base(engine, reference)

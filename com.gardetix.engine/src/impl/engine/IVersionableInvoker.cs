@@ -34,8 +34,8 @@ namespace com.gardetix.impl.engine
       {
         Library.GetError(_engine);
       }
-      // Type code 112 tells the factory which wrapper class to create for the reference.
-      return (HistoryManager)EngineObjectFactory.Create(engine, 112, ret);
+      // The type code tells the factory which wrapper class to create for the reference.
+      return (HistoryManager)EngineObjectFactory.Create(engine, (int)VO_ENGINE_T.VO_HistoryManager, ret);
     }
 
     private const int LOCK = 1;

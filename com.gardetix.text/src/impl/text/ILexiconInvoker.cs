@@ -115,7 +115,7 @@ namespace com.gardetix.impl.text
 			}
 			// The cast assumes the factory builds a WordIterator for what this native function
 			// returns.
-			return (com.gardetix.text.WordIterator)(object)EngineObjectFactory.Create(engine, ptr);
+			return (com.gardetix.text.WordIterator)EngineObjectFactory.Create(engine, ptr);
 		}
 
 		[UnmanagedFunctionPointer(CallingConvention.Cdecl)]

@@ -51,7 +51,7 @@ namespace com.gardetix.impl.text
 			{
 				Library.GetError(nativeReference);
 			}
-			return (com.gardetix.text.CandidateIterator)(object)EngineObjectFactory.Create(engine, ptr);
+			return (com.gardetix.text.CandidateIterator)EngineObjectFactory.Create(engine, ptr);
 		}
 
 		[UnmanagedFunctionPointer(CallingConvention.Cdecl)]

@@ -33,7 +33,7 @@ namespace com.gardetix.impl.text
 			{
 				Library.GetError(nativeReference);
 			}
-			return (com.gardetix.text.RecognitionResult)(object)EngineObjectFactory.Create(engine, ptr);
+			return (com.gardetix.text.RecognitionResult)EngineObjectFactory.Create(engine, ptr);
 		}
 
 		/// <summary>
@@ -54,7 +54,7 @@ namespace com.gardetix.impl.text
 			{
 				Library.GetError(nativeReference);
 			}
-			return (com.gardetix.text.RecognitionResult)(object)EngineObjectFactory.Create(engine, ptr);
+			return (com.gardetix.text.RecognitionResult)EngineObjectFactory.Create(engine, ptr);
 		}
 
 		[UnmanagedFunctionPointer(CallingConvention.Cdecl)]
