@@ -117,7 +117,7 @@ Public Class CanvasTests
         Dim toolbar = gr.frmMDI.WorkPanelControl1.DrawToolBar
         toolbar.cp.MenuItem15.Background = New Windows.Media.SolidColorBrush(Windows.Media.Color.FromArgb(255, 255, 0, 0))
         toolbar.ContextMenu_Opened(Nothing, Nothing)
-        GetType(DropDownColorSelector.CustomColorSelector).GetMethod("MenuItem1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar.cp, {toolbar.cp.MenuItem15, Nothing})
+        DialogTests.Raise(toolbar.cp, "MenuItem1_Click", toolbar.cp.MenuItem15, Nothing)
         toolbar.ContextMenu_Closed(Nothing, Nothing)
         Drag(gr, HLine(40))
         Assert.Equal(1, Figures(gr).Count)

@@ -7,7 +7,7 @@ Public Class DropboxTests
     Private Shared Sub ClickSignState(ByVal mdi As MDIParent1forWPF)
         Using SharingTests.Answering(Sub(frm)
                                          If TypeOf frm Is frmOption Then
-                                             GetType(frmOption).GetMethod("lbDropboxSignState_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+                                             DialogTests.Raise(frm, "lbDropboxSignState_Click", Nothing, EventArgs.Empty)
                                          End If
                                          frm.Close()
                                      End Sub)

@@ -49,7 +49,7 @@ Public Class MainWindowTests
 
     ' A handler of the toolbar, called as WPF calls it on a click (or, for Loaded, when it is shown).
     Private Shared Sub Click(ByVal toolbar As MainMenuStripControl2, ByVal handler As String)
-        GetType(MainMenuStripControl2).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(toolbar, {toolbar, Nothing})
+        DialogTests.Raise(toolbar, handler, toolbar, Nothing)
     End Sub
 
     ' New page, Previous and Next from the page toolbar: the loading window is shown on its own thread

@@ -117,7 +117,7 @@ Public Class NotebookTests
         Dim image As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
         Call New Bitmap(40, 30).Save(image)
         Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, {image}), 0, 100, 100, DragDropEffects.Copy, DragDropEffects.Copy)
-        GetType(frmGround).GetMethod("picMain_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(gr, {gr.picMain, drop})
+        DialogTests.Raise(gr, "picMain_DragDrop", gr.picMain, drop)
         Dim figs = Reopened(gr).BoardSave.GetWorkSheet(1).GetCurrentDrawings().FigBuf.Cast(Of CFigure)()
         Assert.Equal("Hello notebook", figs.Single(Function(fig) fig.m_nMode = 9).m_text)
         Assert.Equal(New Size(40, 30), figs.Single(Function(fig) fig.m_nMode = 18).m_Img.Size)
@@ -173,7 +173,7 @@ Public Class NotebookTests
         Dim tags As New frmTagName With {.strBookID = gr.BoardSave.bookId.ToString(), .strWorkSheetID = gr.GetCurrentWorkSheet().workSheetId.ToString()}
         tags.Show()
         tags.TextBox1.Text = "chemistry"
-        GetType(frmTagName).GetMethod("KeyInput", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tags, Nothing)
+        DialogTests.Raise(tags, "KeyInput")
         tags.Close()
         Dim search As New frmSearch()
         search.Show()

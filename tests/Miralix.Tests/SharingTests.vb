@@ -64,7 +64,7 @@ Public Class SharingTests
         Folder("MIRALIX_EVERNOTE_DIR")
         Dim gr = SavedBook("Evernote book")
         Dim dlg As New frmOption(gr.frmMDI) With {.frmGr = gr}
-        Dim click = Sub(ByVal handler As String) GetType(frmOption).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, EventArgs.Empty})
+        Dim click = Sub(ByVal handler As String) DialogTests.Raise(dlg, handler, Nothing, EventArgs.Empty)
         click("lbSignState_Click")
         Assert.Equal(Environment.UserName, dlg.lbEvernoteID.Text)
         For Each sName In {"Lessons", "Archive"}

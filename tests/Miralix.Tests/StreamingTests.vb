@@ -80,7 +80,7 @@ Public Class StreamingTests
         Dim box As New ObvanorLogInBox(nUserType, mdi) ' with its markup's page range, which the shells do not read
         box.NoteFromIndexBox.Text = "1"
         box.NoteToIndexBox.Text = "1"
-        Dim handle = Sub(ByVal sHandler As String) GetType(ObvanorLogInBox).GetMethod(sHandler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {box, Nothing})
+        Dim handle = Sub(ByVal sHandler As String) DialogTests.Raise(box, sHandler, box, Nothing)
         handle("ObvanorLogInBox_Loaded")
         box.UsernameBox.Text = name
         box.GroupTitleBox.Text = "Lesson"
