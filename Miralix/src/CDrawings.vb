@@ -278,7 +278,9 @@ Partial Public Class CDrawings : Implements IDisposable
         If String.IsNullOrEmpty(m_ImgPath) = False Then
             ' SetBKImg writes a fresh PNG under a new Guid, so the target owns a separate file and
             ' deleting one page's background leaves the other intact.
-            targetDrawings.SetBKImg(System.Drawing.Image.FromFile(m_ImgPath))
+            Using bkImg As System.Drawing.Image = System.Drawing.Image.FromFile(m_ImgPath)
+                targetDrawings.SetBKImg(bkImg)
+            End Using
             ' Must follow SetBKImg, which takes the tag from Image.Tag. An image loaded with
             ' FromFile has no tag, so it would otherwise be left empty.
             targetDrawings.m_ImgTag = m_ImgTag
