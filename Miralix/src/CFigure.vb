@@ -1124,7 +1124,7 @@ LABEL_NWVAILD:
                     Dim tmpY, tmpX As Integer
                     ' Corner drags on text let the axis that changed more drive the resize; the
                     ' other axis is derived from m_Rect's aspect ratio.
-                    If Math.Abs(m_ptEnd.X - tmpEPt.X) > Math.Abs(m_ptEnd.Y - tmpEPt.Y) Then
+                    If Math.Abs(m_ptEnd.X - tmpEPt.X) > Math.Abs(m_ptStart.Y - tmpSPt.Y) Then
                         tmpX = CInt(m_ptEnd.X - tmpEPt.X)
                         tmpY = CInt(tmpX * (m_Rect.Height / m_Rect.Width))
                         m_ptEnd.Y = tmpEPt.Y + tmpY
@@ -1310,9 +1310,11 @@ LABEL_NWVAILD:
         Dim oldFont As Font
         oldFont = New Font(m_FontName, CType(m_FontSize, Single), Module1.FontStyleByFontName(m_FontName), GraphicsUnit.Point)
         oldSizeF = GetMeasureString(m_text, oldFont, 9999, grgr)
+        oldFont.Dispose()
         newFontSize = CType(CType(m_FontSize, Single) * m_Rect.Height / oldSizeF.Height, Single)
         oldFont = New Font(m_FontName, CType(newFontSize, Single), Module1.FontStyleByFontName(m_FontName), GraphicsUnit.Point)
         newSizeF = GetMeasureString(m_text, oldFont, 9999, grgr)
+        oldFont.Dispose()
         m_FontSize = newFontSize
         m_Rect.X = m_ptStart.X
         m_Rect.Y = m_ptStart.Y
@@ -1627,7 +1629,7 @@ LABEL_NWVAILD:
         m_Points(3).Y = m_Rect.Y + m_Rect.Height
     End Sub
     ''' <summary>
-    ''' For lines, a hit needs the point inside the line's bounding box and less than 20 units from
+    ''' For lines, a hit needs the point within 20 units of the line's bounding box and less than 20 units from
     ''' the line through both ends. Example: line (0,0) to (100,0) with point (50,10) gives A 0, B
     ''' -100, C 0, D = 1000/100 = 10.
     ''' </summary>
@@ -1637,8 +1639,8 @@ LABEL_NWVAILD:
         Dim rectTmp As RectangleF
         Select Case m_nMode
             Case 4
-                If pt.X >= Math.Min(ptStart.X, ptEnd.X) And pt.X <= Math.Max(ptEnd.X, ptStart.X) And _
-                    pt.Y >= Math.Min(ptStart.Y, ptEnd.Y) And pt.Y <= Math.Max(ptEnd.Y, ptStart.Y) Then
+                If pt.X >= Math.Min(ptStart.X, ptEnd.X) - 20 And pt.X <= Math.Max(ptEnd.X, ptStart.X) + 20 And _
+                    pt.Y >= Math.Min(ptStart.Y, ptEnd.Y) - 20 And pt.Y <= Math.Max(ptEnd.Y, ptStart.Y) + 20 Then
                     A = ptEnd.Y - ptStart.Y
                     B = ptStart.X - ptEnd.X
                     C = ptStart.Y * ptEnd.X - ptStart.X * ptEnd.Y
@@ -2111,7 +2113,9 @@ LABEL_NWVAILD:
             Case Else
                 Dim dSelectThick As Double = 1
                 dSelectThick = CBizCom.GetRealThick(CType(m_nThick, Integer), m_WorkAreaOrg)
-                bRtn = CBool(m_Stroke.IsInsideActivePath(editPath, m_Color, dSelectThick))
+                If m_Stroke IsNot Nothing Then
+                    bRtn = CBool(m_Stroke.IsInsideActivePath(editPath, m_Color, dSelectThick))
+                End If
         End Select
         Return bRtn
     End Function
@@ -2137,8 +2141,8 @@ LABEL_NWVAILD:
         Return transPt
     End Function
     ''' <summary>
-    ''' Screen to stored: the point is rotated back by -m_dFigAngle about the unscaled centre and
-    ''' then scaled by Org/Cur.
+    ''' Screen to stored: the point is scaled by Org/Cur and then rotated back by -m_dFigAngle about
+    ''' the unscaled centre.
     ''' </summary>
     Public Function GetReverseTransPoint(ByVal srcPt As PointF) As PointF
         Dim transPt As PointF = srcPt
@@ -2148,10 +2152,10 @@ LABEL_NWVAILD:
             End If
         Else
 
-            transPt = CUtil.RotatePoint(srcPt, GetCenterPoint, -m_dFigAngle)
             If Not m_WorkAreaCur = m_WorkAreaOrg Then
-                CUtil.ScaleTransPoint(transPt, transPt, CType(m_WorkAreaOrg.Width / m_WorkAreaCur.Width, Double), CType(m_WorkAreaOrg.Height / m_WorkAreaCur.Height, Double))
+                CUtil.ScaleTransPoint(srcPt, transPt, CType(m_WorkAreaOrg.Width / m_WorkAreaCur.Width, Double), CType(m_WorkAreaOrg.Height / m_WorkAreaCur.Height, Double))
             End If
+            transPt = CUtil.RotatePoint(transPt, GetCenterPoint, -m_dFigAngle)
         End If
         Return transPt
     End Function
@@ -2211,6 +2215,7 @@ LABEL_NWVAILD:
                     tmpStr = Math.Round(CUtil.GetLenBetPoints(m_Points(0), m_Points(3))).ToString
                     gr.DrawString(tmpStr, minFont, Brushes.Black, pt.X, pt.Y)
             End Select
+            minFont.Dispose()
         End If
     End Sub
     Public Sub DrawFigure(ByVal gr As Graphics, bScreenShot As Boolean, ByVal mainFrm As Object, ByVal mainPnl As Control)
@@ -2814,6 +2819,7 @@ End_Label:
                             gr.FillEllipse(Brushes.GreenYellow, myRect)
                         End If
                     Next
+                    contourPen2.Dispose()
                 End If
 
                 contourPen.Dispose()
@@ -2856,7 +2862,7 @@ End_Label:
         If nLen < 100 Then
             Return (nLen * 0.008)
         ElseIf nLen < 300 Then
-            Return (nLen * 0.09)
+            Return (nLen * 0.009)
         ElseIf nLen < 500 Then
             Return (nLen * 0.01)
         Else
@@ -2882,6 +2888,8 @@ End_Label:
     Public Sub SetEditPoint(ByVal rt1 As RectangleF, ByVal bRotateInclude As Boolean)
         If Not bRotateInclude Then
             ReDim m_ptEdit(7)
+        ElseIf m_ptEdit.Length < 9 Then
+            ReDim m_ptEdit(8)
         End If
         ' Text ignores rt1 and builds the frame from m_Rect, shifted up and left by 10 and widened
         ' by TEXTRANGE.
