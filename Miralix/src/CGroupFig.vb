@@ -73,7 +73,9 @@ Public Class CGroupFig
         If TalreLor.CUtil.GetAngle(e, s, cPt, dAngle) Then
             m_dAngle += dAngle
             m_Fig.m_dFigAngle = m_dAngle
+            Return True
         End If
+        Return False
     End Function
 
     Public Function MoveOnlyMe(ByVal moveMode As Integer, ByVal e As PointF, ByVal s As PointF, ByVal cPt As System.Drawing.PointF, ByVal selRect As RectangleF) As Boolean
