@@ -349,6 +349,10 @@ Public Class CRedo
 
 
             If nFigCnt >= 3 Then
+                If Not IO.Directory.Exists(CBizCom.DEFAULT_PATH & "\Cache\") Then
+                    IO.Directory.CreateDirectory(CBizCom.DEFAULT_PATH & "\Cache\")
+                End If
+
                 srcImg.Save(sCacheFilePath)
             End If
             gp.Dispose()
@@ -504,8 +508,8 @@ Public Class CRedo
 
     ''' <summary>
     ''' Keeps the later of two date strings. When the first slash is past position 4, the four
-    ''' characters before it and everything after are kept. The first value, when 10 characters or
-    ''' fewer, is read as MM/dd/yyyy and rewritten as "yyyy/MM/dd 00:00:00". An empty or Nothing
+    ''' characters before it and everything after are kept. A kept value of 10 characters or fewer
+    ''' is read as MM/dd/yyyy and rewritten as "yyyy/MM/dd 00:00:00". An empty or Nothing
     ''' date on the first page throws, and later values must pass Date.Parse.
     ''' </summary>
     Private Function GetLastUpdateDate(ByVal baseDate As String, ByVal compareDate As String) As String
@@ -530,7 +534,11 @@ Public Class CRedo
             Dim dCompare As Date = Date.Parse(lastDate)
 
             If Date.Compare(dBaseDate, dCompare) < 0 Then
-                baseDate = lastDate
+                If lastDate.Length > 10 Then
+                    baseDate = lastDate
+                Else
+                    baseDate = String.Format("{0}/{1}/{2} 00:00:00", lastDate.Substring(6, 4), lastDate.Substring(0, 2), lastDate.Substring(3, 2))
+                End If
             End If
         End If
 
