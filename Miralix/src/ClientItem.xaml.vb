@@ -180,7 +180,7 @@ Public Class ClientItem
     Private Sub DownloadUserImage(ByVal sUsrImgPath As String, ByVal nUsrId As String)
         ConsoleWriteLine("DownloadUserImage(ByVal sUsrImgPath ={0}, ByVal nUsrId ={1})", sUsrImgPath, nUsrId)
         Dim sFilename As String = sUsrImgPath
-        sFilename = sFilename.Replace("http://", "").Replace("/", "_") + ".png"
+        sFilename = sFilename.Replace("https://", "").Replace("http://", "").Replace("/", "_") + ".png"
         ' The book id prefix keeps each book's cached photos apart. For example, book 42 gives
         ' "42_host_img_u1.png".
         sFilename = m_parent.frmMDI.frmGr.GetBookId.ToString + "_" + sFilename
@@ -232,7 +232,11 @@ Public Class ClientItem
             ConsoleWriteLine("Save Image Path = {0}", sFilepath)
             Try
                 'Save to local, Convert png, save into Image
-                System.Drawing.Image.FromStream(e.Result).Save(sFilepath)
+                Using resultStream As IO.Stream = e.Result
+                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(resultStream)
+                        img.Save(sFilepath)
+                    End Using
+                End Using
                 '
                 'Set Image path to Source
                 ConsoleWriteLine("Member Photo Download - id : {0}", e.UserState)
