@@ -43,7 +43,12 @@ Public Class DataModel_OnlyBoard
         If String.IsNullOrEmpty(revi) OrElse revi.Equals("0") Then
             revi = bookRevision
         Else
-            revi = If(revi.CompareTo(bookRevision) >= 0, revi, bookRevision)
+            Dim nRevi As Long, nBookRevi As Long
+            If Long.TryParse(revi, nRevi) AndAlso Long.TryParse(bookRevision, nBookRevi) Then
+                revi = If(nRevi >= nBookRevi, revi, bookRevision)
+            Else
+                revi = If(revi.CompareTo(bookRevision) >= 0, revi, bookRevision)
+            End If
         End If
 
         _bookModify = False
