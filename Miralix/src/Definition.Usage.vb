@@ -439,7 +439,7 @@ Public Class PNFMSG_DocAck
     End Sub
     ' for new document
     Public Sub New(ByVal recvData As Byte())
-        m_DocReq.recvSeq = BitConverter.ToInt32(recvData, 0)
+        m_DocReq.recvSeq = BitConverter.ToUInt32(recvData, 0)
     End Sub
     ' For sending, structure to array
     Public Function StructureToArray() As Byte()
