@@ -226,10 +226,6 @@ Partial Public Class DropBoxPanelControl
             Next
         End If
 
-        ' The pending-delete rows are cleared once they are copied into DropBoxDeleteList, so from
-        ' here on that list is the only record of them.
-        SqliteHelper.RemoveDeleteSyncFile()
-
         Try
             If Not (DropBoxDeleteList Is Nothing) Then
                 ' Iterate over a copy because entries with no cloud match are removed from
@@ -270,6 +266,10 @@ Partial Public Class DropBoxPanelControl
         If DropBoxDeleteList.Count > 0 Then
             DeleteDropBoxFile()
         End If
+
+        ' The pending-delete rows are cleared only once the cloud deletions above have been
+        ' carried out; a stop that cut them short keeps the rows for the next sync.
+        If bDropBoxStop = -1 Then SqliteHelper.RemoveDeleteSyncFile()
 
         If MatchFileLocalToDropBox() = False Then
             Return False
@@ -436,6 +436,10 @@ Partial Public Class DropBoxPanelControl
                 End If
             End SyncLock
         Catch err As Exception
+            Console.WriteLine("Upload result error = " & err.Message)
+            bDropBoxStop = 2
+            bDropBoxError = True
+            bResetUpload.Set()
         End Try
     End Sub
 
@@ -470,6 +474,7 @@ Partial Public Class DropBoxPanelControl
             Catch ex As ArchiverException
                 zip.CloseArchive()
                 CBizCom.PNFMsgBox(CBizCom.PSMGetString(1047), MsgBoxStyle.SystemModal)
+                Continue For
             End Try
 
             Dim bookinfo As String = bookfile & "\info\book.lol"
@@ -529,6 +534,7 @@ Partial Public Class DropBoxPanelControl
                 End Try
             Catch ex As ArchiverException
                 zip.CloseArchive()
+                Continue For
             End Try
 
             Dim fileTmp As String
