@@ -44,12 +44,13 @@ Partial Public Class DropBoxPanelControl
         End If
 
         Try
-            Dim newFile As New FileStream(filePath, FileMode.Create)
-            newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
-            newFile.Close()
-            newFile.Dispose()
+            Using newFile As New FileStream(filePath, FileMode.Create)
+                newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
+                newFile.Close()
+            End Using
         Catch ex As Exception
             CBizCom.PNFMsgBox("downloadcallback : " & ex.Message, MsgBoxStyle.SystemModal)
+            Return False
         End Try
 
         ' This check runs after the file is written, so a stopped sync still leaves the downloaded
@@ -261,12 +262,29 @@ Partial Public Class DropBoxPanelControl
             Dim _bookId As String = _filePath.Replace(".lol2", "")
 
             Console.WriteLine("ConflictFileDownLoadAction ==========filePath={0} revision={1}", _filePath, _task.Result.Metadata.Revision)
+
+            ' A failed write stops the sync and releases the waiting thread before any row is
+            ' updated.
+            Dim filePath As String = CBizCom.DEFAULT_PATH & "\" & _task.Result.Metadata.Path.Substring(1)
+            Try
+                Using newFile As New FileStream(filePath.Replace("/", "\"), FileMode.Create)
+                    newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
+                    newFile.Close()
+                End Using
+            Catch ex As Exception
+                Console.WriteLine("Wrong path : " & ex.Message)
+                bDropBoxStop = 2
+                bResetDownload.Set()
+                bDropBoxError = True
+                Return
+            End Try
+
             If Path.GetFileName(_task.Result.Metadata.Path).Contains("info.lol") Then
                 Dim bookTable As DataTable = SqliteHelper.SelectFileTableToBookID(_bookId)
                 If Not bookTable Is Nothing AndAlso bookTable.Rows.Count <> 0 Then
                     For Each r As DataRow In bookTable.Rows
                         ' Every row of the book gets the server revision and has its modify flag
-                        ' cleared. This happens before the file is written.
+                        ' cleared. This happens after the file is written.
                         r("BookModify") = False
                         r("BookRevision") = _task.Result.Metadata.Revision
                     Next
@@ -281,19 +299,6 @@ Partial Public Class DropBoxPanelControl
                     SqliteHelper.InsertFileTable(sheetTable)
                 End If
             End If
-
-            ' A failed write is only logged. The counter still advances, so the waiting thread is
-            ' not left blocked.
-            Dim filePath As String = CBizCom.DEFAULT_PATH & "\" & _task.Result.Metadata.Path.Substring(1)
-            Try
-                Dim newFile As New FileStream(filePath.Replace("/", "\"), FileMode.Create)
-                newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
-                newFile.Close()
-                newFile.Dispose()
-            Catch ex As Exception
-                Console.WriteLine("Wrong path : " & ex.Message)
-            End Try
-
 
             nFileCount = nFileCount + 1
 
@@ -326,15 +331,20 @@ Partial Public Class DropBoxPanelControl
 
             ' The Cloud folder is wiped and recreated each time, so only the latest Figure.lol
             ' remains. This callback does not look at bDropBoxStop.
-            Dim tmpFile As String = CBizCom.DEFAULT_PATH & "\Cloud"
-            If Directory.Exists(tmpFile) Then
-                Directory.Delete(tmpFile, True)
-            End If
-            Directory.CreateDirectory(tmpFile)
-            Dim newFile As New FileStream(tmpFile & "\Figure.lol", FileMode.Create)
-            newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
-            newFile.Close()
-            newFile.Dispose()
+            Try
+                Dim tmpFile As String = CBizCom.DEFAULT_PATH & "\Cloud"
+                If Directory.Exists(tmpFile) Then
+                    Directory.Delete(tmpFile, True)
+                End If
+                Directory.CreateDirectory(tmpFile)
+                Using newFile As New FileStream(tmpFile & "\Figure.lol", FileMode.Create)
+                    newFile.Write(_task.Result.Content, 0, _task.Result.Content.Length)
+                    newFile.Close()
+                End Using
+            Catch ex As Exception
+                Console.WriteLine("Cloud file save error = " & ex.Message)
+                bDropBoxError = True
+            End Try
 
             frmMDI.LoadingProcessBarEnd(False)
 
@@ -366,8 +376,8 @@ Partial Public Class DropBoxPanelControl
         Dim count As Integer = 0
         Dim downLoadFile As Action(Of Tasks.Task(Of DropboxFile)) = AddressOf FileDownLoadAction
         ' Runs three rounds at most. Each round snapshots FailList and clears it, so only entries
-        ' added during that round are tried again. The result is False whenever a third round has
-        ' run, even if that round emptied the list.
+        ' added during that round are tried again. The result is False only when entries are
+        ' still left after the last round.
         While ((FailList.Count > 0) And (count < 3))
             Dim downloadTempList As String() = FailList.ToArray
             FailList.Clear()
@@ -385,7 +395,7 @@ Partial Public Class DropBoxPanelControl
 
             DownLoadStateChange(bDropboxState, False)
         End While
-        If count >= 3 Then
+        If FailList.Count > 0 Then
             Return False
         Else
             Return True
@@ -410,7 +420,7 @@ Partial Public Class DropBoxPanelControl
             count = count + 1
         End While
 
-        If count >= 3 Then
+        If FailList.Count > 0 Then
             Return False
         Else
             Return True
@@ -648,6 +658,8 @@ Partial Public Class DropBoxPanelControl
             ' Reads the first entry, so this path needs _file to hold at least one entry.
             CheckDropBoxProcessState(Path.GetDirectoryName(_file.Item(0).Path).Substring(1))
             Return False
+        ElseIf bDropBoxStop = 2 Then
+            Return False
         Else
             Return True
         End If
@@ -674,9 +686,10 @@ Partial Public Class DropBoxPanelControl
             Catch ex As ComponentAce.Compression.Archiver.ArchiverException
                 zip.CloseArchive()
                 CBizCom.PNFMsgBox(CBizCom.PSMGetString(1047), MsgBoxStyle.SystemModal)
+                Return
             End Try
 
-            ' The archive is deleted even when extraction raised an archiver error.
+            ' The archive is deleted only after extraction succeeded.
             File.Delete(CBizCom.DEFAULT_PATH + "\" + _fileName)
         End If
     End Sub
