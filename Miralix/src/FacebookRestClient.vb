@@ -663,6 +663,8 @@ Partial Public Class FacebookRestClient
 
             End If
 
+            If lcl_TargetIDs <> "" Then lcl_Parameters.Add("target_ids", lcl_TargetIDs)
+
 
         End If
 
@@ -1113,7 +1115,7 @@ Partial Public Class FacebookRestClient
         lcl_Declined = GetXMLData(lcl_ResponseData, "declined")
         lcl_NotReplied = GetXMLData(lcl_ResponseData, "not_replied")
 
-        ReDim EventMembers(0)
+        ReDim EventMembers(-1)
 
         lcl_Counter = 0
 
@@ -1801,7 +1803,7 @@ Partial Public Class FacebookRestClient
         lcl_Officers = GetXMLData(lcl_ResponseData, "officers")
         lcl_NotReplied = GetXMLData(lcl_ResponseData, "not_replied")
 
-        ReDim GroupMembers(0)
+        ReDim GroupMembers(-1)
 
         'Get all the group's members...
         lcl_Counter = 0
@@ -2038,7 +2040,8 @@ Partial Public Class FacebookRestClient
         ' The response is a comma list of the IDs that received the notification. A comma is
         ' appended so that the split loop also takes the last ID: 1,2 becomes 1,2, and yields
         ' 1 and 2 with a count of 2.
-        lcl_TempString = GetXMLData(lcl_ResponseData, "notifications_send_response") & ","
+        lcl_TempString = GetXMLData(lcl_ResponseData, "notifications_send_response")
+        If lcl_TempString <> "" Then lcl_TempString = lcl_TempString & ","
 
         ReDim ReceivedIDs(1)
 
@@ -2072,7 +2075,7 @@ Partial Public Class FacebookRestClient
         ClearLastError()
         If Not m_LoggedIn Then Exit Function
 
-        If RecipientIDs.Length > 100 Then
+        If RecipientIDs IsNot Nothing AndAlso RecipientIDs.Length > 100 Then
 
             notificationsSendEMail = 0
             Exit Function
@@ -2104,11 +2107,11 @@ Partial Public Class FacebookRestClient
 
         lcl_Parameters = New NameValueCollection
         lcl_Parameters.Add("recipients", lcl_TempString)
-        lcl_Parameters.Add("Subject", Subject)
+        lcl_Parameters.Add("subject", Subject)
         If BodyText <> "" Then lcl_Parameters.Add("body", BodyText)
         If BodyFBML <> "" Then lcl_Parameters.Add("fbml", BodyFBML)
 
-        lcl_ResponseData = callRemoteMethod("facebook.notifications.send", lcl_Parameters)
+        lcl_ResponseData = callRemoteMethod("facebook.notifications.sendEmail", lcl_Parameters)
 
         'Check to see if an error was returned
         If IsFacebookError(lcl_ResponseData) Then
@@ -2126,7 +2129,8 @@ Partial Public Class FacebookRestClient
         End If
 
         ' Same comma split as notificationsSend: 1,2 yields two IDs and a count of 2.
-        lcl_TempString = GetXMLData(lcl_ResponseData, "notifications_sendEmail_response") & ","
+        lcl_TempString = GetXMLData(lcl_ResponseData, "notifications_sendEmail_response")
+        If lcl_TempString <> "" Then lcl_TempString = lcl_TempString & ","
 
         ReDim ReceivedIDs(1)
 
@@ -2569,6 +2573,8 @@ Partial Public Class FacebookRestClient
             lcl_ImageGraphics = Graphics.FromImage(lcl_NewImage)
             lcl_ImageGraphics.DrawImage(OriginalPhoto, New Rectangle(0, 0, lcl_NewImage.Width, lcl_NewImage.Height))
             lcl_NewImage.Save(lcl_ImageStream, Imaging.ImageFormat.Jpeg)
+            lcl_ImageGraphics.Dispose()
+            lcl_NewImage.Dispose()
 
         Else
 
@@ -2673,6 +2679,7 @@ Partial Public Class FacebookRestClient
         lcl_BinaryReader.Read(lcl_SendData, lcl_Dimension, lcl_ImageStream.Length)
         lcl_BinaryReader.BaseStream.Position = 0
         lcl_Dimension = lcl_Dimension + lcl_ImageStream.Length
+        lcl_ImageStream.Dispose()
 
 
         'Append the dataset's trailer to the byte array...
@@ -3970,7 +3977,7 @@ Partial Public Class FacebookRestClient
                         lcl_OneSchool = New SchoolInfo
                         lcl_OneSchool.Name = GetXMLData(lcl_OneInfo, "name")
                         lcl_OneSchool.GraduationYear = GetXMLData(lcl_OneInfo, "year")
-                        lcl_Concentrations = GetXMLData(lcl_TempInfo, "concentrations")
+                        lcl_Concentrations = GetXMLData(lcl_OneInfo, "concentrations")
                         lcl_OneConcentration = GetXMLData(lcl_Concentrations, "concentration")
 
                         lcl_ConcentrationCounter = 0
@@ -4177,7 +4184,7 @@ Partial Public Class FacebookRestClient
 
             If lcl_Venue <> "" Then
 
-                Groups(lcl_Counter).Venue.Street = GetXMLData(lcl_GroupArray(lcl_Counter), "city")
+                Groups(lcl_Counter).Venue.Street = GetXMLData(lcl_GroupArray(lcl_Counter), "street")
                 Groups(lcl_Counter).Venue.City = GetXMLData(lcl_GroupArray(lcl_Counter), "city")
                 Groups(lcl_Counter).Venue.State = GetXMLData(lcl_GroupArray(lcl_Counter), "state")
                 Groups(lcl_Counter).Venue.Country = GetXMLData(lcl_GroupArray(lcl_Counter), "country")
