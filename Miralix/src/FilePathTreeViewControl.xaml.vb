@@ -164,7 +164,7 @@ Partial Public Class FilePathTreeViewControl
 
     Private Sub FilePathTreeViewControl_Drop(sender As Object, e As DragEventArgs) Handles Me.Drop
         If e.Data.GetDataPresent(System.Windows.Forms.DataFormats.FileDrop) Then
-        Else
+        ElseIf FilePathTreeView.SelectedItem IsNot Nothing Then
             frmMDI.MoveNote(FilePathTreeView.SelectedItem.Tag)
         End If
     End Sub
@@ -176,9 +176,9 @@ Partial Public Class FilePathTreeViewControl
             ' Only the first dropped file with a matching extension is opened. The rest of the
             ' drop is ignored.
             For i = 0 To files.Length - 1
-                Dim mType As String = System.IO.Path.GetExtension(files(i)).Substring(1)
+                Dim mType As String = System.IO.Path.GetExtension(files(i)).TrimStart("."c)
                 Select Case mType.ToLower
-                    Case "lol2", "Miralix"
+                    Case "lol2", "miralix"
                         frmGr.OpenFile(files(i))
                         Return
                 End Select
@@ -408,7 +408,7 @@ Partial Public Class FilePathTreeViewControl
             Else
                 szRename = CheckFileNameToChange(strOpenFile, False, String.Empty)
                 frmGr.m_szOPenFileName = szRename
-                frmGr.SaveFile(szRename, strOpenFile, True)
+                frmGr.SaveFile(szRename, frmImage.GetBookname, True)
             End If
 
             frmGr.m_szOPenFileName = szCurrent
@@ -453,7 +453,7 @@ Partial Public Class FilePathTreeViewControl
 
             Dim strFileName As String = ""
             If idx = 0 Then
-                strFileName = strPath.Substring(idx + CBizCom.DEFAULT_PATH.Length)
+                strFileName = strPath.Substring(idx + CBizCom.DEFAULT_PATH.Length).TrimStart("\"c)
             Else
                 strFileName = Path.GetFileName(strPath)
             End If
@@ -702,7 +702,7 @@ Partial Public Class FilePathTreeViewControl
                 Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
                 Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
                 CurrentTreeviewitem.Folder = "1"
-                CurrentTreeviewitem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
+                CurrentTreeviewitem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
                 CurrentTreeviewitem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
             End If
 
@@ -727,7 +727,7 @@ Partial Public Class FilePathTreeViewControl
                     Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", CurrentTreeviewitem.coverIdx) + ".png"
                     CurrentTreeviewitem.Folder = "1"
                     CurrentTreeviewitem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
-                    CurrentTreeviewitem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
+                    CurrentTreeviewitem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
                 End If
 
                 ChangeSelectedState(_treeViewItem, False)
@@ -797,7 +797,7 @@ Partial Public Class FilePathTreeViewControl
             Dim newUnSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/closeNote/" + String.Format("collection_{0:00#}", strColorNo) + ".png"
             Dim newSelectedCoverImagePath As String = "pack://application:,,,/Resources/Folder/openNote/" + String.Format("open_collection_{0:00#}", strColorNo) + ".png"
             _fileTreeViewItem.Folder = "1"
-            _fileTreeViewItem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
+            _fileTreeViewItem.SelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newSelectedCoverImagePath))
             _fileTreeViewItem.UnSelectedCoverImage = New System.Windows.Media.Imaging.BitmapImage(New Uri(newUnSelectedCoverImagePath))
             _fileTreeViewItem.coverIdx = strColorNo
         End If
@@ -852,7 +852,7 @@ Partial Public Class FilePathTreeViewControl
     Public Sub AddFileViewItem_Imports(ByVal sNotePath As String, ByVal sDisplayName As String, ByVal bSelect As Boolean)
 
         For Each item As DirectoryTreeViewItem In FilePathTreeView.Items
-            If (item.Tag.Equals(sNotePath)) Then
+            If (item.Tag.Equals(String.Format("{0}\{1}\{2}.lol2", CBizCom.DEFAULT_PATH, "Imports", sNotePath))) Then
                 frmMDI.UnSelectedNoteBook(1)
                 item.IsSelected = True
                 Exit Sub
@@ -947,9 +947,8 @@ Partial Public Class FilePathTreeViewControl
                 For Each file As FileSystemInfo In fis
                     Dim FileItem As String = file.FullName
                     If Path.GetExtension(FileItem).ToLower.Equals(".lol2") Then
-                        ' CompareTo returns an Integer, and any nonzero result converts to True
-                        ' here.
-                        If bSelect And sNoteBook.CompareTo(FileItem) Then
+                        ' CompareTo returns an Integer, and 0 means the names match.
+                        If bSelect And sNoteBook.CompareTo(FileItem) = 0 Then
                             AddFileViewItem_Broadcast(Path.GetFileNameWithoutExtension(FileItem), True)
                         Else
                             AddFileViewItem_Broadcast(Path.GetFileNameWithoutExtension(FileItem), False)
@@ -1062,7 +1061,8 @@ Partial Public Class FilePathTreeViewControl
             For Each _treeViewItem As TreeViewItem In FilePathTreeView.Items
                 If _treeViewItem Is CurrentTreeviewitem Then
                     nCurrentItem = idx
-                ElseIf _treeViewItem Is tviSelected Then
+                End If
+                If _treeViewItem Is tviSelected Then
                     nClickItem = idx
                 End If
                 idx = idx + 1
@@ -1100,7 +1100,7 @@ Partial Public Class FilePathTreeViewControl
             ' TreeView selection stays on the current item, and the Ctrl-clicked item is only
             ' toggled in selectedItems.
             tviSelected.IsSelected = False
-            CurrentTreeviewitem.IsSelected = True
+            If CurrentTreeviewitem IsNot Nothing Then CurrentTreeviewitem.IsSelected = True
             ChangeSelectedState(tviSelected, True)
 
 
