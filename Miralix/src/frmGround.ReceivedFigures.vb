@@ -108,9 +108,9 @@ Partial Public Class frmGround
                 Case Else
                     'localboard
                     If pgNum <> BoardSave.OffSet Then
-                        ' In local mode this indexes FigRecv without checking the key. A missing
-                        ' user throws, and the Catch below logs it.
-                        L.FigRecv(usrId).Remove(delfig)
+                        ' In local mode, pages other than the current one keep their figures in
+                        ' FigBuf, where GetFigure finds them.
+                        L.FigBuf.Remove(delfig)
                     Else
                         If (FigureL.Count > 0) Then
                             FigureL.Remove(delfig)
@@ -253,7 +253,7 @@ Partial Public Class frmGround
             If header.pgNum = BoardSave.OffSet Then
                 localFigureL = FigureL
             Else
-                localFigureL = BoardSave.GetWorkSheet(header.pgNum).GetCurrentDrawings.FigRecv(header.GetUserId)
+                localFigureL = BoardSave.GetWorkSheet(header.pgNum).GetCurrentDrawings.FigBuf
                 '---------------------------------------------------
                 '
                 '   DELETE WEBSOCKET CACHE 
@@ -619,9 +619,13 @@ Partial Public Class frmGround
                     ' bitmap, composited onto m_GrBmp, and then cleared to transparent for the
                     ' next shape.
                     streambmp = GetStreamBmpFromUsrId(usrId)
-                    editFig.DrawFigure(Graphics.FromImage(streambmp))
+                    Using gDraw As Graphics = Graphics.FromImage(streambmp)
+                        editFig.DrawFigure(gDraw)
+                    End Using
                     m_GrBmp.DrawImage(streambmp, 0, 0)
-                    Graphics.FromImage(streambmp).Clear(Color.Transparent)
+                    Using gClear As Graphics = Graphics.FromImage(streambmp)
+                        gClear.Clear(Color.Transparent)
+                    End Using
                     Me.picMain.Invalidate()
                     If picEditLayer.Visible = True Then
                         picEditLayer.Invalidate()
