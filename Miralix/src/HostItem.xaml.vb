@@ -148,7 +148,7 @@ Public Class HostItem : Inherits System.Windows.Controls.ListViewItem
     Private Sub DownloadUserImage(ByVal sUsrImgPath As String, ByVal nUsrId As String)
         ConsoleWriteLine("DownloadUserImage(ByVal sUsrImgPath ={0}, ByVal nUsrId ={1})", sUsrImgPath, nUsrId)
 
-        Dim strSaveFileName As String = sUsrImgPath.Replace("http://", "").Replace("/", "_") + ".png"
+        Dim strSaveFileName As String = sUsrImgPath.Replace("https://", "").Replace("http://", "").Replace("/", "_") + ".png"
         ' The book id prefix keeps photos cached under one book apart from those of another. This
         ' needs m_parent and its chain to be set.
         strSaveFileName = m_parent.frmMDI.frmGr.GetBookId().ToString() + "_" + strSaveFileName
@@ -199,7 +199,11 @@ Public Class HostItem : Inherits System.Windows.Controls.ListViewItem
         Try
             ' The decoded image is written into the web cache, so later loads take the cached path
             ' at 151.
-            System.Drawing.Image.FromStream(e.Result).Save(strSavePath)
+            Using imgStream As Stream = e.Result
+                Using img As System.Drawing.Image = System.Drawing.Image.FromStream(imgStream)
+                    img.Save(strSavePath)
+                End Using
+            End Using
             ConsoleWriteLine("Member Photo Download - id : {0}", e.UserState)
             ClientImagePath = strSavePath.Replace("\", "/")
             ConsoleWriteLine("ImgPath : {0}", strSavePath)
