@@ -53,7 +53,7 @@ Partial Public Class MDIParent1forWPF
                     Case WorkAreaType.LETTER, WorkAreaType.A4, WorkAreaType.A5, WorkAreaType.B5, WorkAreaType.B6
                         If ObvanorModelCode = 4 Then
                             If Me.InvokeRequired Then
-                                Me.BeginInvoke(New MethodInvoker(AddressOf station.Show))
+                                Me.Invoke(New MethodInvoker(Sub() station.ShowDialog()))
                             Else
                                 ' ShowDialog blocks until the popup closes, and Using then
                                 ' disposes it.
@@ -65,7 +65,7 @@ Partial Public Class MDIParent1forWPF
                 End Select
 
                 If Me.InvokeRequired Then
-                    Me.BeginInvoke(New MethodInvoker(AddressOf station.Show))
+                    Me.Invoke(New MethodInvoker(Sub() station.ShowDialog()))
                 Else
                     station.ShowDialog()
                 End If
@@ -313,10 +313,10 @@ Partial Public Class MDIParent1forWPF
         bMakeWorkRightPageNum = False
         Dim dsUserInfo As DataSet = GetParticipantInfo()
 
-        ' Returns before LoadingProcessBarEnd below, so the bar started by the caller keeps
-        ' running.
+        ' Ends the bar started by the caller before returning early.
         If dsUserInfo Is Nothing Then
             ConsoleWriteLine("Login Error - meetinginfo error")
+            LoadingProcessBarEnd(False)
             Exit Sub
         End If
         Dim userinfo As DataTable = dsUserInfo.Tables("mint")
@@ -366,10 +366,14 @@ Partial Public Class MDIParent1forWPF
         ConsoleWriteLine("SendLockOrUnLockToServer {0} Writing User Exists..", m_WritingMemberWaitList.Count)
         Try
 
-            ' An exception for one user ends the loop and is swallowed, so later users in the
-            ' list get no request.
+            ' An exception for one user is logged and the loop goes on to later users in the
+            ' list.
             For Each sUserId As String In m_WritingMemberWaitList
-                SendClientState(sUserId, UserStateAttribute.LockRequest, _nextAction)
+                Try
+                    SendClientState(sUserId, UserStateAttribute.LockRequest, _nextAction)
+                Catch ex As Exception
+                    ConsoleWriteLine("SendLockToServer {0} : {1}", sUserId, ex.Message)
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -379,7 +383,11 @@ Partial Public Class MDIParent1forWPF
         Try
 
             For Each sUserId As String In m_WritingMemberWaitList
-                SendClientState(sUserId, UserStateAttribute.UnLockRequest, _nextAction)
+                Try
+                    SendClientState(sUserId, UserStateAttribute.UnLockRequest, _nextAction)
+                Catch ex As Exception
+                    ConsoleWriteLine("SendUnLockToServer {0} : {1}", sUserId, ex.Message)
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -459,8 +467,9 @@ Partial Public Class MDIParent1forWPF
                         ConsoleWriteLine("User {0} lag....", sId)
                     Next
 
-                    ' On timeout the waiting list is dropped and set to Nothing. The next
-                    ' SendLockOrUnLock call builds a new one.
+                    ' On timeout, once the sender thread has finished, the waiting list is
+                    ' dropped and set to Nothing. The next SendLockOrUnLock call builds a new one.
+                    thrd.Join()
                     Me.m_WritingMemberWaitList.Clear()
                     Me.m_WritingMemberWaitList = Nothing
                 End If
