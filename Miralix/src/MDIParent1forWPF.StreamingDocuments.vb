@@ -281,7 +281,7 @@ Partial Public Class MDIParent1forWPF
                     Dim sUpdateMessage As String = dt.Rows(0).Item("msg")
                     If Me.InvokeRequired Then
                         Me.Invoke(_message, sUpdateMessage)
-                        MainMenuStripControl1.SelectUpdateMenu()
+                        Me.Invoke(New MethodInvoker(AddressOf MainMenuStripControl1.SelectUpdateMenu))
                     Else
                         ShowObvanorMsgBox(sUpdateMessage)
                         MainMenuStripControl1.SelectUpdateMenu()
@@ -692,9 +692,9 @@ Partial Public Class MDIParent1forWPF
         SetOwner(Me, m_clientInfoWindow)
         m_clientInfoWindow.Show()
 
-        ' Saves the join data again with the join type mapped 0 -> 100 and anything else -> 200,
-        ' and with an empty book name.
-        If GetCurrentJoinType = 0 Then
+        ' Saves the join data again with the join type mapped 0 -> 100, 100 kept, and anything else
+        ' -> 200, and with an empty book name.
+        If GetCurrentJoinType = 0 Or GetCurrentJoinType = 100 Then
             SavePrepareNetWork(GetCurrentJoinID, GetCurrentJoinName, GetCurrentJoinPwd, 100, 0, "", GetCurrentIsPaper, GetCurrentFilePath, m_sUserImgPath, Nothing, GetCurrentStreamName)
         Else
             SavePrepareNetWork(GetCurrentJoinID, GetCurrentJoinName, GetCurrentJoinPwd, 200, 0, "", GetCurrentIsPaper, GetCurrentFilePath, m_sUserImgPath, Nothing, GetCurrentStreamName)
