@@ -100,7 +100,7 @@ Partial Public Class MDIParent1forWPF
     Public Sub CloseStreamingWithNetTrouble()
 
         CloseClientInfo(True)
-        Dim networkRestart As Object
+        Dim networkRestart As Boolean = True
         Dim dlgReturn As DialogResult = ShowObvanorMsgBoxOkCancel(CBizCom.PSMGetString(1578))
 
         If dlgReturn = Windows.Forms.DialogResult.OK Then
@@ -258,7 +258,7 @@ Partial Public Class MDIParent1forWPF
             Next
             ' Once every writer has acknowledged, the wait list is dropped and the lock or unlock
             ' to the server resumes.
-            If pageAck Then
+            If pageAck AndAlso m_WritingMemberWaitList IsNot Nothing Then
                 If m_WritingMemberWaitList.Count > 0 Then
                     ConsoleWriteLine("Still {0} Member left ", m_WritingMemberWaitList.Count)
                     Try
