@@ -381,6 +381,7 @@ Partial Public Class MDIParent1forWPF
         ConsoleWriteLine("SendShape ptStart={0} ptEnd={1} type={2}", srcFg.m_ptStart, srcFg.m_ptEnd, srcFg.m_nMode)
         MakeDocHeader(srcFg.m_nMode, srcFg.m_nSubMode, 0, srcFg.m_ObjSeq, _base.TotalSize, False).CopyTo(msgHeader)
         SendAllFigure(msgHeader, _base)
+        Return True
     End Function
 
 
