@@ -86,9 +86,13 @@ Partial Public Class MDIParent1forWPF
 
             d_request.Timeout = 10000
             d_request.ReadWriteTimeout = 10000
-            Dim resp As HttpWebResponse = CType(d_request.GetResponse(), HttpWebResponse)
-            Dim rs As Stream = resp.GetResponseStream()
-            tImg = Image.FromStream(rs)
+            Using resp As HttpWebResponse = CType(d_request.GetResponse(), HttpWebResponse)
+                Using rs As Stream = resp.GetResponseStream()
+                    Using srcImg As Image = Image.FromStream(rs)
+                        tImg = New Bitmap(srcImg)
+                    End Using
+                End Using
+            End Using
         Catch ex As WebException
             ShowGeneralToastMsg(CBizCom.PSMGetString(1261) & ":" & ex.Message)
             tImg = My.Resources.failure
@@ -117,7 +121,7 @@ Partial Public Class MDIParent1forWPF
             frmGr.SetRecvImage2(tImg, newFigFile.GetStartPoint, newFigFile.GetEndPoint, newFigFile.GetLastAngle, newFigHeader.GetPageNumber, newFigHeader.objSeqment, newFigHeader.GetUserId, bErr)
 
         Catch ex As Exception
-
+            ConsoleWriteLine("DownloadTempImageSync set image err - " & ex.Message)
         End Try
         ConsoleWriteLine("DownloadTempImageSync END ")
     End Sub
@@ -398,6 +402,7 @@ Partial Public Class MDIParent1forWPF
             End If
             Dim scrBitmap As Bitmap = frmGr.BoardSave.MakeScreenShot(h, w, frmGr.m_GrMain, 9999)
             scrBitmap.Save(sTmpImagePath, System.Drawing.Imaging.ImageFormat.Png)
+            scrBitmap.Dispose()
         End If
 
         ConsoleWriteLine("SendUserScreenReply frmUsrId={0} path={1}", frmUsrId, sTmpImagePath)
@@ -432,8 +437,14 @@ Partial Public Class MDIParent1forWPF
                 Dim downClient As Module_Network.WebClient = New Module_Network.WebClient()
                 Dim downUrl = fileUrl
 
-                downClient.DownloadFile(downUrl, locFilename)
-                downClient.Dispose()
+                Try
+                    downClient.DownloadFile(downUrl, locFilename)
+                Catch ex As Exception
+                    ConsoleWriteLine("RecvSendUserScreenReply download err - " & ex.Message)
+                    Return
+                Finally
+                    downClient.Dispose()
+                End Try
                 If Me.InvokeRequired Then
                     BeginInvoke(New Action(Sub()
                                                Me.frmGr.AddCurScreen()
