@@ -734,14 +734,16 @@ Partial Public Class MainMenuStripControl
             Dim req As System.Net.HttpWebRequest = System.Net.WebRequest.Create(url)
             req.Timeout = 3000
             SetProxy(req)
-            Dim response As System.Net.HttpWebResponse = req.GetResponse()
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(response.GetResponseStream())
-            strUrlData = sr.ReadToEnd
+            Using response As System.Net.HttpWebResponse = req.GetResponse()
+                Using sr As System.IO.StreamReader = New System.IO.StreamReader(response.GetResponseStream())
+                    strUrlData = sr.ReadToEnd
+                End Using
+            End Using
         Catch ex As Exception
         End Try
         Dim rect As Rectangle = CBizCom.GetWorkingMonitorRect
         Dim cPanVer As New version(strUrlData)
-        cPanVer.Location = New System.Drawing.Point(rect.Width / 2 + rect.Location.X - cPanVer.Width / 2, rect.Height / 2 - cPanVer.Height / 2)
+        cPanVer.Location = New System.Drawing.Point(rect.Width / 2 + rect.Location.X - cPanVer.Width / 2, rect.Height / 2 + rect.Location.Y - cPanVer.Height / 2)
         With cPanVer
             .m_bCheckVersion = frmMDI.m_bCheckVersion
             Dim loadFrm As frmloading = Nothing
