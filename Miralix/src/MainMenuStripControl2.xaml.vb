@@ -1053,7 +1053,7 @@ Partial Public Class MainMenuStripControl2
         ElseIf ScaleWorkSpace.SelectedIndex = nMaxIndex - 1 Then
             Select_FitWidth()
             bZoomInOut = False
-            nOldindex = oIndex
+            nOldindex = ScaleWorkSpace.SelectedIndex
         Else
             scaleState = ZoomState.NORMAL
             ' Coming from a fit state, the zoom is first reset with Zoom(0) and then set relative
@@ -1452,9 +1452,9 @@ Partial Public Class MainMenuStripControl2
         End If
         bRunning = True
         m_bMarkerFirstDirection = 0
-        ' Unlike the other page actions, the lock condition here does not check the user type, but
-        ' the SendAction below does.
-        Dim bStreamingAction = If(((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199)), 1, 0)
+        ' Like the other page actions, the lock condition here checks the user type, as the
+        ' SendAction below does.
+        Dim bStreamingAction = If(((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0)), 1, 0)
 
         If bStreamingAction And m_bStreamAckWait = False Then
             ' No lock is sent on the first page, where there is no previous page.
