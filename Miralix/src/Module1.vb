@@ -76,12 +76,12 @@ Module Module1
     ''' <summary>
     ''' Writes to the console, then appends a line stamped MM/dd/yy H:mm:ss to a fixed log file. Any
     ''' failure opening or writing the file is swallowed, so logging never stops the caller. The
-    ''' console write sits outside the Try.
+    ''' console write sits inside the Try as well.
     ''' </summary>
     Public Sub ConsoleWriteLineErr(format As String, ParamArray arg As Object())
 
-        Console.WriteLine(format, arg)
         Try
+            Console.WriteLine(format, arg)
             Dim path As String = "c:\temp\miralix.log"
             Dim wr As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(path, True)
             wr.WriteLine(String.Format("{0:MM/dd/yy H:mm:ss}", Now) + "  " + String.Format(format, arg))
@@ -98,7 +98,7 @@ Module Module1
         ' throw, and the Catch returns Regular.
         Try
 
-            Dim newFontFamily As System.Drawing.FontFamily = New System.Drawing.FontFamily(szFontName)
+            Using newFontFamily As System.Drawing.FontFamily = New System.Drawing.FontFamily(szFontName)
 
             If (newFontFamily.IsStyleAvailable(System.Drawing.FontStyle.Regular)) Then
                 Return System.Drawing.FontStyle.Regular
@@ -115,6 +115,7 @@ Module Module1
             ElseIf (newFontFamily.IsStyleAvailable(System.Drawing.FontStyle.Underline)) Then
                 Return System.Drawing.FontStyle.Underline
             End If
+            End Using
 
             Return System.Drawing.FontStyle.Regular
 
@@ -226,6 +227,7 @@ Module Module1
         Dim sReturn As String = String.Empty
         If GetRegistryKey(regWord, True) Then
             sReturn = CStr(regWord.GetValue("OCRLang", String.Empty))
+            regWord.Close()
             If (String.IsNullOrEmpty(sReturn)) Then
                 Return CBizCom.PSMGetString(1253)
             End If
@@ -700,7 +702,7 @@ Module Module1
     ''' RATIOPICMAIN. FITWIDTH leaves an 80 px margin: a main width of 1000 and a page width of 800
     ''' give (1000 - 80) / 800 = 1.15. FITPAGE subtracts WM_ERASEBKGND, whose value is 20, from the
     ''' main size and fits by width or height depending on the two orientations. For example, main
-    ''' 1200x900 with page 800x600 gives (1200 - 20) / 800 = 1.475. Any other state returns 0. Both
+    ''' 1200x900 with page 800x600 gives the smaller of (1200 - 20) / 800 and (900 - 20) / 600, about 1.467. Any other state returns 0. Both
     ''' page dimensions must be non-zero.
     ''' </summary>
     Public Function GetRatioPage(mainSize As System.Drawing.Size, subSize As System.Drawing.Size) As Double
@@ -712,7 +714,7 @@ Module Module1
             Case (ZoomState.FITPAGE)
                 If mainSize.Width > mainSize.Height Then
                     If subSize.Width > subSize.Height Then
-                        Return CType((mainSize.Width - WM_ERASEBKGND), Double) / CType(subSize.Width, Double)
+                        Return Math.Min(CType((mainSize.Width - WM_ERASEBKGND), Double) / CType(subSize.Width, Double), CType((mainSize.Height - WM_ERASEBKGND), Double) / CType(subSize.Height, Double))
                     Else
                         Return CType((mainSize.Height - WM_ERASEBKGND), Double) / CType(subSize.Height, Double)
                     End If
@@ -897,7 +899,7 @@ Module Module1
         Try
 
             If Path.GetFileName(_filePath).Contains("info") Then
-                Dim sr As New StreamReader(_filePath)
+                Using sr As New StreamReader(_filePath)
                 Dim sResult As String = sr.ReadToEnd()
                 Dim viewList As String() = sResult.Split(New String() {System.Environment.NewLine, vbLf, vbCr, vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
                 _dic = New Dictionary(Of String, Object)()
@@ -909,6 +911,7 @@ Module Module1
                 Next
                 sr.Dispose()
                 sr.Close()
+                End Using
             Else
                 _dic = GetJsonFromFile(_filePath)
             End If
@@ -1246,17 +1249,28 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' sender must be a Windows Forms Control. Each call creates a new ToolTip that appears after
+    ''' sender must be a Windows Forms Control. Each control keeps one ToolTip that appears after
     ''' 500 ms, stays for 2.5 s, and shows even when the form is inactive.
     ''' </summary>
     Public Sub SetTooltip(sender As Object, sTooltip As String)
-        Dim tooltipSnapshot As New System.Windows.Forms.ToolTip()
+        Dim ctrl = CType(sender, System.Windows.Forms.Control)
+        Dim tooltipSnapshot As System.Windows.Forms.ToolTip = Nothing
+        If Not tooltipByControl.TryGetValue(ctrl, tooltipSnapshot) Then
+            tooltipSnapshot = New System.Windows.Forms.ToolTip()
+            tooltipByControl.Add(ctrl, tooltipSnapshot)
+            AddHandler ctrl.Disposed, Sub(s, e)
+                                          tooltipByControl.Remove(ctrl)
+                                          tooltipSnapshot.Dispose()
+                                      End Sub
+        End If
         tooltipSnapshot.AutoPopDelay = 2500
         tooltipSnapshot.InitialDelay = 500
         tooltipSnapshot.ReshowDelay = 100
         tooltipSnapshot.ShowAlways = True
         tooltipSnapshot.SetToolTip(CType(sender, System.Windows.Forms.Control), sTooltip)
     End Sub
+
+    Private tooltipByControl As New Dictionary(Of System.Windows.Forms.Control, System.Windows.Forms.ToolTip)
 
     ''' <summary>
     ''' The string literal is interned, so every call locks the same object and lines from
