@@ -171,7 +171,7 @@ Module Module_Canvas
             ' direction. For other models it goes to the pen slot.
             Case WorkAreaType.MANUAL
                 If ObvanorModelCode = 4 Then
-                    If CURRENT_MARKER_DIRECT = 2 Or CURRENT_MARKER_DIRECT = 3 Then
+                    If Not (CURRENT_MARKER_DIRECT = 1 Or CURRENT_MARKER_DIRECT = 4) Then
                         gDefaultWorkAreaTypeForSM_H = workArea
                     Else
                         gDefaultWorkAreaTypeForSM_V = workArea
@@ -496,12 +496,12 @@ Module Module_Canvas
                         rect = New Rectangle(rect.X - WHITE_SPACE, rect.Top, rect.Width + WHITE_SPACE, rect.Height)
                     Case 1, 4
                         ' This grows upward. With top 300 and space 200, top becomes 100 and
-                        ' height grows by 200. Math.Abs flips a negative top instead of clamping
-                        ' it, so top 100 stays 100.
-                        rect = New Rectangle(rect.X, Math.Abs(rect.Top - WHITE_SPACE), rect.Width, rect.Height + WHITE_SPACE)
+                        ' height grows by 200. A top smaller than the space goes below 0, as the
+                        ' left edge does for stations 2 and 3, and the bottom stays where it was.
+                        rect = New Rectangle(rect.X, rect.Top - WHITE_SPACE, rect.Width, rect.Height + WHITE_SPACE)
                 End Select
             Else
-                rect = New Rectangle(rect.X, Math.Abs(rect.Top - WHITE_SPACE), rect.Width, rect.Height + WHITE_SPACE)
+                rect = New Rectangle(rect.X, rect.Top - WHITE_SPACE, rect.Width, rect.Height + WHITE_SPACE)
             End If
             ConsoleWriteLine("SetCaliWorkArea WhiteSpace={0} CalibRect={1}", {WHITE_SPACE, rect})
         End If
