@@ -31,6 +31,9 @@ Module Module_File
         Catch ex As ArchiverException
             archiver.CloseArchive()
             ConsoleWriteLineErr("ExtractConflictBook File={0} Error={1}", {compressPath, ex.Message})
+        Catch ex As Exception
+            archiver.CloseArchive()
+            Throw
         End Try
     End Sub
 
@@ -55,6 +58,7 @@ Module Module_File
             archiver.CloseArchive()
             ConsoleWriteLineErr("CompressionDirFile File={0}  srcDir={2} Error={1}", {compressFileName, ex.Message, srcDirName})
         Catch ex As Exception
+            archiver.CloseArchive()
             MsgBoxx(ex.Message.ToString, MsgBoxStyle.OkOnly, "")
         End Try
 
@@ -79,6 +83,7 @@ Module Module_File
             archiver.CloseArchive()
             ConsoleWriteLineErr("CompressionDirFile File={0}  srcDir={2} Error={1}", {compressFileName, ex.Message, srcDirName})
         Catch ex As Exception
+            archiver.CloseArchive()
             MsgBoxx(ex.Message.ToString, MsgBoxStyle.OkOnly, "")
         End Try
 
@@ -126,7 +131,7 @@ Module Module_File
         ' VB strings have no escapes, so these are the two-character sequences backslash-r and
         ' backslash-n. When no escaped CR-LF is present, each escaped \n becomes a real CR-LF
         ' before parsing.
-        If (Not readJson.Contains("\r\n")) Then readJson = readJson.Replace("\n", vbCrLf)
+        If (Not readJson.Contains("\r\n")) Then readJson = System.Text.RegularExpressions.Regex.Replace(readJson, "(?<!\\)((?:\\\\)*)\\n", "$1" & vbCrLf)
         jsonStr.Append(readJson)
         readStream.Dispose()
         readStream.Close()
