@@ -51,6 +51,7 @@ Public Class MultiSelectListView
                 nMaxIndex = nOldIndex
             End If
             If nMaxIndex >= Items.Count Then nMaxIndex = Items.Count - 1
+            If nMinIndex < 0 Then nMinIndex = 0
             For i As Integer = nMinIndex To nMaxIndex
                 ' An anchor of -1 starts the range at item 0.
                 If i < 0 Then i = 0
@@ -58,6 +59,7 @@ Public Class MultiSelectListView
             Next
             bShift = False
         End If
+        bShift = False
     End Sub
     Public Sub New()
         Me.SelectionMode = System.Windows.Controls.SelectionMode.Extended
