@@ -289,8 +289,10 @@ Partial Public Class ObvanorLogInBox
         nLoginFormState = Module_Network.LoginFormState.NewNote
 
         MainBorder.Visibility = Visibility.Visible
-        objSubKey.Dispose()
-        objSubKey.Close()
+        If objSubKey IsNot Nothing Then
+            objSubKey.Dispose()
+            objSubKey.Close()
+        End If
 
 #Region "check command write/peint board environment"
         ' Model code 4 selects the board surface, and any other model selects paper. With a pen
@@ -725,7 +727,7 @@ Partial Public Class ObvanorLogInBox
             openFilePath = String.Format("{0}\{1}", Module_Network.SAVEIMAGEPATH, (Module_Network.GetRandomFigureID + 123).ToString)
 
             Try
-                Dim bmpTemp As New Bitmap(openFileDialogPhoto.FileName)
+                Using bmpTemp As New Bitmap(openFileDialogPhoto.FileName)
                 Dim tSize As New System.Drawing.Size(120, 120)
                 Dim bmpDeskewed As System.Drawing.Image
                 Dim w As Integer, h As Integer
@@ -750,10 +752,14 @@ Partial Public Class ObvanorLogInBox
                         gr.DrawImage(bmpTemp, 0, 0, w, h)
                     End Using
                     bmpDeskewed.Save(openFilePath)
+                    bmpDeskewed.Dispose()
                 Else
                     System.IO.File.Copy(openFileDialogPhoto.FileName, openFilePath)
                 End If
+                End Using
             Catch ex As Exception
+                Module1.ConsoleWriteLine("OpenImage - {0}", ex.Message)
+                Exit Sub
             End Try
 
             OldOpenImagePath = openFilePath
@@ -1275,8 +1281,8 @@ Partial Public Class ObvanorLogInBox
             End If
         Next
         txtBox.Text = sResult
-        ' This puts the caret back where it was, with at most one character selected after it.
-        txtBox.Select(nPos, 1)
+        ' This puts the caret back where it was.
+        txtBox.Select(nPos, 0)
     End Sub
 
     ''' <summary>
@@ -1299,7 +1305,7 @@ Partial Public Class ObvanorLogInBox
             End Select
         Next
         txtBox.Text = sResult
-        txtBox.Select(nPos, 1)
+        txtBox.Select(nPos, 0)
     End Sub
 
     Private Sub GroupTitleBox_TextInput(sender As Object, e As System.Windows.Input.TextCompositionEventArgs) Handles GroupTitleBox.TextInput
@@ -1370,11 +1376,11 @@ Partial Public Class ObvanorLogInBox
             SetRegistryKey("LocalServerMode", m_bLocalServerMode)
 
             If bServerInfoOn Then
-                nServerInfoHeight = 0
-                btnServerList.Content = CBizCom.PSMGetString(CBizCom.FUNC.STREAM_SERVERLIST) + "  " + GetSelectedServerName() + "  >>"
-            Else
                 nServerInfoHeight = SERVERINFOHEIGHT + 10
                 btnServerList.Content = CBizCom.PSMGetString(CBizCom.FUNC.STREAM_SERVERLIST) + "  " + GetSelectedServerName() + "  <<"
+            Else
+                nServerInfoHeight = 0
+                btnServerList.Content = CBizCom.PSMGetString(CBizCom.FUNC.STREAM_SERVERLIST) + "  " + GetSelectedServerName() + "  >>"
             End If
         Catch ex As Exception
 
