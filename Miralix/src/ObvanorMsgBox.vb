@@ -10,8 +10,8 @@ Public NotInheritable Class ObvanorMsgBox
         ' screen's working area instead.
         If Owner Is Nothing Then
             screenSize = Screen.GetWorkingArea(Me)
-            Left = (screenSize.Width / 2) - (Width / 2)
-            Top = (screenSize.Height / 2) - (Height / 2)
+            Left = screenSize.Left + (screenSize.Width / 2) - (Width / 2)
+            Top = screenSize.Top + (screenSize.Height / 2) - (Height / 2)
         End If
 
         ' Assumes about 15 px per label line, rounded to Integer. A 75 px label gives 5 - 1 = 4,
