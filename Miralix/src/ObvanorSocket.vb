@@ -991,8 +991,7 @@ Partial Public Class ObvanorSocket
 
         If (sockCommand = 48) Then
             If (m_bDocReady) Then
-                Dim t As New Thread(AddressOf SendMessageToServer)
-                t.Start(resultPacket)
+                SendMessageToServer(resultPacket)
             Else
                 ConsoleWriteLine("doc packet should be sent only when log sucess")
             End If
@@ -1000,8 +999,7 @@ Partial Public Class ObvanorSocket
             m_SendSeq = m_SendSeq + 1
         Else
 
-            Dim t As New Thread(AddressOf SendMessageToServer)
-            t.Start(resultPacket)
+            SendMessageToServer(resultPacket)
         End If
 
     End Sub
@@ -1013,8 +1011,7 @@ Partial Public Class ObvanorSocket
 
         If (_sockHeader.Cmd = 48) Then
             If (m_bDocReady) Then
-                Dim t As New Thread(AddressOf SendMessageToServer)
-                t.Start(resultPacket)
+                SendMessageToServer(resultPacket)
             Else
                 ConsoleWriteLine("doc packet should be sent only when log sucess")
             End If
@@ -1022,8 +1019,7 @@ Partial Public Class ObvanorSocket
             m_SendSeq = m_SendSeq + 1
         Else
 
-            Dim t As New Thread(AddressOf SendMessageToServer)
-            t.Start(resultPacket)
+            SendMessageToServer(resultPacket)
         End If
 
     End Sub
@@ -1048,6 +1044,8 @@ Partial Public Class ObvanorSocket
                 If m_RemoteSocket IsNot Nothing AndAlso m_RemoteSocket.IsBound = False Then
                     RaiseEvent OnDisconnect(50)
                 End If
+            Catch ex As ObjectDisposedException
+                ConsoleWriteLine("SendMessageToServer ObjectDisposedException - objName : {0}, m : {1}", ex.ObjectName, ex.Message)
             End Try
         End SyncLock
     End Sub
@@ -1176,7 +1174,11 @@ Partial Public Class ObvanorSocket
 
 
             If m_RemoteSocket IsNot Nothing Then
-                m_RemoteSocket.Shutdown(SocketShutdown.Both)
+                Try
+                    m_RemoteSocket.Shutdown(SocketShutdown.Both)
+                Catch ex As SocketException
+                    ConsoleWriteLineErr("Del socket shutdown err - " & ex.Message)
+                End Try
                 m_RemoteSocket.Close()
             End If
 
@@ -1306,6 +1308,18 @@ Partial Public Class ObvanorSocket
 
             Dim socketHeader As PNFSockHeader = New PNFSockHeader()
             Dim byteSockHeader As Byte() = New Byte(socketHeader.Length - 1) {}
+
+            If nLenOfData < socketHeader.Length Then
+                If Me.m_recvDataList.Count < 2 Then
+                    Return False
+                End If
+                Dim merged As Byte() = New Byte(nLenOfData + Me.m_recvDataList(1).Length - 1) {}
+                Buffer.BlockCopy(Me.m_recvDataList(0), 0, merged, 0, nLenOfData)
+                Buffer.BlockCopy(Me.m_recvDataList(1), 0, merged, nLenOfData, Me.m_recvDataList(1).Length)
+                Me.m_recvDataList.RemoveRange(0, 2)
+                Me.m_recvDataList.Insert(0, merged)
+                Return GetPacket(Msg)
+            End If
 
             Buffer.BlockCopy(Me.m_recvDataList(0), 0, byteSockHeader, 0, socketHeader.Length)
 
@@ -1507,14 +1521,16 @@ Partial Public Class ObvanorSocket
             frmMDI.LoadingProcessBarEnd(False)
             zip.CloseArchive()
 
-            If Not IO.File.Exists(tmp) Then
+            If Not IO.File.Exists(fileName) Then
                 CBizCom.PNFMsgBox(CBizCom.PSMGetString(1047))
             Else
                 CBizCom.PNFMsgBox(exp.ToString)
             End If
+            targetPath = String.Empty
 
         Catch ex As Exception
             ConsoleWriteLine(ex.Message)
+            targetPath = String.Empty
         End Try
 
     End Sub
