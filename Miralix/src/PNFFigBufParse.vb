@@ -12,6 +12,7 @@ Public Class PNFFigBufParse
 
         For Each _value In _property.GetValue()
             If _value.GetType().Name.Equals("JsonArrayCollection") Then
+                figArray = New ArrayList
                 For Each figures In _value.GetValue()
                     SET_STROKE = figures
                 Next
