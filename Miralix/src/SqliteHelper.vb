@@ -28,6 +28,7 @@ Public Class SqliteHelper
 
                 File.Delete(dbFile)
             End If
+            Return True
         Catch ex As Exception
             Return False
         End Try
@@ -44,6 +45,7 @@ Public Class SqliteHelper
                 fdbFile.Attributes = FileAttributes.Hidden
             End If
         Catch ex As Exception
+            bCreatedDB = False
             Return False
         End Try
 
@@ -410,7 +412,8 @@ Public Class SqliteHelper
             CreateTable_Query(cnn, mycommand, myTableCreate)
 
             'insert data'
-            myTableCreate = "INSERT INTO File SELECT * FROM TEMP_1;"
+            myTableCreate = "INSERT INTO File (FilePath, BookCoverIdx, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName, BookDelete, WorkSheetDelete) " + _
+                "SELECT FilePath, BookCoverIdx, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName, BookDelete, WorkSheetDelete FROM TEMP_1;"
             CreateTable_Query(cnn, mycommand, myTableCreate)
 
             'Delete Temp file'
@@ -540,6 +543,7 @@ Public Class SqliteHelper
         mycommand.Connection = cnn
         mycommand.CommandText = myTableCreate
         Dim myreader As SQLiteDataReader = mycommand.ExecuteReader()
+        myreader.Close()
         mycommand.Dispose()
 
     End Sub
@@ -565,6 +569,8 @@ Public Class SqliteHelper
             If reader IsNot Nothing Then reader.Close()
             If cmd IsNot Nothing Then cmd.Dispose()
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             dt = Nothing
         End Try
 
@@ -573,12 +579,13 @@ Public Class SqliteHelper
 
     Public Shared Function ExecuteNonQuery(sql As String) As Integer
         CreateDB()
-        Dim cmd As New SQLiteCommand(dbConnectionPtr)
+        Using cmd As New SQLiteCommand(dbConnectionPtr)
 
-        cmd.CommandText = sql
-        Dim cnt As Integer = cmd.ExecuteNonQuery()
+            cmd.CommandText = sql
+            Dim cnt As Integer = cmd.ExecuteNonQuery()
 
-        Return cnt
+            Return cnt
+        End Using
     End Function
 
     Public Shared Function ExecuteScalar(sql As String) As String
@@ -999,7 +1006,7 @@ Public Class SqliteHelper
 
     Public Shared Function UpdateBookInfoTableByBookID(BookID As String, BookName As String) As Boolean
 
-        BookName = BookName.Replace("""", """""").Replace("'", "''")
+        BookName = BookName.Replace("'", "''")
 
         Dim sql As String = ""
 
@@ -1011,7 +1018,7 @@ Public Class SqliteHelper
 
     Public Shared Function UpdatePageTitleByWorkSheetID(WorkSheetID As String, WorkSheetName As String) As Boolean
 
-        WorkSheetName = WorkSheetName.Replace("""", """""").Replace("'", "''")
+        WorkSheetName = WorkSheetName.Replace("'", "''")
 
         Dim sql As String = ""
 
@@ -1030,7 +1037,7 @@ Public Class SqliteHelper
         BookName = BookName.Replace("""", "").Replace("'", "")
 
         WorkSheetName = WorkSheetName.Trim()
-        WorkSheetName = WorkSheetName.Replace("""", """""").Replace("'", "''")
+        WorkSheetName = WorkSheetName.Replace("'", "''")
         FilePath = FilePath.Replace("/", "\").Replace("\\", "\")
         sql = String.Format("INSERT OR replace INTO File (FilePath, BookCoverIdx, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, " + _
                             "WorkSheetName, BookDelete, WorkSheetDelete) VALUES ('{0}',ifnull('{1}',0),'{2}','{3}','{4}','{5}','{6}','{7}','{8}','{9}','{10}','{11}')", EscapeQuote(FilePath), BookCoverIdx, BookID, _
@@ -1071,7 +1078,7 @@ Public Class SqliteHelper
             sql = "INSERT OR replace INTO File (FilePath, BookID, WorkSheetID, BookRevision, BookModify, BookName, WorkSheetRevision, WorkSheetModify, WorkSheetName," + _
                 " BookDelete, WorkSheetDelete) VALUES (""" + row("FilePath").ToString.Replace("\\", "\") + """, """ + row("BookID").ToString + """,""" + row("WorkSheetID").ToString + """,""" + row("BookRevision").ToString + """,""" + _
                 row("BookModify").ToString + """,""" + row("BookName").Replace(""""c, """""").ToString + """, """ + row("WorkSheetRevision").ToString + _
-                """,""" + row("WorkSheetModify").ToString + """,""" + row("WorkSheetName").Replace(""""c, """""").Replace("'", "''").ToString + """,""" + row("BookDelete").ToString + """,""" + row("WorkSheetDelete").ToString + _
+                """,""" + row("WorkSheetModify").ToString + """,""" + row("WorkSheetName").Replace(""""c, """""").ToString + """,""" + row("BookDelete").ToString + """,""" + row("WorkSheetDelete").ToString + _
                 """)"
 
             ExecuteNonQuery(sql)
@@ -1597,7 +1604,7 @@ Public Class SqliteHelper
     Public Shared Function InsertOneNoteSrcCollection(usrId As String, bookId As String, notebookId As String) As Boolean
         Dim sql As String = ""
 
-        sql = String.Format("INSERT OR ignore INTO OneNoteSrcCollection (usrId, bookId,notebookId  ) Values ('{0}','{1}','{2}')", usrId, bookId, notebookId)
+        sql = String.Format("INSERT OR ignore INTO OneNoteSrcCollection (usrId, bookId) Values ('{0}','{1}')", usrId, bookId)
         ExecuteNonQuery(sql)
 
     End Function
@@ -1749,11 +1756,11 @@ Public Class SqliteHelper
         Dim dt As DataTable = GetDataTable("SELECT pageNo From BookOpenInfo WHERE BookId = """ + bookId.ToString + """")
         Dim sql As String = ""
         If dt.Rows.Count = 0 Then
-            sql = "INSERT OR ignore INTO BookOpenInfo (bookId,bookName,pageNo,Updated) VALUES (""" + bookId.ToString + """,""" + bookName + """, """ + _
+            sql = "INSERT OR ignore INTO BookOpenInfo (bookId,bookName,pageNo,Updated) VALUES (""" + bookId.ToString + """,""" + bookName.Replace("""", """""") + """, """ + _
                 pageNo.ToString + """,datetime('now'))"
 
         Else
-            sql = "UPDATE BookOpenInfo SET pageNo = """ + pageNo.ToString + """ , bookName = """ + bookName + """ , updated = datetime('now') WHERE BookId = """ + bookId.ToString + """"
+            sql = "UPDATE BookOpenInfo SET pageNo = """ + pageNo.ToString + """ , bookName = """ + bookName.Replace("""", """""") + """ , updated = datetime('now') WHERE BookId = """ + bookId.ToString + """"
 
         End If
         ExecuteNonQuery(sql)
@@ -1814,6 +1821,7 @@ Public Class SqliteHelper
                 If Integer.Parse(row("CoverVersion").ToString) = 2 Then Return False
                 row("CoverVersion") = "2"
             Next
+            DeleteCoverVersionWithBookID(sBookID)
 
         End If
 
