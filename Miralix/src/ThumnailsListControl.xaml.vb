@@ -215,12 +215,12 @@ Public Class ThumnailsListControl
             dtToday = CType(sLastUpdateDate, DateTime)
         End If
         Dim fmtCulture = New System.Globalization.CultureInfo(GetCulture(False))
-        ' Minutes are not zero-padded, so 21:05 shows as "9:5 PM". A culture with no AM designator
-        ' switches to the 24-hour form "21:5".
-        Dim dateString As String = dtToday.ToString("h:m tt", fmtCulture)
+        ' Minutes are zero-padded, so 21:05 shows as "9:05 PM". A culture with no AM designator
+        ' switches to the 24-hour form "21:05".
+        Dim dateString As String = dtToday.ToString("h:mm tt", fmtCulture)
         Dim aMDesignator As String = fmtCulture.DateTimeFormat.AMDesignator
         If String.IsNullOrEmpty(aMDesignator) Then
-            dateString = dtToday.ToString("H:m", fmtCulture)
+            dateString = dtToday.ToString("H:mm", fmtCulture)
         End If
         Return dateString
     End Function
@@ -246,7 +246,10 @@ Public Class ThumnailsListControl
         Dim orgSheet As CWorkSheet = frmGr.GetWorkSheet(nIndex)
         Dim nWidth As Single = 200
         Dim nHeight As Single = nWidth * orgSheet.calibrationRect.Height / orgSheet.calibrationRect.Width
-        Dim screenShot As System.Drawing.Bitmap = frmGr.BoardSave.MakeScreenShot(nIndex, CType(nWidth, Integer), CType(nHeight, Integer), frmGr.picMain.CreateGraphics)
+        Dim screenShot As System.Drawing.Bitmap
+        Using picGraphics As System.Drawing.Graphics = frmGr.picMain.CreateGraphics
+            screenShot = frmGr.BoardSave.MakeScreenShot(nIndex, CType(nWidth, Integer), CType(nHeight, Integer), picGraphics)
+        End Using
 
         If screenShot Is Nothing Then Return Nothing
         Dim memStream As New System.IO.MemoryStream
@@ -590,6 +593,11 @@ Public Class ThumnailsListControl
         ' The payload is either one thumbnail Grid or an indexable list of thumbnails. The list is
         ' accessed late-bound through dropData(0) and dropData.Count.
         Dim dropData As Object = e.Data.GetData("Miralix.DragDropLib")
+        If dropData Is Nothing Then
+            dragWorkSheetIndexes.Clear()
+            bDropComplete = False
+            Return
+        End If
         If (dropData.GetType Is GetType(Grid)) Then
             'a thumbnail control
             endIndex = ThumbnailsListView.Items.IndexOf(dropData)
@@ -804,7 +812,7 @@ Public Class ThumnailsListControl
         ' expected to point at the last page.
         ThumbnailImageMake(HeaderGrid, frmGr.BoardSave.OffSet)
         ThumbnailsListView.Items.Add(HeaderGrid)
-        ThumbnailsImageRefresh(sortSelectedList.Item(0), sortSelectedList.Item(sortSelectedList.Count - 1))
+        ThumbnailsImageRefresh(sortSelectedList.Item(0), sortSelectedList.Item(sortSelectedList.Count - 1) + 1)
         frmMDI.SetStatus()
 
         SelectItem(frmGr.BoardSave.OffSet)
@@ -951,7 +959,7 @@ Public Class ThumnailsListControl
         Dim nOffset As Integer = ThumbnailsListView.SelectedIndex
         If nOffset < 0 Then
             If ThumbnailsListView.Items.Count = 0 Then
-                nOffset = 0
+                nOffset = -1
             Else
                 nOffset = ThumbnailsListView.Items.Count - 1
             End If
