@@ -330,7 +330,8 @@ Public Class TransparentRichTextBox
             newrichtext.Text = Me.Text
         End If
 
-        newrichtext.Font = New Font(Me.Font.FontFamily.Name, Font.Size, Font.Style, GraphicsUnit.Point, 0)
+        Dim drawFont As New Font(Me.Font.FontFamily.Name, Font.Size, Font.Style, GraphicsUnit.Point, 0)
+        newrichtext.Font = drawFont
         newrichtext.ForeColor = ForeColor
         ' The backdrop must differ from the text colour, or MakeTransparent below would erase
         ' the text too. White text gets a 240 grey backdrop, other colours a 250 one.
@@ -355,7 +356,8 @@ Public Class TransparentRichTextBox
         gr.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 
         ConsoleWriteLine("After Rich bound={0} disBound={1} Me bound={2} disBound={3}", New Object() {newrichtext.Bounds, newrichtext.DisplayRectangle, Me.Bounds, Me.DisplayRectangle})
-        Print(newrichtext.Handle, 0, newrichtext.Text.Length, newrichtext.Bounds, newrichtext.Bounds, 500, Graphics.FromImage(bmp))
+        Print(newrichtext.Handle, 0, newrichtext.Text.Length, newrichtext.Bounds, newrichtext.Bounds, 500, gr)
+        gr.Dispose()
         Try
             ' Only pixels that exactly match the backdrop become transparent. Anti-aliased
             ' edge pixels blended with it stay opaque.
@@ -363,6 +365,8 @@ Public Class TransparentRichTextBox
         Catch ex As Exception
             ConsoleWriteLine("Draw Text Image setbmp error : {0}", New Object() {ex.Message})
         End Try
+        newrichtext.Dispose()
+        drawFont.Dispose()
 
         Return bmp
 
@@ -501,8 +505,8 @@ Public Class TransparentRichTextBox
     End Sub
 
     Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
-        ' Cleared only by a key-up whose Modifiers are exactly Control.
-        If e.Modifiers = Keys.Control Then ctrlPressed = False
+        ' Cleared by any key-up once Ctrl is no longer held.
+        If Not e.Control Then ctrlPressed = False
         MyBase.OnKeyUp(e)
     End Sub
 
