@@ -285,9 +285,11 @@ Partial Public Class WorkToolbarControl
     Public Sub LoadFtSize()
         Dim ArrListFtsize As Single() = New Single() {8, 9, 10, 11, 12, 14, 16, 18, 22, 26, 32, 38, 44, 52}
         ComboFontSize.BeginInit()
-        For i As Integer = 0 To ArrListFtsize.Length - 1
-            ComboFontSize.Items.Add(ArrListFtsize(i))
-        Next
+        If ComboFontSize.Items.Count <= 0 Then
+            For i As Integer = 0 To ArrListFtsize.Length - 1
+                ComboFontSize.Items.Add(ArrListFtsize(i))
+            Next
+        End If
         ComboFontSize.EndInit()
     End Sub
 
@@ -566,6 +568,8 @@ Partial Public Class WorkToolbarControl
         Else
             media.Stop()
             media.Close()
+            RemoveHandler media.MediaEnded, AddressOf MediaElement_MediaEnded
+            FontStyleToolbar.Items.Remove(media)
             media = Nothing
         End If
     End Sub
