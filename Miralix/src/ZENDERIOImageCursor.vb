@@ -35,8 +35,8 @@ Public Class ZENDERIOImageCursor
         Dim tmp As New IconInfo
         Dim tmpPtr As IntPtr
 
-        tmp.xHotspot = CInt(bmp.Width / 2)
-        tmp.yHotspot = CInt(bmp.Height / 2)
+        tmp.xHotspot = xHotspot
+        tmp.yHotspot = yHotspot
         tmp.fIcon = False
         tmp.hbmMask = bmp.GetHbitmap
         tmp.hbmColor = bmp.GetHbitmap
@@ -45,7 +45,7 @@ Public Class ZENDERIOImageCursor
         Marshal.StructureToPtr(tmp, tmpPtr, True)
         ptr = CreateIconIndirect(tmpPtr)
 
-        DestroyIcon(tmpPtr)
+        If LastImageCursor IsNot Nothing Then DestroyIcon(LastImageCursor.Handle)
         DeleteObject(tmp.hbmMask)
         DeleteObject(tmp.hbmColor)
 
@@ -62,8 +62,8 @@ Public Class ZENDERIOImageCursor
         Dim tmp As New IconInfo
         Dim tmpPtr As IntPtr
 
-        tmp.xHotspot = CInt(bmp.Width / 2)
-        tmp.yHotspot = CInt(bmp.Height / 2)
+        tmp.xHotspot = xHotspot
+        tmp.yHotspot = yHotspot
         tmp.fIcon = False
         tmp.hbmMask = bmp.GetHbitmap
         tmp.hbmColor = bmp.GetHbitmap
@@ -72,7 +72,7 @@ Public Class ZENDERIOImageCursor
         Marshal.StructureToPtr(tmp, tmpPtr, True)
         ptr = CreateIconIndirect(tmpPtr)
 
-        DestroyIcon(tmpPtr)
+        If LineEraserCursor IsNot Nothing Then DestroyIcon(LineEraserCursor.Handle)
         DeleteObject(tmp.hbmMask)
         DeleteObject(tmp.hbmColor)
 
@@ -90,8 +90,8 @@ Public Class ZENDERIOImageCursor
         Dim tmp As New IconInfo
         Dim tmpPtr As IntPtr
 
-        tmp.xHotspot = CInt(bmp.Width / 2)
-        tmp.yHotspot = CInt(bmp.Height / 2)
+        tmp.xHotspot = xHotspot
+        tmp.yHotspot = yHotspot
         tmp.fIcon = False
         tmp.hbmMask = bmp.GetHbitmap
         tmp.hbmColor = bmp.GetHbitmap
@@ -101,7 +101,7 @@ Public Class ZENDERIOImageCursor
 
         ptr = CreateIconIndirect(tmpPtr)
 
-        DestroyIcon(tmpPtr)
+        If EraserCursor IsNot Nothing Then DestroyIcon(EraserCursor.Handle)
         DeleteObject(tmp.hbmMask)
         DeleteObject(tmp.hbmColor)
 
