@@ -12,5 +12,6 @@ Public Class frmAttention
         p.X = (Me.ClientRectangle.Width - sf.Width) / 2
         p.Y = (Me.ClientRectangle.Height - sf.Height) / 2
         e.Graphics.DrawString(str, fnt, Brushes.White, p)
+        fnt.Dispose()
     End Sub
 End Class
