@@ -61,6 +61,7 @@ Partial Public Class frmGround
         Dim prevCursor As System.Windows.Forms.Cursor = Me.Cursor
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         frmMDI.LoadingProcessBarStart()
+        Try
         ' Only the room host (user type 0) locks the room during the import. The same condition at
         ' the end releases the lock.
         If m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0 Then
@@ -83,11 +84,13 @@ Partial Public Class frmGround
             Call SetPage(nIdx)
         End If
         DoTimeTravel(BoardSave, True, True)
+        Finally
         If m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0 Then
             frmMDI.SendLockOrUnLock(False)
         End If
         frmMDI.LoadingProcessBarEnd(False)
         Me.Cursor = prevCursor
+        End Try
     End Sub
 
     Public Sub SetImageSinglePageFromWkDir(ByVal wDir As String, ByVal backFlag As Boolean)
@@ -115,8 +118,9 @@ Partial Public Class frmGround
 #End Region
 
     Public Sub SetTiffImageProcess(ByVal fileName As String, ByVal ptCenter As Point, ByVal backFlag As Boolean, ByVal bEachPage As Boolean)
+        Dim img As Image = Nothing
         Try
-            Dim img As Image = Image.FromFile(fileName)
+            img = Image.FromFile(fileName)
             img.Tag = IO.Path.GetFileName(fileName)
             Dim g As System.Drawing.Imaging.FrameDimension = New System.Drawing.Imaging.FrameDimension(img.FrameDimensionsList(0)) ' Set the FrameDimension for gif-tiff file
             Dim nCount As Integer = img.GetFrameCount(g)
@@ -161,6 +165,8 @@ Partial Public Class frmGround
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If img IsNot Nothing Then img.Dispose()
         End Try
     End Sub
 
@@ -183,9 +189,9 @@ Partial Public Class frmGround
     End Sub
 
     ''' <summary>
-    ''' The scaled size survives only when both flags are set, which happens only for an image wider
-    ''' than picMain and taller than wide. With picMain 800x600, a 1000x1500 image becomes 400x600.
-    ''' A 1600x900 image, or one that is only too tall, keeps its native size.
+    ''' The scaled size survives when either flag is set, that is for an image wider or taller
+    ''' than picMain. With picMain 800x600, a 1000x1500 image becomes 400x600.
+    ''' An image that fits inside picMain keeps its native size.
     ''' </summary>
     Public Sub SetImage(ByVal tImage As Image, ByVal ptCenter As Point, ByVal drawFlag As Boolean)
         Dim w As Integer = picMain.Width
@@ -208,7 +214,7 @@ Partial Public Class frmGround
                 bProcHeight = True
             End If
         End If
-        If Not (bProcWidth And bProcHeight) Then
+        If Not (bProcWidth Or bProcHeight) Then
             w = tImage.Width
             h = tImage.Height
         End If
@@ -315,7 +321,7 @@ Partial Public Class frmGround
         openFileDlg.FileName = ""
         openFileDlg.DefaultExt = "ppt|pptx|doc|docx|pdf|hwp|"
         openFileDlg.Filter = "JPEG Format(*.jpg)|*.jpg|PNG Format(*.png)|*.png|GIF Format(*.gif)|*.gif|BMP Format(*.bmp)|*.bmp|TIFF Format(*.tiff;*.tif)|*.tiff;*.tif|Power Point(*.ppt,*.pptx)|*.ppt;*.pptx|Word(*.doc,*.docx)|*.doc;*.docx|Pdf(*.pdf)|*.pdf|Hwp(*.hwp)|*.hwp|All Formats(*.jpg;*.png;*.gif;*.bmp;*.tiff;*.tif;*.ppt;*.pptx;*.doc;*.docx;*.pdf;*.hwp)|*.jpg;*.png;*.gif;*.bmp;*.tiff;*.tif;*.ppt;*.pptx;*.doc;*.docx;*.pdf"
-        openFileDlg.FilterIndex = 12
+        openFileDlg.FilterIndex = 10
         openFileDlg.AddExtension = True
 
         If openFileDlg.ShowDialog() <> DialogResult.OK Then
@@ -453,7 +459,10 @@ Partial Public Class frmGround
     ''' </summary>
     Public Sub ChangeThumbnail()
         Dim nOld As Integer = GC.MaxGeneration
-        Dim bmp As Bitmap = BoardSave.MakeScreenShot(BoardSave.OffSet, picMain.Width, picMain.Height, picMain.CreateGraphics)
+        Dim bmp As Bitmap
+        Using gThumb As Graphics = picMain.CreateGraphics
+            bmp = BoardSave.MakeScreenShot(BoardSave.OffSet, picMain.Width, picMain.Height, gThumb)
+        End Using
 
         Dim ws As CWorkSheet = BoardSave.GetCurrentWorkSheet()
         Dim ReducedMem As MemoryStream = New MemoryStream()
@@ -591,9 +600,12 @@ Partial Public Class frmGround
         Dim bmp As Bitmap
         Dim firstName As String
         For i As Integer = 0 To BoardSave.WorkSheets.Count - 1
-            bmp = BoardSave.MakeScreenShot(i, picMain.Width, picMain.Height, picMain.CreateGraphics)
+            Using gPage As Graphics = picMain.CreateGraphics
+                bmp = BoardSave.MakeScreenShot(i, picMain.Width, picMain.Height, gPage)
+            End Using
             firstName = String.Format("{1}_worksheet_{0}.png", i, ii)
             bmp.Save(firstName, Imaging.ImageFormat.Png)
+            bmp.Dispose()
         Next
     End Sub
 
@@ -661,7 +673,8 @@ Partial Public Class frmGround
         Dim tsFocused As ToolStrip = PrintPreviewDlg.Controls.OfType(Of ToolStrip)().FirstOrDefault()
         If tsFocused IsNot Nothing Then
             Dim btnPrint As ToolStripButton = CType(tsFocused.Items(0), ToolStripButton)
-            AddHandler btnPrint.MouseDown, AddressOf tb_ButtonClick
+            RemoveHandler btnPrint.MouseDown, AddressOf tb_ButtonClick
+        AddHandler btnPrint.MouseDown, AddressOf tb_ButtonClick
             tsFocused.AutoSize = True
         End If
         Dim rcWorkMonitor As Rectangle = CBizCom.GetWorkingMonitorRect(Me.Handle)
