@@ -82,6 +82,7 @@ Partial Public Class frmGround
                             m_RecvStroke(usrId).DrawLastQuard(g2, pn, -1, bLastElement)
                         End If
 
+                        pn.Dispose()
                         g2.Dispose()
 
                     Case PNFDEF_ObjectType.Brush
@@ -93,6 +94,7 @@ Partial Public Class frmGround
                         pn.StartCap = Drawing2D.LineCap.Round
                         pn.EndCap = Drawing2D.LineCap.Round
                         m_RecvStroke(usrId).DrawBrushByPenPressure(g2, pn, -1)
+                        pn.Dispose()
                         g2.Dispose()
 
                     ' The highlighter goes onto its own bitmap with an opaque pen and no
@@ -114,6 +116,7 @@ Partial Public Class frmGround
                         End If
 
 
+                        pn.Dispose()
                         g2.Dispose()
 
                 End Select
@@ -156,6 +159,7 @@ Partial Public Class frmGround
                                     g2.DrawImage(hBmp, Rectangle.Round(destRect), destRect.X, destRect.Y,
                                                      destRect.Width, destRect.Height, GraphicsUnit.Pixel, GetimgAttr(CInt(ii.m_nAlpha) / 255))
                                     m_RecvHBmpList.Remove(usrId)
+                                    hBmp.Dispose()
 
                                     g2.Dispose()
 
@@ -221,6 +225,7 @@ Partial Public Class frmGround
 
                 gTmp = Graphics.FromImage(GetStreamBmpFromUsrId(usrId))
                 gTmp.Clear(Color.Transparent)
+                gTmp.Dispose()
 
             Catch ex As Exception
                 ConsoleWriteLine("Receive draw up error - {0}", ex.Message)
@@ -499,7 +504,9 @@ Partial Public Class frmGround
                                 ' with the last figure's order key. Otherwise the figure is
                                 ' inserted before the figure at that index and shares its order
                                 ' key, so it sorts next to it.
-                                If ii < 0 Or ii >= m_RecvFigList(_header.GetUserId).Count Then
+                                If m_RecvFigList(_header.GetUserId).Count = 0 Then
+                                    m_RecvFigList(_header.GetUserId).Add(curfigure)
+                                ElseIf ii < 0 Or ii >= m_RecvFigList(_header.GetUserId).Count Then
                                     Dim refFigure As CFigure = m_RecvFigList(_header.GetUserId)(m_RecvFigList(_header.GetUserId).Count - 1)
                                     curfigure.m_orderKey = refFigure.m_orderKey
                                     m_RecvFigList(_header.GetUserId).Add(curfigure)
@@ -544,7 +551,9 @@ Partial Public Class frmGround
                         Next
                         Dim isResult As Boolean = False
 
-                        If ii < 0 Or ii >= nFigureL.Count Then
+                        If nFigureL.Count = 0 Then
+                            nFigureL.Add(curfigure)
+                        ElseIf ii < 0 Or ii >= nFigureL.Count Then
                             Dim refFigure As CFigure = nFigureL(nFigureL.Count - 1)
                             curfigure.m_orderKey = refFigure.m_orderKey
                             nFigureL.Add(curfigure)
