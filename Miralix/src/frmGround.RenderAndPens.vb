@@ -400,6 +400,7 @@ LABreak:
         Dim aPt(3) As PointF
 
         If nIdx < 3 Then
+            DisposeRenderTemp(grTmp, pcTmp, bEditLasso)
             Exit Sub
         ElseIf nIdx = 3 Then
             aPt(0) = stkTmp.GetItemPoint(0)
@@ -409,6 +410,7 @@ LABreak:
                 If bEditLasso Then
                     Dim g As Graphics = Graphics.FromImage(m_EditBmp)
                     g.DrawLine(pcTmp, aPt(0), GetMidPoint(aPt(0), aPt(1)))
+                    g.Dispose()
                 Else
                     m_GrBmp.DrawLine(pcTmp, aPt(0), GetMidPoint(aPt(0), aPt(1)))
                 End If
@@ -418,7 +420,10 @@ LABreak:
         Dim nOrdQ As Integer
         ' Remainder 0 means an even index. Those calls draw nothing unless this is the final call.
         Math.DivRem(nIdx, 2, nOrdQ)
-        If nOrdQ = 0 And bLast = False Then Exit Sub
+        If nOrdQ = 0 And bLast = False Then
+            DisposeRenderTemp(grTmp, pcTmp, bEditLasso)
+            Exit Sub
+        End If
 
 
         For i As Integer = 0 To 3
@@ -436,6 +441,7 @@ LABreak:
                     If bEditLasso Then
                         Dim g As Graphics = Graphics.FromImage(m_EditBmp)
                         ed = stkTmp.DrawBezierQuard(g, pcTmp, aPt(0), aPt(1), aPt(2), aPt(3))
+                        g.Dispose()
                     Else
                         ed = stkTmp.DrawBezierQuard(m_GrBmp, pcTmp, aPt(0), aPt(1), aPt(2), aPt(3))
                     End If
@@ -446,6 +452,7 @@ LABreak:
                 If bEditLasso Then
                     Dim g As Graphics = Graphics.FromImage(m_EditBmp)
                     g.DrawLine(pcTmp, ed, aPt(0))
+                    g.Dispose()
                 Else
                     m_GrBmp.DrawLine(pcTmp, ed, aPt(0))
                 End If
@@ -456,6 +463,7 @@ LABreak:
                 If bEditLasso Then
                     Dim g As Graphics = Graphics.FromImage(m_EditBmp)
                     ed = stkTmp.DrawBezierQuard(g, pcTmp, aPt(0), aPt(1), aPt(2), aPt(3))
+                    g.Dispose()
                 Else
                     ed = stkTmp.DrawBezierQuard(m_GrBmp, pcTmp, aPt(0), aPt(1), aPt(2), aPt(3))
                 End If
@@ -494,6 +502,12 @@ LABreak:
                 m_bStreamInvalidateNeed = False
             End If
         End If
+        DisposeRenderTemp(grTmp, pcTmp, bEditLasso)
+    End Sub
+
+    Private Sub DisposeRenderTemp(grTmp As Graphics, pcTmp As Pen, bEditLasso As Boolean)
+        If grTmp IsNot m_GrBmp Then grTmp.Dispose()
+        If bEditLasso Then pcTmp.Dispose()
     End Sub
 
     Public Sub DoRenderBrush(bLast As Boolean)
@@ -514,6 +528,7 @@ LABreak:
         grTmp.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim nIdx As Integer = renderIdx
         stkTmp.DrawBrushByPenPressure(grTmp, pcTmp, nIdx)
+        If grTmp IsNot m_GrBmp Then grTmp.Dispose()
 
         renderIdxSave = nIdx
         ' Away from 96 DPI the whole picture is invalidated on every call, because the brush area
@@ -551,6 +566,8 @@ LABreak:
         Dim nIdx As Integer = iPenGestureCnt
         Dim aPt(3) As PointF
         If nIdx < 3 Then
+            grTmp.Dispose()
+            pcTmp.Dispose()
             Exit Sub
         ElseIf nIdx = 3 Then
             aPt(0) = stkTmp.GetItemPoint(0)
@@ -568,6 +585,8 @@ LABreak:
                 grTmp = picSub.CreateGraphics
             End If
             grTmp.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            grTmp.Dispose()
+            pcTmp.Dispose()
             Exit Sub
         End If
 
@@ -584,10 +603,11 @@ LABreak:
             eg = stkTmp.DrawBezierQuard(grTmp, pcTmp, aPt(0), aPt(1), aPt(2), aPt(3))
         End If
 
-        grTmp.Dispose()
         If bLast = True Then
             grTmp.Clear(Color.Transparent)
         End If
+        grTmp.Dispose()
+        pcTmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -631,7 +651,9 @@ LABreak:
                 m_ptMouseDown = New Point(picMain.Width / 2, INCRE_SIZE_H)
                 m_ptMouseUp = m_ptMouseDown
 
-                m_BmpLensAll = BoardSave.MakeScreenShot(picSub.Width, picSub.Height, picMain.CreateGraphics, 9999)
+                Using grShot As Graphics = picMain.CreateGraphics
+                    m_BmpLensAll = BoardSave.MakeScreenShot(picSub.Width, picSub.Height, grShot, 9999)
+                End Using
 
                 picSub.BackgroundImage = m_BmpLensAll
                 picSub.BackgroundImageLayout = ImageLayout.Stretch
