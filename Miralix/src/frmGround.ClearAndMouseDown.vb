@@ -511,12 +511,12 @@ Partial Public Class frmGround
     Public Sub ViewVK(b As Boolean)
         Dim VKREG As RegistryKey = Microsoft.Win32.Registry.LocalMachine
         Dim regKey As RegistryKey = Nothing
-        ' On 64-bit systems the Wow6432Node key is opened read-write. CreateSubKey creates the key
-        ' if it is absent.
+        ' The key is opened read-only and is Nothing if absent; on 64-bit systems it is the
+        ' Wow6432Node one.
         If (Environment.Is64BitOperatingSystem) Then
-            regKey = VKREG.CreateSubKey("Software\Wow6432Node\Microsoft\TabletTip", RegistryKeyPermissionCheck.ReadWriteSubTree)
+            regKey = VKREG.OpenSubKey("Software\Wow6432Node\Microsoft\TabletTip", False)
         Else
-            regKey = VKREG.CreateSubKey("Software\Microsoft\TabletTip", RegistryKeyPermissionCheck.ReadSubTree)
+            regKey = VKREG.OpenSubKey("Software\Microsoft\TabletTip", False)
         End If
 
 
@@ -528,6 +528,7 @@ Partial Public Class frmGround
         ElseIf regKey.SubKeyCount = 0 Then
             ShowVKeyboard()
         End If
+        If regKey IsNot Nothing Then regKey.Close()
 
     End Sub
 
@@ -686,7 +687,7 @@ Partial Public Class frmGround
         End If
 
         If frmMDI.MainMenuStripControl1.bExpandFullScreen And Not m_bDrag Then
-            If Me.PointToScreen(Control.MousePosition).Y <= 30 Then
+            If Me.PointToClient(Control.MousePosition).Y <= 30 Then
                 frmMDI.ShowfullScreenGuide(ONENOTE_PUSH_TIME)
             Else
                 frmMDI.HidefullScreenGuide()
