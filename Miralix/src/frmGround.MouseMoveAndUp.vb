@@ -101,7 +101,9 @@ Partial Public Class frmGround
 
                         If m_bPen Then
                             m_InkStroke.AddItem(m_ptMouseMove, Press)
-                            m_InkStroke.DrawNormal(picSub.CreateGraphics, (m_DrawPen))
+                            Using grSub As Graphics = picSub.CreateGraphics
+                                m_InkStroke.DrawNormal(grSub, (m_DrawPen))
+                            End Using
                         End If
 
                     Case Select_Collection.Rectangle_Semi_Mode, _
@@ -367,7 +369,7 @@ Partial Public Class frmGround
                                 m_rectMouseMove.Y = CInt(e.Y)
                             End If
 
-                            rectInv = rectInvalidate
+                            rectInv = Rectangle.Union(rectInvalidate, m_rectMouseMove)
 
                             m_EditLayer.Clear(Color.Transparent)
                             m_EditLayer.DrawRectangle(m_DrawPen, m_rectMouseMove)
