@@ -224,7 +224,9 @@ Partial Public Class frmGround
                                     m_bMouseDown = False
                                 End If
                                 ' Exit Sub skips the final reset of m_bMouseDown at the end of
-                                ' this method. Only the first selected text figure is handled.
+                                ' this method, so it is cleared here. Only the first selected
+                                ' text figure is handled.
+                                m_bMouseDown = False
                                 Exit Sub
                             Else
                                 Dim fig2 As New CFigure
@@ -518,7 +520,7 @@ Partial Public Class frmGround
                         Next
                     Case 2
                         lid = cutItem.delFigure.m_ObjSeq
-                        For ndx2 As Integer = eraseCutArray.Count - 1 To 0 Step -1
+                        For ndx2 As Integer = ndx1 - 1 To 0 Step -1
                             Dim cutItem2 As EraseCutItem = eraseCutArray(ndx2)
                             Select Case cutItem2.type
                             Case 0
