@@ -132,6 +132,11 @@ Partial Public Class frmGround
                         wk_grp2.Dispose()
                     Else
                         'エラー
+                        For Each wk_img As Bitmap In Image
+                            If wk_img IsNot Nothing Then
+                                wk_img.Dispose()
+                            End If
+                        Next
                         frmMDI.LoadingProcessBarEnd(False)
                         Exit Sub
                     End If
@@ -167,7 +172,7 @@ Partial Public Class frmGround
     Public Sub SaveImgFileToTiff(ByVal fileName As String)
         frmMDI.LoadingProcessBarStart()
 
-        Dim Image(BoardSave.Cnt) As Image
+        Dim Image(BoardSave.Cnt - 1) As Image
 
         Dim w2 As Integer = 1280
         ' The height keeps the picMain aspect ratio at a fixed width of 1280. For example, an
@@ -190,6 +195,12 @@ Partial Public Class frmGround
                 wk_grp2.Dispose()
             Else
                 'エラー
+                For Each wk_img As Bitmap In Image
+                    If wk_img IsNot Nothing Then
+                        wk_img.Dispose()
+                    End If
+                Next
+                frmMDI.LoadingProcessBarEnd(False)
                 Exit Sub
             End If
         Next
@@ -197,6 +208,9 @@ Partial Public Class frmGround
         S2T.saveMultipage(Image, fileName, "TIFF")
         S2T = Nothing
         For Each wk_grp As Bitmap In Image
+            If wk_grp IsNot Nothing Then
+                wk_grp.Dispose()
+            End If
             wk_grp = Nothing
         Next
         Image = Nothing
@@ -296,6 +310,7 @@ Partial Public Class frmGround
             ' transparent do not come out black in the JPEG.
             gr.Clear(Me.picMain.BackColor)
             gr.DrawImage(wk_grp, New System.Drawing.Rectangle(0, 0, w, h))
+            gr.Dispose()
             wk_grp.Dispose()
             SaveImgFile(fileName, nbp)
             nbp.Dispose()
@@ -313,7 +328,9 @@ Partial Public Class frmGround
             For Each fig As CFigure In BoardSave.GetCurrentDrawings.FigBuf
                 fig.m_WorkAreaCur = m_MainOrgSize
             Next
-            nbp = BoardSave.MakeScreenShot(m_MainOrgSize.Width, m_MainOrgSize.Height, picMain.CreateGraphics, 9999)
+            Using picGr As Graphics = picMain.CreateGraphics
+                nbp = BoardSave.MakeScreenShot(m_MainOrgSize.Width, m_MainOrgSize.Height, picGr, 9999)
+            End Using
             For Each fig As CFigure In BoardSave.GetCurrentDrawings.FigBuf
                 fig.m_WorkAreaCur = picMain.ClientSize
             Next
