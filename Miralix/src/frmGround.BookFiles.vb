@@ -150,7 +150,9 @@ Partial Public Class frmGround
                 ElseIf System.IO.File.Exists(filePng) Then
                     bm = New Bitmap(filePng)
                 Else
-                    bm = BoardSave.MakeScreenShot(BoardSave.WorkSheets.IndexOf(p), picMain.Width, picMain.Height, picMain.CreateGraphics())
+                    Using g As Graphics = picMain.CreateGraphics()
+                        bm = BoardSave.MakeScreenShot(BoardSave.WorkSheets.IndexOf(p), picMain.Width, picMain.Height, g)
+                    End Using
                 End If
                 If Not bm Is Nothing Then
                     bm.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -259,7 +261,9 @@ Partial Public Class frmGround
             Dim filehead As String = Path.GetFileNameWithoutExtension(fileName)
             ' This is the older layout, where the book file is named after the archive minus its
             ' "_PNF" suffix, for example "Trip_PNF" gives "Trip.lol".
-            changeFile = Path.GetDirectoryName(fileName) & "\" & _path & "\" & filehead.Substring(0, filehead.ToUpper().LastIndexOf("_PNF")) & ".lol"
+            Dim cut As Integer = filehead.ToUpper().LastIndexOf("_PNF")
+            If cut < 0 Then cut = filehead.Length
+            changeFile = Path.GetDirectoryName(fileName) & "\" & _path & "\" & filehead.Substring(0, cut) & ".lol"
         End If
 
         Dim obj As Object = GetJsonFromFile(changeFile)
