@@ -53,5 +53,7 @@ Public Class frmInkRecogInstall
         p.StartInfo.Arguments = lblLink.Text
         p.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Normal
         p.Start()
+        p.Dispose()
+        wb.Dispose()
     End Sub
 End Class
