@@ -25,7 +25,7 @@ Partial Public Class frmOneNote
 
     Dim authtoken As String = String.Empty
 
-    Public bConnectResult As Boolean = True
+    Public bConnectResult As Boolean = False
 
 
     Private Sub frmOneNote_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
