@@ -70,7 +70,7 @@ Partial Class frmOtherServerInput
         'txtPort
         '
         Me.txtPort.Location = New System.Drawing.Point(79, 63)
-        Me.txtPort.MaxLength = 4
+        Me.txtPort.MaxLength = 5
         Me.txtPort.Name = "txtPort"
         Me.txtPort.Size = New System.Drawing.Size(193, 21)
         Me.txtPort.TabIndex = 5
