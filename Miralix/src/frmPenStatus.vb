@@ -48,7 +48,7 @@ Public Class frmPenStatus
         ' owner horizontally, then moved 5 px left. Vertically it sits half the monitor's working
         ' height below the owner's top, less 30 px.
         Dim rc = BizCom.CBizCom.GetWorkingMonitorRect(Me.Owner.Handle)
-        Me.Left = rc.Left + Me.Owner.Left + Me.Owner.Width / 2 - Me.Width / 2 - 5
+        Me.Left = Me.Owner.Left + Me.Owner.Width / 2 - Me.Width / 2 - 5
         Me.Top = Me.Owner.Top + rc.Height / 2 - Me.Height / 2 - 30
 
     End Sub
