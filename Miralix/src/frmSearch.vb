@@ -303,7 +303,7 @@ Public Class frmSearch
 		Dim headerImage As New System.Windows.Controls.Image
 		' The image name is resolved as a pack resource under Resources/Search in the application
 		' assembly.
-		headerImage.Source = New BitmapImage(New Uri(String.Format("pack://application:,,/Resources/Search/{0}", imgSource)))
+		headerImage.Source = New BitmapImage(New Uri(String.Format("pack://application:,,,/Resources/Search/{0}", imgSource)))
 		headerImage.Margin = New Thickness(0, 0, 2, 0)
 		HeaderGrid.Children.Add(headerImage)
 		Grid.SetColumn(headerImage, 0)
