@@ -111,11 +111,11 @@ Public Class frmStationPopUp
         lbMessage.AutoSize = False
         lbMessage.Dock = DockStyle.Fill
 
-        ' Owner must be set, as the constructor does. Example: a width of 1920 and a form 300 wide
-        ' give Left = 960 - 150 = 810.
+        ' Owner must be set, as the constructor does. Example: a monitor at X 0 with a width of 1920
+        ' and a form 300 wide give Left = 0 + 960 - 150 = 810.
         sub_rect = GetWorkingMonitorRect(Owner.Handle)
-        Me.Left = (sub_rect.Width / 2 - (Me.Width / 2))
-        Me.Top = (sub_rect.Height / 2 - (Me.Height / 2))
+        Me.Left = (sub_rect.Left + sub_rect.Width / 2 - (Me.Width / 2))
+        Me.Top = (sub_rect.Top + sub_rect.Height / 2 - (Me.Height / 2))
     End Sub
 
     Private Sub Visibletimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Visibletimer.Tick
