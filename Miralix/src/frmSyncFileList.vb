@@ -93,7 +93,7 @@ Public Class frmSyncFileList
             End If
 
             nCoverIdx = 1
-            If dt.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 ' The stored cover index is zero-based: "3" gives image 4. An empty value gives
                 ' image 1.
                 nCoverIdx = If(String.IsNullOrEmpty(dt.Rows(0).Item("BookCoverIdx").ToString), "1", dt.Rows(0).Item("BookCoverIdx").ToString + 1)
