@@ -11,6 +11,7 @@ Public Class frmTagName
     Public bResult As Boolean = False
 
     Dim MoveItem As Grid
+    Dim MasterMenu As ContextMenuStrip
 
     ''' <summary>
     ''' strBookID and strWorkSheetID must be set before showing the form, because SetCurrentTag runs
@@ -109,7 +110,9 @@ Public Class frmTagName
     End Sub
 
     Private Sub MasterTagListView_MouseRightButtonUp(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
+        If Not IsNothing(MasterMenu) Then MasterMenu.Dispose()
         Dim menuStrip As New ContextMenuStrip
+        MasterMenu = menuStrip
 
         menuStrip.Items.Add(BizCom.CBizCom.PSMGetString(1234)).Tag = "Add"
         menuStrip.Items.Add(BizCom.CBizCom.PSMGetString(1034)).Tag = "Delete"
@@ -132,6 +135,7 @@ Public Class frmTagName
                 ' current note.
                 SetMasterTag()
                 SetCurrentTag()
+                MoveItem = Nothing
             End If
         End If
     End Sub
