@@ -69,11 +69,11 @@ Public NotInheritable Class version
             ' Any network or read failure is ignored, and the dialog still shows without release
             ' notes.
             Try
-                Dim client As New Module_Network.WebClient()
-                Dim Reader As New StreamReader(client.OpenRead(strURL))
-                lblReleaseNote.Text = Reader.ReadToEnd().Trim()
-                Reader.Close()
-                client.Dispose()
+                Using client As New Module_Network.WebClient()
+                    Using Reader As New StreamReader(client.OpenRead(strURL))
+                        lblReleaseNote.Text = Reader.ReadToEnd().Trim()
+                    End Using
+                End Using
             Catch ex As Exception
 
             End Try
