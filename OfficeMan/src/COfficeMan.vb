@@ -99,13 +99,16 @@ Public Class COfficeMan
             _cip.m_nOrientation = m_nOrientation
             ' Printing and restoring the default printer run only when RunPrt(2) returns True.
             If (_cip.RunPrt(2) = True) Then
-                _cip.ShellExecutePrint()
-                _cip.UndoDefaultPrint()
+                Try
+                    _cip.ShellExecutePrint()
+                Finally
+                    _cip.UndoDefaultPrint()
+                End Try
                 _cip.SetDefaultZanPrt(2)
             End If
 
         Catch exp As Exception
-
+            PNFMsgBox(exp.ToString)
         End Try
 
     End Sub
