@@ -251,6 +251,7 @@ Public NotInheritable Class InputRecognition
                 Dim sValue As String = GetOCRLang
                 ' Without a stored choice, the current OCR language from the constructor is used.
                 If regSetting IsNot Nothing Then sValue = CStr(regSetting.GetValue("OCRLang", GetOCRLang))
+                If regSetting IsNot Nothing Then regSetting.Close()
 
                 Dim bExist As Boolean = False
                 For Each item As String In sCurLanguage
@@ -291,8 +292,11 @@ Public NotInheritable Class InputRecognition
                     ' registry holds a language name. An unmatched prefix is stored as English.
                     SetRegistry(sLanguage.Substring(0, 2))
                     _download.Dispose()
+                    _ocrLang.Dispose()
                     Return True
                 Else
+                    _download.Dispose()
+                    _ocrLang.Dispose()
                     Return False
                 End If
             Else
@@ -300,6 +304,7 @@ Public NotInheritable Class InputRecognition
             End If
             Return True
         End If
+        _ocrLang.Dispose()
         Return False
     End Function
 
@@ -322,6 +327,7 @@ Public NotInheritable Class InputRecognition
         End If
         regValue = GetLanguageName(regValue.Substring(0, 2))
         regSubKey.SetValue("OCRLang", regValue)
+        regSubKey.Close()
     End Sub
 
 #Region "Language"
