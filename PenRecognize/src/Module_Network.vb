@@ -47,6 +47,7 @@ Public Module Module_Network
         Dim regWord As Microsoft.Win32.RegistryKey = Nothing
 
         If GetRegistryKey(regWord, True) Then
+            Using regWord
             ' Missing values take these defaults. A stored value that cannot convert makes CBool
             ' or CInt throw.
             ProxyUseOn = CBool(regWord.GetValue("ProxyUseOn", False))
@@ -66,6 +67,7 @@ Public Module Module_Network
 
                 req.Proxy = myProxy
             End If
+            End Using
         End If
 
     End Sub
