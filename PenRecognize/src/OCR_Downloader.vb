@@ -153,7 +153,10 @@ Public Class OCR_Downloader
         ' The download host is the setting OCRDownloadHost beside the proxy settings.
         Dim sHost As String = "downloads.example"
         Dim regWord As Microsoft.Win32.RegistryKey = Nothing
-        If GetRegistryKey(regWord, True) Then sHost = CStr(regWord.GetValue("OCRDownloadHost", sHost))
+        If GetRegistryKey(regWord, True) Then
+            sHost = CStr(regWord.GetValue("OCRDownloadHost", sHost))
+            regWord.Close()
+        End If
 
         While Not bContect
             Try
