@@ -19,6 +19,9 @@ Public Class CanvasEditTests
     Public Sub LassoSelectsTheEnclosedStrokeWhichThenMoves()
         Dim gr = NewPageWithStrokes()
         Dim figs = CanvasTests.Figures(gr).Cast(Of CFigure)().ToList()
+        ' The free eraser's rub leaves a figure with no stroke, which the lasso passes over.
+        gr.SetEraser(42, False)
+        CanvasTests.Drag(gr, New PointF(90, 150), New PointF(90, 160), New PointF(90, 170))
         gr.SetEditFig(False, 96)
         EditDrag(gr, New PointF(20, 20), New PointF(180, 20), New PointF(180, 70), New PointF(20, 70), New PointF(20, 21))
         Assert.True(figs(0).m_bSelected)
@@ -177,6 +180,11 @@ Public Class CanvasEditTests
         Dim c As New PointF(gr.picMain.Width \ 2, gr.picMain.Height \ 2)
         Assert.Equal(New RectangleF(c.X - 20, c.Y - 15, 40, 30), fig.m_Rect)
         Assert.Equal(Color.Lime.ToArgb(), gr.m_Bmp.GetPixel(CInt(c.X), CInt(c.Y)).ToArgb())
+        ' An image twice as wide as the page is scaled to the page's width.
+        gr.SetImage(New Bitmap(gr.picMain.Width * 2, gr.picMain.Height))
+        Dim wide = CType(CanvasTests.Figures(gr)(1), CFigure).m_Rect
+        Assert.Equal(CSng(gr.picMain.Width), wide.Width)
+        Assert.InRange(wide.Height, gr.picMain.Height / 2 - 1, gr.picMain.Height / 2 + 1)
     End Sub
 
     <Fact>

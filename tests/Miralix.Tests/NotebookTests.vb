@@ -155,14 +155,16 @@ Public Class NotebookTests
     <Fact>
     Public Sub PageTitleIsKeptInTheDatabaseAndTheBook()
         Dim gr = SavedBook("Titles")
-        Member(gr.frmMDI, "WorkPanelControl1.MenuToolBar").InputTitle("Second page")
+        ' A title may hold quotes and a path such as C:\new.
+        Const title As String = "Second page ""C:\new"""
+        Member(gr.frmMDI, "WorkPanelControl1.MenuToolBar").InputTitle(title)
         Dim pageId As String = gr.GetCurrentWorkSheet().workSheetId.ToString()
-        Assert.Equal("Second page", SqliteHelper.SelectFileTableToFilePath(gr.m_szOPenFileName.Replace(CBizCom.DEFAULT_PATH, "")).Select("WorkSheetID = '" & pageId & "'")(0)("WorkSheetName"))
+        Assert.Equal(title, SqliteHelper.SelectFileTableToFilePath(gr.m_szOPenFileName.Replace(CBizCom.DEFAULT_PATH, "")).Select("WorkSheetID = '" & pageId & "'")(0)("WorkSheetName"))
         gr.CheckModifySave()
         Dim file As String = gr.m_szOPenFileName
         gr.CloseAllPage()
         gr.SetPNF(file)
-        Assert.Equal("Second page", gr.BoardSave.GetWorkSheet(1).title)
+        Assert.Equal(title, gr.BoardSave.GetWorkSheet(1).title)
     End Sub
 
     ' A tag typed in the tag window is attached to the page, and the search window finds the page
