@@ -173,7 +173,7 @@ Partial Public Class MDIParent1forWPF
         Dim result As String
         Dim sPath As String = String.Empty
         Dim strQuery = String.Format("{3}://{0}:{1}/{2}", WebDomain, WebPort, "mintWeb/files/upload.php", HTTP_HTTPS())
-        If m_bStreamConnect AndAlso (ClientState = 1199 Or igNoreClientState = True) Then
+        If m_bStreamConnect AndAlso (ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Or igNoreClientState = True) Then
             Try
                 result = UploadFileToWeb(strQuery, fPath, socketClient.GetUserId, m_sCode, "usr", bImg, Me, 20000)
                 sPath = module_Network.XmlParseToPath(result)

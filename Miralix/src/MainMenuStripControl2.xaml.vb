@@ -1330,7 +1330,7 @@ Partial Public Class MainMenuStripControl2
             Return
         End If
         bRunning = True
-        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0), 1, 0)
+        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0), 1, 0)
 
         ' bStreamingAction is the Integer 1 or 0, and And with a Boolean works bitwise with True
         ' as -1: 1 And -1 is 1 (go ahead), 1 And 0 is 0. The lock is only sent while no stream
@@ -1346,7 +1346,7 @@ Partial Public Class MainMenuStripControl2
         frmGr.AddCurScreen()
         SetInputTitleText()
 
-        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0) Then
+        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0) Then
             frmMDI.SendAction(97, 0, 1, -1)
             frmMDI.SendLockOrUnLock(False)
             frmMDI.LoadingProcessBarEnd(False)
@@ -1358,7 +1358,7 @@ Partial Public Class MainMenuStripControl2
             Return
         End If
         bRunning = True
-        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0), 1, 0)
+        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0), 1, 0)
 
         If bStreamingAction And m_bStreamAckWait = False Then
             frmMDI.LoadingProcessBarStart()
@@ -1370,7 +1370,7 @@ Partial Public Class MainMenuStripControl2
         frmGr.AddCurScreen(nIndex, True, False)
         SetInputTitleText()
 
-        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0) Then
+        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0) Then
             If bInsert Then
                 ' An insert sends action 193; an append sends 0.
                 frmMDI.SendAction(97, 193, 1, -1)
@@ -1414,16 +1414,16 @@ Partial Public Class MainMenuStripControl2
         bRunning = True
 
         ' Deletion asks for confirmation when not streaming, or when streaming as user type 0 in
-        ' client state 1199. Other streaming users delete without being asked.
+        ' state STATE_ON_ROOM_CONNECTION. Other streaming users delete without being asked.
         Dim bNetworkStreamingAction = If(m_bStreamConnect = False, 1, 0)
-        Dim bPCStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0), 1, 0)
+        Dim bPCStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0), 1, 0)
         If (bNetworkStreamingAction Or bPCStreamingAction) Then
             If frmMDI.ShowObvanorMsgBoxOkCancel(CBizCom.PSMGetString(1423)) = Windows.Forms.DialogResult.Cancel Then
                 bRunning = False
                 Return
             End If
         End If
-        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0), 1, 0)
+        Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0), 1, 0)
 
         If bStreamingAction And m_bStreamAckWait = False Then
             m_bMarkerFirstDirection = 0
@@ -1437,7 +1437,7 @@ Partial Public Class MainMenuStripControl2
 
         ' The unlock is sent whenever the streaming condition holds, whether or not the lock above
         ' was sent.
-        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0) Then
+        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0) Then
             frmMDI.SendAction(97, 1, 1, -1)
             frmMDI.SendLockOrUnLock(False)
 
@@ -1454,7 +1454,7 @@ Partial Public Class MainMenuStripControl2
         m_bMarkerFirstDirection = 0
         ' Like the other page actions, the lock condition here checks the user type, as the
         ' SendAction below does.
-        Dim bStreamingAction = If(((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0)), 1, 0)
+        Dim bStreamingAction = If(((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0)), 1, 0)
 
         If bStreamingAction And m_bStreamAckWait = False Then
             ' No lock is sent on the first page, where there is no previous page.
@@ -1467,7 +1467,7 @@ Partial Public Class MainMenuStripControl2
         frmGr.GetSavedBoardPrev()
         SetInputTitleText()
 
-        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0) Then
+        If (m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0) Then
             frmMDI.SendAction(97, 3, 1, -1)
             frmMDI.SendLockOrUnLock(False)
             frmMDI.LoadingProcessBarEnd(False)
@@ -1482,7 +1482,7 @@ Partial Public Class MainMenuStripControl2
         bRunning = True
         If frmGr.BoardSave.IsNext() Then
             m_bMarkerFirstDirection = 0
-            Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0), 1, 0)
+            Dim bStreamingAction = If((m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0), 1, 0)
 
             If bStreamingAction And m_bStreamAckWait = False Then
                 ' No lock is sent on the last page.
@@ -1496,7 +1496,7 @@ Partial Public Class MainMenuStripControl2
             frmGr.GetSavedBoardNext()
             SetInputTitleText()
 
-            If (m_bStreamConnect = True AndAlso frmMDI.ClientState = 1199 AndAlso frmMDI.GetUserType = 0) Then
+            If (m_bStreamConnect = True AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION AndAlso frmMDI.GetUserType = 0) Then
                 frmMDI.SendAction(97, 2, 1, -1)
                 frmMDI.SendLockOrUnLock(False)
                 frmMDI.LoadingProcessBarEnd(False)

@@ -664,7 +664,7 @@ Public Class ThumnailsListControl
             Return
         End If
         If m_bStreamConnect Then
-            If frmMDI.ClientState = 2288 Then
+            If frmMDI.ClientState = IMG_CLIENT_BUSY Then
                 Return
             End If
         End If
@@ -684,7 +684,7 @@ Public Class ThumnailsListControl
         End If
 
         If m_bStreamConnect Then
-            If frmMDI.ClientState = 2288 Then
+            If frmMDI.ClientState = IMG_CLIENT_BUSY Then
                 Return
             End If
         End If

@@ -46,7 +46,7 @@ Partial Public Class frmGround
                 tempFig.m_Color = cColor
             Next
             'set param
-            If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+            If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                 Dim editOBJ As New PNFOBJ_Edit(0, 1, 1.0, 1.0, 0, cColor, 1, 0, Point.Empty, 0)
                 frmMDI.SendEditFigure(editOBJ, m_SelFig)
             End If
@@ -143,7 +143,7 @@ Partial Public Class frmGround
     ''' </summary>
     Public Function SendAllClear() As Boolean
 
-        If Module_Network.m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+        If Module_Network.m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
             Dim msgResult As DialogResult
             msgResult = frmMDI.ShowObvanorMsgBoxOkCancel(PSMGetString(1423))
             If msgResult = DialogResult.OK Then
@@ -223,7 +223,7 @@ Partial Public Class frmGround
     Public Sub AllFigureClear(ByVal netAction As Byte)
 
         If m_bStreamConnect Then
-            If frmMDI.ClientState = 2288 Then
+            If frmMDI.ClientState = IMG_CLIENT_BUSY Then
                 ' netAction 4 removes only the current sender's received figures; local figures
                 ' stay.
                 If netAction = 4 Then
@@ -236,7 +236,7 @@ Partial Public Class frmGround
                 End If
             Else
                 Figure_Local_Clear()
-                ' Outside state 2288, received figures are cleared only for user type 0.
+                ' Outside state IMG_CLIENT_BUSY, received figures are cleared only for user type 0.
                 If frmMDI.GetUserType = 0 Then
                     RecvData_Clear_All()
                 End If
@@ -432,7 +432,7 @@ Partial Public Class frmGround
 
                 ' If the image cannot be sent to the session, the figure is disposed and Nothing
                 ' returned before it reaches FigureL.
-                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+                If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                     Dim tempb = frmMDI.SendDropImage(m_ImgUrl, cFig)
                     If Not tempb Then
                         cFig.Dispose()

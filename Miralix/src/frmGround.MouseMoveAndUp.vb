@@ -397,7 +397,7 @@ Partial Public Class frmGround
                 ' Only pen, highlighter and brush moves are relayed. Coordinates are scaled by
                 ' 1000 to fit integer points, so (12.345, 6.7) is sent as (12345, 6700). 2 is the
                 ' code sent for moves; StreamForceUp sends 3 after the stroke ends.
-                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+                If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                     If m_nMode = Select_Collection.PenMode Or
                         m_nMode = Select_Collection.HpenClass Or
                         m_nMode = Select_Collection.Brush_Mode Then

@@ -343,9 +343,9 @@ Partial Public Class frmGround
 
                     End If
                     SnapShot(True)
-                    If (m_bStreamConnect AndAlso frmMDI.ClientState = 1199) Then
+                    If (m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION) Then
                         ' The release point is sent scaled by 1000 as integers, only when the
-                        ' client is in state 1199.
+                        ' client is in state STATE_ON_ROOM_CONNECTION.
                         frmMDI.SendPenList(3, m_nMode, m_nSubMode, 0, New PNFOBJ_Pos(New Point(CInt(m_ptMouseMove.X * 1000), CInt(m_ptMouseMove.Y * 1000))), press)
                     End If
                 End If
@@ -402,7 +402,7 @@ Partial Public Class frmGround
                 ' Nothing is sent or snapshotted when SetFigureList returns Nothing. Otherwise the
                 ' newest figure is sent to the session.
                 If Not ret Is Nothing Then
-                    If (m_bStreamConnect AndAlso frmMDI.ClientState = 1199) Then
+                    If (m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION) Then
                         Dim fig As CFigure = FigureL(FigureL.Count - 1)
                         frmMDI.SendShape(fig)
 
@@ -416,7 +416,7 @@ Partial Public Class frmGround
 
     ''' <summary>
     ''' Finishes a stroke-cutting erase. DoEraserCut2 fills eraseCutArray with add (0), change (1)
-    ''' and delete (2) items. In a live session with client state 1199 these are reduced to the
+    ''' and delete (2) items. In a live session in state STATE_ON_ROOM_CONNECTION these are reduced to the
     ''' fewest messages per figure and sent in order.
     ''' </summary>
     Public Sub EraserMouseUp()
@@ -434,7 +434,7 @@ Partial Public Class frmGround
         DoEraserCut2(FigureL, m_nEraserCursorWidth)
         ' With an empty eraseCutArray nothing is sent, but the delay timer is still restarted.
         If eraseCutArray.Count > 0 Then
-            If (m_bStreamConnect AndAlso frmMDI.ClientState = 1199) Then
+            If (m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION) Then
                 Dim cmd As Byte
                 cmd = 0
                 ConsoleWriteLine("ERASE OPTIMIZING-------- BEFORE {0} ", eraseCutArray.Count)

@@ -259,14 +259,14 @@ Partial Public Class frmGround
 
 #Region "Edit by SelectTool Capturing"
     ''' <summary>
-    ''' Runs only while a stream is connected and ClientState is 1199. It records the group's
+    ''' Runs only while a stream is connected and ClientState is STATE_ON_ROOM_CONNECTION. It records the group's
     ''' rectangle and angle when a group exists, otherwise those of the first selected figure. With
     ''' nothing selected it records an empty rectangle and angle 0.
     ''' </summary>
     Public Sub SetEditOriginFigures()
         Dim sf As CFigure
         If Module_Network.m_bStreamConnect Then
-            If Me.frmMDI.ClientState = 1199 Then
+            If Me.frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                 If m_SelFig.Count = 0 Then
                     EditOriginalFiguresRect = New RectangleF
                     EditOriginalFiguresAngel = 0

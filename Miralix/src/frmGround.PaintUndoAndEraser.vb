@@ -56,7 +56,7 @@ Partial Public Class frmGround
                 SetConfigPen()
                 SetFigureList(m_nMode, m_nSubMode, e, e, False, False)
                 m_Stroke.AddItem(e, press)
-                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+                If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                     frmMDI.SendPenList(1, m_nMode, m_nSubMode, 0, New PNFOBJ_Pos(New Point(CInt(e.X * 1000), CInt(e.Y * 1000))), press)
                 End If
             Case 4, 5, 6, 7
@@ -705,7 +705,7 @@ Partial Public Class frmGround
                 Next
             End If
             If bHit Then
-                If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
+                If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
                 FigureL.RemoveAt(i)
                 m_bFreeEraseOK = True
             End If
@@ -945,7 +945,7 @@ Partial Public Class frmGround
     Public Sub DoDeleteEvent()
         If m_SelFig.Count = 0 Then Exit Sub
         For Each fig As CFigure In m_SelFig
-            If m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
+            If m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then frmMDI.SendEraserStroke(m_nMode, m_nSubMode, New List(Of UInt32)({fig.m_ObjSeq}))
             FigureL.Remove(fig)
         Next
         SetFigUnSelect()
@@ -1084,7 +1084,7 @@ Partial Public Class frmGround
                 FigureL.Remove(fig)
                 m_SelFig.Remove(fig)
                 bChanged = True
-            ElseIf bChanged AndAlso m_bStreamConnect AndAlso frmMDI.ClientState = 1199 Then
+            ElseIf bChanged AndAlso m_bStreamConnect AndAlso frmMDI.ClientState = eNetNoteStateCollections.STATE_ON_ROOM_CONNECTION Then
                 box.m_objId = fig.m_ObjSeq
                 If bEditOriginalText Then frmMDI.SendEditText(New PNFOBJ_Edit(0, PNF_EDIT_ACTIONSUB.PNF_EDITSUB_CHG_TEXT, 1, 1, 0, Color.FromArgb(0, 0, 0, 0), 0, 0, Point.Empty, 0), box) Else frmMDI.SendText(box)
             End If
