@@ -132,11 +132,7 @@ Partial Public Class frmGround
                         wk_grp2.Dispose()
                     Else
                         'エラー
-                        For Each wk_img As Bitmap In Image
-                            If wk_img IsNot Nothing Then
-                                wk_img.Dispose()
-                            End If
-                        Next
+                        DisposeImages(Image)
                         frmMDI.LoadingProcessBarEnd(False)
                         Exit Sub
                     End If
@@ -155,12 +151,7 @@ Partial Public Class frmGround
                 S2T.ConvertImgToPdf(Image, Image.Length, fileName)
                 S2T = Nothing
             End If
-            For Each wk_grp As Bitmap In Image
-                If wk_grp IsNot Nothing Then
-                    wk_grp.Dispose()
-                End If
-                wk_grp = Nothing
-            Next
+            DisposeImages(Image)
             Image = Nothing
         Catch ex As Exception
             CBizCom.PNFMsgBox(CBizCom.PSMGetString(1049))
@@ -195,11 +186,7 @@ Partial Public Class frmGround
                 wk_grp2.Dispose()
             Else
                 'エラー
-                For Each wk_img As Bitmap In Image
-                    If wk_img IsNot Nothing Then
-                        wk_img.Dispose()
-                    End If
-                Next
+                DisposeImages(Image)
                 frmMDI.LoadingProcessBarEnd(False)
                 Exit Sub
             End If
@@ -207,15 +194,17 @@ Partial Public Class frmGround
         Dim S2T As New CSaveToTiff
         S2T.saveMultipage(Image, fileName, "TIFF")
         S2T = Nothing
-        For Each wk_grp As Bitmap In Image
-            If wk_grp IsNot Nothing Then
-                wk_grp.Dispose()
-            End If
-            wk_grp = Nothing
-        Next
+        DisposeImages(Image)
         Image = Nothing
 
         frmMDI.LoadingProcessBarEnd(False)
+    End Sub
+
+    ' Disposes the page images that an export made; empty slots are skipped.
+    Private Sub DisposeImages(ByVal pages() As Image)
+        For Each page As Image In pages
+            If page IsNot Nothing Then page.Dispose()
+        Next
     End Sub
 
     Public Sub SaveImgFileAll(ByVal fileName As String)
