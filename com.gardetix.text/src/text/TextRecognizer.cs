@@ -340,11 +340,11 @@ namespace com.gardetix.text
 			iContentFieldProcessorInvoker.Process(this, field, progress);
 		}
 		/// <summary>
-		/// Returns the Recognizer type, not TextRecognizer, so callers get the base class.
+		/// Returns the TextRecognizer type, like the other engine objects' typed Acquire.
 		/// </summary>
-		public new Recognizer Acquire()
+		public new TextRecognizer Acquire()
 		{
-			return (Recognizer)base.Acquire();
+			return (TextRecognizer)base.Acquire();
 		}
 		internal TextRecognizer(Engine engine, void * reference) : base(engine, reference)
 		{
