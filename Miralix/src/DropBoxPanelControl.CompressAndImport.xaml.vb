@@ -85,7 +85,7 @@ Partial Public Class DropBoxPanelControl
             nextFileName = dt.Rows(0)("FilePath").ToString()
         Else
             If System.IO.File.Exists(CBizCom.DEFAULT_PATH + "\Miralix.ini") Then
-                nextFileName = CBizCom.FileIniLoad(fileName.Replace(".lol2", ""), "bookName") & ".lol2"
+                nextFileName = "\" & CBizCom.FileIniLoad(fileName.Replace(".lol2", ""), "bookName") & ".lol2"
             End If
         End If
 
@@ -119,7 +119,7 @@ Partial Public Class DropBoxPanelControl
             nextFileName = dt.Rows(0)("FilePath").ToString()
         Else
             If System.IO.File.Exists(CBizCom.DEFAULT_PATH + "\Miralix.ini") Then
-                nextFileName = CBizCom.FileIniLoad(fileName.Replace(".lol2", ""), "bookName") & ".lol2"
+                nextFileName = "\" & CBizCom.FileIniLoad(fileName.Replace(".lol2", ""), "bookName") & ".lol2"
             End If
         End If
 

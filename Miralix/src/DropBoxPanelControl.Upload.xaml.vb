@@ -369,6 +369,9 @@ Partial Public Class DropBoxPanelControl
                                         bResetUpload.Set()
                                     End If
                                 End If
+                            Else
+                                ' A sheet with no row is not uploaded, so it leaves the book's count.
+                                Me.updataCount -= 1
                             End If
 
                             If Not CheckDropBoxStop() Then
@@ -385,11 +388,11 @@ Partial Public Class DropBoxPanelControl
                     If Me.updataCount <> Me.nFileCount Then
                         'check status
                         Me.bResetUpload.WaitOne()
-
-                        Me.nFileCount = 0
-                        Me.bResetUpload.Reset()
-                        bModifyInfo = True
                     End If
+
+                    Me.nFileCount = 0
+                    Me.bResetUpload.Reset()
+                    bModifyInfo = True
 
                     CompressionBook(DirPath)
                     nIndex += 1
@@ -519,11 +522,11 @@ Partial Public Class DropBoxPanelControl
                     If Me.updataCount <> Me.nFileCount Then
                         'check status
                         Me.bResetUpload.WaitOne()
-
-                        Me.nFileCount = 0
-                        Me.bResetUpload.Reset()
-                        bModifyInfo = True
                     End If
+
+                    Me.nFileCount = 0
+                    Me.bResetUpload.Reset()
+                    bModifyInfo = True
 
                     CompressionBook(DirPath)
 
@@ -641,11 +644,11 @@ Partial Public Class DropBoxPanelControl
                     If Me.updataCount <> Me.nFileCount Then
                         'check status
                         Me.bResetUpload.WaitOne()
-
-                        Me.nFileCount = 0
-                        Me.bResetUpload.Reset()
-                        bModifyInfo = True
                     End If
+
+                    Me.nFileCount = 0
+                    Me.bResetUpload.Reset()
+                    bModifyInfo = True
 
                     CompressionBook(DirPath)
 

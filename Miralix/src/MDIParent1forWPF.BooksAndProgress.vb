@@ -496,9 +496,11 @@ Partial Public Class MDIParent1forWPF
         Return ret
     End Function
     Public Sub DropChangeLoadingMaxValue(ByVal sText As String, ByVal maxValue As Integer, ByVal UserName As String)
-        ' DropboxLoadingStart shows its window modally and returns only after it closes.
+        ' DropboxLoadingStart shows its window modally and returns only after it closes, when the
+        ' field is cleared and there is nothing left to update.
         If m_frmLoading2 Is Nothing Then
             DropboxLoadingStart()
+            Exit Sub
         End If
 
         m_frmLoading2.procState_TextChange(False)
@@ -561,6 +563,7 @@ Partial Public Class MDIParent1forWPF
     Public Sub DropChangeBookLoadingMaxValue(ByVal maxValue As Integer)
         If m_frmLoading2 Is Nothing Then
             DropboxLoadingStart()
+            Exit Sub
         End If
 
         m_frmLoading2.BookProcessMaximumValue(maxValue)
