@@ -40,7 +40,8 @@ Public Class ToastForm
 
     Private Sub ToastForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        ' Position this window at the top centre of the working area, just above any existing form.
+        ' Position this window at the top centre of the working area, just above any existing form,
+        ' which moves down.
         Dim workingArea As Rectangle = BizCom.CBizCom.GetWorkingMonitorRect(targetForm.Handle)
         ' Centres the toast horizontally, 5 px below the top of the working area. For example,
         ' left 0, width 1920 and a form width of 400 give x = 760.
@@ -49,9 +50,9 @@ Public Class ToastForm
             workingArea.Top + 5)
 
         For Each f As ToastForm In openForms
-            ' Each older toast shifts by this toast's height plus a 5 px gap. For example, a
+            ' Each older toast shifts down by this toast's height plus a 5 px gap. For example, a
             ' height of 262 gives 267.
-            f.Top -= (Me.Height + 5)
+            f.Top += (Me.Height + 5)
         Next
 
         ' Register this with the openForms collection
@@ -79,7 +80,7 @@ Public Class ToastForm
         ' Remove this window from the openForms collection in preparation to unload.
         For Each f As ToastForm In openForms
             If f Is Me Then Exit For
-            f.Top += (Me.Height + 5)
+            f.Top -= (Me.Height + 5)
         Next
 
         openForms.Remove(Me)

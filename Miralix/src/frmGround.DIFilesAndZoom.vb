@@ -560,7 +560,8 @@ Partial Public Class frmGround
             Case ZoomState.FITPAGE
                 Dim dFitPageRate As Double = 1
                 ' The height is fitted first, to the panel height minus 20, keeping the aspect
-                ' ratio. The width check then runs on the already reduced size.
+                ' ratio. The width check then runs on the already reduced size and fits the width
+                ' to the panel width minus 20.
                 If frmGroundSize.Height <= aryHeight Then
                     dFitPageRate = aryWidth / aryHeight
 
@@ -570,7 +571,7 @@ Partial Public Class frmGround
                 If frmGroundSize.Width <= aryWidth Then
                     dFitPageRate = aryHeight / aryWidth
 
-                    aryWidth = aryWidth - 20
+                    aryWidth = frmGroundSize.Width - 20
                     aryHeight = aryWidth * dFitPageRate
                 End If
 
