@@ -53,9 +53,10 @@ Partial Public Class frmGround
             ConsoleWriteLine("this is not current book. another loading Start")
             Select Case bookType
                 Case 1
+                    Return 0
                 Case 0
                     dtFile = SqliteHelper.SelectFileTableToBookID(bookId)
-                    If Not dtFile Is Nothing And dtFile.Rows.Count > 0 Then
+                    If Not dtFile Is Nothing AndAlso dtFile.Rows.Count > 0 Then
                         sFilePath = CStr(CBizCom.DEFAULT_PATH + "" + dtFile.Rows(0)("FilePath"))
                         ConsoleWriteLine("file path to load = {0}", sFilePath)
                         If File.Exists(sFilePath) Then

@@ -683,7 +683,10 @@ Partial Public Class frmGround
             ConsoleWriteLine("====================================================================================")
 
             If err Then
-                PushOnenoteSendArr(workSheetId, sendFlag)
+                ' Queued again, with its own book and type, at the far end, so the next run sends it last.
+                SyncLock ONENOTE_SEND_SYNC
+                    OneNoteSendArr.Insert(0, New OneNoteSendCls With {.bookId = bookId, .workSheetId = workSheetId, .sendFlag = sendFlag, .bookType = bookType})
+                End SyncLock
                 Exit For
             End If
             ' Sends are spaced 5 seconds apart.
