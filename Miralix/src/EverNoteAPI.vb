@@ -119,7 +119,7 @@ Public Class EverNoteAPI
 			Console.WriteLine("oNote ={0} ", oNote.Title)
 			Dim Edm As Evernote.EDAM.Type.Note = oNote.EdmNote()
 			'「bookId=」と「type=miralix」をはさんだ数値を比較
-			If Edm.Attributes.SourceApplication IsNot Nothing AndAlso Edm.Attributes.SourceApplication.IndexOf(sId) <> -1 Then
+			If Edm.Attributes.SourceApplication IsNot Nothing AndAlso Edm.Attributes.SourceApplication.IndexOf("bookId=" & sId & ",type=miralix") <> -1 Then
 				Return noteList(oNote)
 			End If
 			frmGr.UpdateFileCount(2, 1 / ProPos)
