@@ -83,22 +83,28 @@ Public Class OCR_Downloader
         End Try
 
         If Not BackgroundWorker_Set(sTextResource) Then
-            Me.DialogResult = Windows.Forms.DialogResult.Cancel
-            Me.Close()
+            Me.Invoke(Sub()
+                          Me.DialogResult = Windows.Forms.DialogResult.Cancel
+                          Me.Close()
+                      End Sub)
             Exit Sub
         End If
 
         If Not BackgroundWorker_Set(sCurResource) Then
-            Me.DialogResult = Windows.Forms.DialogResult.Cancel
-            Me.Close()
+            Me.Invoke(Sub()
+                          Me.DialogResult = Windows.Forms.DialogResult.Cancel
+                          Me.Close()
+                      End Sub)
             Exit Sub
         End If
 
         ResetClientDownload.Dispose()
         ResetClientDownload = Nothing
 
-        Me.DialogResult = Windows.Forms.DialogResult.OK
-        Me.Close()
+        Me.Invoke(Sub()
+                      Me.DialogResult = Windows.Forms.DialogResult.OK
+                      Me.Close()
+                  End Sub)
 
     End Sub
 
