@@ -226,10 +226,28 @@ Public Class SharingTests
             mdi.Close()
             bOnenoteLogin = False
             g_OneNoteUsrID = ""
-            Dim queue = CType(Field(Headless.MainWindow().frmGr, "OneNoteSendArr"), ArrayList).Cast(Of frmGround.OneNoteSendCls)()
+            Dim restarted = Headless.MainWindow().frmGr
+            Dim queue = CType(Field(restarted, "OneNoteSendArr"), ArrayList).Cast(Of frmGround.OneNoteSendCls)()
             Assert.Contains(queue, Function(c) c.workSheetId = CStr(second.workSheetId) And c.sendFlag = 2)
-        Finally
+
+            ' With the service gone and a new book open, the failed page is queued again as its own book's (the
+            ' push then retries it on its own, so the queue is read from a copy without pumping events).
+            Dim sBookId = CStr(gr.BoardSave.bookId)
             server.Kill()
+            server.WaitForExit()
+            Using SharingTests.Answering(Sub(frm) If TypeOf frm Is dropboxFileName Then frm.DialogResult = DialogResult.OK Else frm.Close())
+                DialogTests.Raise(restarted.frmMDI.MainMenuStripControl1, "NewBookMenu_Click", Nothing, Nothing)
+            End Using
+            Assert.NotEqual(sBookId, CStr(restarted.BoardSave.bookId))
+            SyncOneNote(restarted)
+            Dim requeued = Function() CType(Field(restarted, "OneNoteSendArr"), ArrayList).ToArray().Cast(Of frmGround.OneNoteSendCls)().Any(Function(c) c IsNot Nothing AndAlso c.bookId = sBookId And c.workSheetId = CStr(second.workSheetId))
+            Dim until = DateTime.Now.AddSeconds(10)
+            Do Until requeued() OrElse DateTime.Now > until
+                Threading.Thread.Sleep(20)
+            Loop
+            Assert.True(requeued())
+        Finally
+            If Not server.HasExited Then server.Kill()
         End Try
     End Sub
 
