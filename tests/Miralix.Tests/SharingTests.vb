@@ -155,11 +155,8 @@ Public Class SharingTests
         gr.OnenoteLoadingProcessBarStart()
         Dim loading = Field(gr, "m_frmEvernoteLoading")
         GetType(frmloading2).GetMethod("frmloading2_ContentRendered", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(loading, {loading, EventArgs.Empty})
-        Dim until = DateTime.Now.AddSeconds(60)
         ' No events meanwhile: the page is drawn on the push thread (GDI+ under Mono is not safe across threads).
-        Do Until (Field(gr, "m_frmEvernoteLoading") Is Nothing AndAlso Field(gr, "m_OnenotePushThread") Is Nothing) OrElse DateTime.Now > until
-            Threading.Thread.Sleep(50)
-        Loop
+        StreamingTests.WaitFor(Function() Field(gr, "m_frmEvernoteLoading") Is Nothing AndAlso Field(gr, "m_OnenotePushThread") Is Nothing, 60, False)
     End Sub
 
     <Fact>
@@ -241,11 +238,7 @@ Public Class SharingTests
             Assert.NotEqual(sBookId, CStr(restarted.BoardSave.bookId))
             SyncOneNote(restarted)
             Dim requeued = Function() CType(Field(restarted, "OneNoteSendArr"), ArrayList).ToArray().Cast(Of frmGround.OneNoteSendCls)().Any(Function(c) c IsNot Nothing AndAlso c.bookId = sBookId And c.workSheetId = CStr(second.workSheetId))
-            Dim until = DateTime.Now.AddSeconds(10)
-            Do Until requeued() OrElse DateTime.Now > until
-                Threading.Thread.Sleep(20)
-            Loop
-            Assert.True(requeued())
+            Assert.True(StreamingTests.WaitFor(requeued, 10, False))
         Finally
             If Not server.HasExited Then server.Kill()
         End Try

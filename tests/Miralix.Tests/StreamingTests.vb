@@ -31,10 +31,7 @@ Public Class StreamingTests
         server.WaitForExit(5000)
         ' The clients let their sockets go on the server's end (on their socket threads; the windows'
         ' own handling is not pumped) before the runner unloads them.
-        Dim until = DateTime.Now.AddSeconds(10)
-        Do Until windows.All(Function(w) Field(w, "socketClient") Is Nothing OrElse Field(Field(w, "socketClient"), "m_RemoteSocket") Is Nothing) OrElse DateTime.Now > until
-            Thread.Sleep(20)
-        Loop
+        WaitFor(Function() windows.All(Function(w) Field(w, "socketClient") Is Nothing OrElse Field(Field(w, "socketClient"), "m_RemoteSocket") Is Nothing), 10, False)
         m_bStreamConnect = False
     End Sub
 
@@ -51,10 +48,10 @@ Public Class StreamingTests
         Return port
     End Function
 
-    Friend Shared Function WaitFor(ByVal done As Func(Of Boolean), Optional ByVal nSeconds As Integer = 10) As Boolean
+    Friend Shared Function WaitFor(ByVal done As Func(Of Boolean), Optional ByVal nSeconds As Integer = 10, Optional ByVal bEvents As Boolean = True) As Boolean
         Dim until = DateTime.Now.AddSeconds(nSeconds)
         Do Until done() OrElse DateTime.Now > until
-            Application.DoEvents()
+            If bEvents Then Application.DoEvents()
             Thread.Sleep(20)
         Loop
         Return done()
