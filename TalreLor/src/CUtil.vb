@@ -287,11 +287,11 @@ Public Class CUtil
             Dim rkIcon As RegistryKey = Registry.ClassesRoot
             Dim rkDefaultIcon As RegistryKey = rkIcon.OpenSubKey(rkFileType + "\DefaultIcon")
             If (Not rkDefaultIcon Is Nothing) Then
-                ' The first DefaultIcon value is expected in the form "file,index". A value with
-                ' no comma, or with a non-numeric index, throws.
+                ' The first DefaultIcon value is in the form "file,index" or a plain "file", which
+                ' takes the first icon. A non-numeric index throws.
                 Dim defaultIcon As String = CStr(rkDefaultIcon.GetValue(rkDefaultIcon.GetValueNames(0)))
                 Dim tmp() As String = defaultIcon.Split(",")
-                Dim ic As System.IntPtr = ExtractIcon(System.Diagnostics.Process.GetCurrentProcess.Handle, tmp(0), CInt(tmp(1)))
+                Dim ic As System.IntPtr = ExtractIcon(System.Diagnostics.Process.GetCurrentProcess.Handle, tmp(0), If(tmp.Length > 1, CInt(tmp(1)), 0))
                 Dim myIcon As Icon = System.Drawing.Icon.FromHandle(ic)
                 rkIcon.Close()
                 rkExt.Close()
@@ -525,14 +525,12 @@ Public Class CUtil
     ''' </summary>
     Public Shared Function GetAngle(ByVal ptEnd As Point, ByVal ptStart As Point, ByVal ptCenter As Point, ByRef retAngle As Double) As Boolean
         Dim angle As Double
-        Dim a As Integer = GetLenBetPoints(ptEnd, ptStart)
-        Dim b As Integer = GetLenBetPoints(ptEnd, ptCenter)
-        Dim c As Integer = GetLenBetPoints(ptStart, ptCenter)
+        Dim a As Double = GetLenBetPoints(ptEnd, ptStart)
+        Dim b As Double = GetLenBetPoints(ptEnd, ptCenter)
+        Dim c As Double = GetLenBetPoints(ptStart, ptCenter)
         If (a > 0 And b > 0 And c > 0) Then
-            ' Law of cosines, with a as the side opposite the centre. The lengths are held as
-            ' Integer, so they are rounded first. Centre (0,0), start (10,0), end (0,10) gives a =
-            ' 14 rather than 14.14, and an angle of about 1.551 instead of π/2. Rounding can also
-            ' push the cosine past ±1, for example with collinear points, and Acos then gives NaN.
+            ' Law of cosines, with a as the side opposite the centre. Centre (0,0), start (10,0),
+            ' end (0,10) gives π/2.
             angle = Math.Acos((c * c + b * b - a * a) / (2 * c * b))
             If Double.IsNaN(angle) Then
                 Return False
@@ -736,7 +734,7 @@ Public Class CUtil
     End Sub
     Public Shared Function GetRectFromPts(ByVal srcPts() As PointF) As RectangleF
         Dim retRt As RectangleF
-        Dim tmpX, tmpY As Integer
+        Dim tmpX, tmpY As Single
         Select Case srcPts.Length
             Case 5
                 retRt.X = Math.Min(Math.Min(Math.Min(Math.Min(srcPts(0).X, srcPts(1).X), srcPts(2).X), srcPts(3).X), srcPts(4).X)
@@ -856,7 +854,7 @@ Public Class CUtil
         Return (pt2.Y - pt1.Y) / (pt2.X - pt1.X)
     End Function
     Public Shared Function GetVector(ByVal pt1 As PointF, ByVal pt2 As PointF) As PointF
-        Dim retPt As New Point(pt2.X - pt1.X, pt2.Y - pt1.Y)
+        Dim retPt As New PointF(pt2.X - pt1.X, pt2.Y - pt1.Y)
         Return retPt
     End Function
     Public Shared Function GetLenBetPoints(ByVal pt1 As PointF, ByVal pt2 As PointF) As Double
@@ -921,7 +919,7 @@ Public Class CUtil
         If ang = 0 Then
             Return srcPt
         End If
-        Dim retPt, movePt As Point
+        Dim retPt, movePt As PointF
         movePt.X = srcPt.X - pt.X
         movePt.Y = srcPt.Y - pt.Y
         retPt.X = movePt.X * Math.Cos(ang) - movePt.Y * Math.Sin(ang)
@@ -1201,11 +1199,11 @@ Public Class CUtil
     End Function
 
     <DllImportAttribute("user32", SetLastError:=True)> _
-   Public Shared Function GetWindowLong(ByVal hwnd As IntPtr, ByVal nIndex As Long) As Integer
+   Public Shared Function GetWindowLong(ByVal hwnd As IntPtr, ByVal nIndex As Integer) As Integer
     End Function
 
     <DllImportAttribute("user32", SetLastError:=True)> _
-   Public Shared Function SetWindowLong(ByVal hwnd As IntPtr, ByVal nIndex As Long, ByVal dwNewLong As Long) As IntPtr
+   Public Shared Function SetWindowLong(ByVal hwnd As IntPtr, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As IntPtr
     End Function
 
     <DllImportAttribute("user32", SetLastError:=True)> _

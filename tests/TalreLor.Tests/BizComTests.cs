@@ -66,4 +66,20 @@ public class BizComTests
         var rect = CUtil.RotateRect(new RectangleF(0, 0, 40, 20), new PointF(20, 10), System.Math.PI / 2);
         Assert.Equal(new RectangleF(10, -10, 20, 40), rect);
     }
+
+    // The figures' geometry keeps fractions: rotation, bounds, and the angle's sign from small vectors;
+    // the whole-pixel angle uses unrounded side lengths.
+    [Fact]
+    public void GeometryKeepsTheFractionsOfItsPoints()
+    {
+        var turned = CUtil.RotatePoint(new PointF(0.75f, 0.25f), PointF.Empty, System.Math.PI);
+        Assert.Equal(-0.75f, turned.X, 4);
+        Assert.Equal(-0.25f, turned.Y, 4);
+        Assert.Equal(new SizeF(1.5f, 0.75f), CUtil.GetRectFromPts(new[] { new PointF(0.25f, 0.25f), new PointF(1.75f, 1f) }).Size);
+        double angle = 0;
+        Assert.True(CUtil.GetAngle(new PointF(0, -0.3f), new PointF(0.3f, 0), PointF.Empty, ref angle));
+        Assert.Equal(-System.Math.PI / 2, angle, 4);
+        Assert.True(CUtil.GetAngle(new Point(0, 10), new Point(10, 0), Point.Empty, ref angle));
+        Assert.Equal(System.Math.PI / 2, angle, 6);
+    }
 }
