@@ -674,6 +674,9 @@ Partial Public Class frmGround
             keyGeneral.SetValue("BPenColor", m_BPenColor.ToArgb)
             keyGeneral.SetValue("BPenThick", m_BPenThick)
 
+            keyGeneral.SetValue("FigColor", m_FigColor.ToArgb)
+            keyGeneral.SetValue("FigThick", m_FigThick)
+
             keyGeneral.SetValue("MaxUndoBuf", m_nMaxUndoBuf)
             keyGeneral.SetValue("MaxPage", m_nMaxPage)
             keyGeneral.SetValue("Alpha", g_AlphaVal)

@@ -15,6 +15,10 @@ Public Class MainWindowTests
         gDefaultWorkAreaTypeForSM_V = WorkAreaType.BFT_3X5
         SmartMakerStationPosition = StationPosition.RIGHT
         LoginDomain = "notes.localhost"
+        ' The shapes' colour and thickness, as picked for a rectangle.
+        mdi.frmGr.SetShape(5, 0, False, False)
+        mdi.frmGr.SetColor(Color.Red)
+        mdi.frmGr.SetThick(7)
         mdi.Close()
 
         ObvanorModelCodeLast = 999
@@ -31,6 +35,7 @@ Public Class MainWindowTests
         Assert.Equal(CInt(WorkAreaType.BFT_3X5), gDefaultWorkAreaTypeForSM_V)
         Assert.Equal(CInt(StationPosition.RIGHT), SmartMakerStationPosition)
         Assert.Equal("notes.localhost", LoginDomain)
+        Assert.Equal({Color.Red.ToArgb(), 7}, {mdi.frmGr.m_FigColor.ToArgb(), mdi.frmGr.m_FigThick})
         mdi.Close()
     End Sub
 
