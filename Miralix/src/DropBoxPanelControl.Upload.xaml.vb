@@ -130,32 +130,33 @@ Partial Public Class DropBoxPanelControl
     End Sub
 
     ''' <summary>
-    ''' Uploads each book in newLocalFile as a remote folder named from its BookID, then compresses
-    ''' it locally. bConvert resets the per-book progress bar for converted files. Returns False
-    ''' when stopped or on any uncaught exception.
+    ''' Uploads each book in newLocalFile, or with bConvert in the converted files, as a remote folder
+    ''' named from its BookID, then compresses it locally. bConvert resets the per-book progress bar
+    ''' for converted files. Returns False when stopped or on any uncaught exception.
     ''' </summary>
     Public Function UploadNewFileProcess(ByVal bConvert As Boolean) As Boolean
         Try
             Dim DropBoxPath As String
             Dim localbookPath As String
+            Dim books As List(Of String) = If(bConvert, frmGr.convertFile, Me.newLocalFile)
 
             DropBoxPath = String.Empty
 
             With Me
                 'upload count = n file
-                frmMDI.DropChangeLoadingMaxValue(PSMGetString(1192), .newLocalFile.Count, UserName)
+                frmMDI.DropChangeLoadingMaxValue(PSMGetString(1192), books.Count, UserName)
             End With
 
             Using tbl As DataTable = SqliteHelper.SelectFileTableToUploadCount()
                 If tbl.Rows.Count > 0 Then
-                    frmMDI.m_frmLoading2.ProcessMaximumValue(tbl.Rows.Count + Me.newLocalFile.Count)
+                    frmMDI.m_frmLoading2.ProcessMaximumValue(tbl.Rows.Count + books.Count)
                 End If
             End Using
 
             Dim nIdex As Integer = 0
-            ' ToArray iterates over a snapshot, so changing newLocalFile during the loop does not
-            ' break the enumeration.
-            For Each sLocalFilePath As String In Me.newLocalFile.ToArray
+            ' ToArray iterates over a snapshot, so changing the list during the loop does not break
+            ' the enumeration.
+            For Each sLocalFilePath As String In books.ToArray
 
                 ' bDropBoxStop = -1 means uploading may continue; any other value sets it to 1 and
                 ' returns False.
@@ -383,9 +384,9 @@ Partial Public Class DropBoxPanelControl
                         End If
                     Next
 
-                    ' Waits only when the book's count is not yet reached, then resets state for
-                    ' the next book.
-                    If Me.updataCount <> Me.nFileCount Then
+                    ' Waits only when the book's upload began (its info.lol was sent) and its count
+                    ' is not yet reached, then resets state for the next book.
+                    If Me.updataCount <> Me.nFileCount AndAlso Not bModifyInfo Then
                         'check status
                         Me.bResetUpload.WaitOne()
                     End If
@@ -509,6 +510,9 @@ Partial Public Class DropBoxPanelControl
                                     Exit For
                                 End If
                             Else
+                                ' A sheet with no row has no PDF to wait for, so a book none of whose
+                                ' sheets has a row does not wait after the loop.
+                                nFileCount = updataCount
                                 If CheckDropBoxStop() = False Then
                                     Return False
                                 End If
@@ -631,6 +635,9 @@ Partial Public Class DropBoxPanelControl
                             If Me.updataCount = Me.nFileCount Then
                                 bResetUpload.Set()
                             End If
+                        Else
+                            ' A book with no row has no PDF to wait for.
+                            nFileCount = updataCount
                         End If
 
                         If CheckDropBoxStop() = False Then

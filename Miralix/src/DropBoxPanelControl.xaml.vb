@@ -266,10 +266,10 @@ Partial Public Class DropBoxPanelControl
                     Console.WriteLine("ModifyBookSplit GetDB _bookentry={0} NOT FOUND  downloadList.Add({1}) ", _bookentry, obj.Path.ToString)
                     ' A sheet with no local row is new on the server and is only downloaded.
                     downloadList.Add(obj.Path.ToString)
+                    Continue For
                 End If
 
-                ' Only books already in SyncList with a known name are compared. bookName carries
-                ' over from the last sheet that was found.
+                ' Only books already in SyncList with a known name are compared.
                 If SyncList.Contains(bookName) AndAlso Not bookName = String.Empty Then
                     Console.WriteLine("ModifyBookSplit obj.Revision={0} bRevision={1} ", obj.Revision, bRevision)
                     ' A newer server revision becomes a conflict if the sheet was also edited
