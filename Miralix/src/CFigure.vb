@@ -2718,8 +2718,9 @@ LABEL_NWVAILD:
                     ' With a zero-size rectangle no new image is rendered and the previous m_Img
                     ' is drawn.
                     If tmpSize.Width = 0 Or m_Rect.Size.Height = 0 Then GoTo End_Label
-                    ' Clone gives m_Img its own copy of the rendered bitmap.
-                    m_Img = CType(rtbText.DrawRTB(m_Rect.Size, False).Clone, System.Drawing.Image)
+                    ' DrawRTB gives a new bitmap, which replaces the previous m_Img.
+                    If m_Img IsNot Nothing Then m_Img.Dispose()
+                    m_Img = rtbText.DrawRTB(m_Rect.Size, False)
                     m_Rect.Size = m_Img.Size
                     m_ptStart.X = m_Rect.Left
                     m_ptStart.Y = m_Rect.Top

@@ -3790,8 +3790,10 @@ Partial Public Class FacebookRestClient
 
                 ' The meeting_sex block holds its own <sex> elements, so it is cut out before
                 ' the user's own sex is read. Without this, the lookup below would return a
-                ' sought gender instead.
-                lcl_UserArray(lcl_Counter) = Mid(lcl_UserArray(lcl_Counter), 1, InStr(lcl_UserArray(lcl_Counter), "<meeting_sex") - 1) & Mid(lcl_UserArray(lcl_Counter), InStr(lcl_UserArray(lcl_Counter), "</meeting_sex>") + 14)
+                ' sought gender instead. A user with no meeting_sex block is left as it is.
+                If InStr(lcl_UserArray(lcl_Counter), "</meeting_sex>") > 0 Then
+                    lcl_UserArray(lcl_Counter) = Mid(lcl_UserArray(lcl_Counter), 1, InStr(lcl_UserArray(lcl_Counter), "<meeting_sex") - 1) & Mid(lcl_UserArray(lcl_Counter), InStr(lcl_UserArray(lcl_Counter), "</meeting_sex>") + 14)
+                End If
 
                 ' The values expected here are lowercase, unlike the capitalised ones inside
                 ' meeting_sex. Any other text leaves Unspecified.

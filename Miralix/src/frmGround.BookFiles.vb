@@ -385,9 +385,16 @@ Partial Public Class frmGround
             End If
 
         Catch ex As Exception
-            ' Other errors are only logged, and the caller gets no signal that the archive is
-            ' incomplete.
+            ' Other errors, such as an IO error while adding files or deleting the folder, close
+            ' the archive and are shown as the archiver's are.
             ConsoleWriteLine(ZipChoice)
+            frmMDI.LoadingProcessBarEnd(False)
+            Try
+                archive.CloseArchive()
+            Catch ex2 As Exception
+
+            End Try
+            CBizCom.PNFMsgBox(CBizCom.PSMGetString(1047))
 
         End Try
 

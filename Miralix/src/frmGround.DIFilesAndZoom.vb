@@ -302,7 +302,7 @@ Partial Public Class frmGround
 
 
         DoTimeTravel(BoardSave, True, True)
-        Return Nothing
+        Return True
     End Function
 
     Public Sub ObvanorReceiveHandle()
